@@ -1,0 +1,53 @@
+Partial Class BelegMan
+    Inherits ISH.PlugInLib.AbstractPlugInUC
+
+    Friend WithEvents panNav As System.Windows.Forms.Panel
+    Friend WithEvents splMain As System.Windows.Forms.SplitContainer
+    Friend WithEvents panMain As System.Windows.Forms.Panel
+    Friend WithEvents lblNoDataSource As System.Windows.Forms.Label
+    Friend WithEvents lblNoDrawing As System.Windows.Forms.Label
+    Friend WithEvents lblNoKeyData As System.Windows.Forms.Label
+    Friend WithEvents cmdReloadDataSources As System.Windows.Forms.Button
+    Friend WithEvents cmbAbteilung As System.Windows.Forms.ComboBox
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents lblNoAbt As System.Windows.Forms.Label
+    Friend WithEvents dgBeleg As ISH.ISH_DataGridView
+    Friend WithEvents cmdRaumZuw As System.Windows.Forms.Button
+    Friend WithEvents cmdAbtEdit As System.Windows.Forms.Button
+    Friend WithEvents cmbUAbt As System.Windows.Forms.ComboBox
+    Friend WithEvents chkOnlyZugew As System.Windows.Forms.CheckBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label2 As Label
+    Friend WithEvents dgPersList As ISH.ISH_DataGridView
+    Friend WithEvents colName As DataGridViewTextBoxColumn
+    Friend WithEvents cmdAbtList As Button
+    Friend WithEvents cmdRefreshAbtList As Button
+    Friend WithEvents cmdGrobBelegung As Button
+    Friend WithEvents cmbGBelegVersion As ComboBox
+    Friend WithEvents cmbObjekt As ComboBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents Label4 As Label
+    Friend WithEvents panTop As Panel
+    Friend WithEvents cmdFindPerson As Button
+    Friend WithEvents imgButtons As ImageList
+    Friend WithEvents cmdVersion As Button
+    Friend WithEvents cmbDBelegVersion As ComboBox
+    Friend WithEvents Label6 As Label
+    Friend WithEvents cmdSavePersGridChanges As Button
+    Friend WithEvents cmdCancelPersGridCahnges As Button
+    Friend WithEvents panBeleg As Panel
+    Friend WithEvents cmnuBelegGrid As ContextMenuStrip
+    Friend WithEvents mnuEditMit As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents mnuTextUAbt As ToolStripMenuItem
+    Friend WithEvents mnuTextFunktion As ToolStripMenuItem
+    Friend WithEvents mnuTextBemerkung As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator2 As ToolStripSeparator
+    Friend WithEvents mnuBelegCancel As ToolStripMenuItem
+    Friend WithEvents chkAbt As CheckBox
+    Friend WithEvents dgvFilterPersTree As ISH.DataGridFilterBox
+    Friend WithEvents cmdVersionsvergleich As Button
+    Friend WithEvents chkShowAllPers As CheckBox
+    Friend WithEvents mnuTextPersonaldatenverwaltung As ToolStripMenuItem
+    Friend WithEvents DataGridViewTextBoxColumn1 As DataGridViewTextBoxColumn
+End Class
