@@ -84,7 +84,7 @@ Public Class BelMan_Service
     ''' Registers a handler bound to the active project's default data source. Always reports
     ''' success to the host.
     ''' </summary>
-    Public Function InitializePlugIn(ByVal GraphDoc As ISH.ISH2DEngine.ISHDocuments.ISHGDocument, ByVal CurrXMLDoc As ISH.XMLStructure.XMLDocument.XMLDoc) As Boolean Implements IPlugIn.InitializePlugIn
+    Public Function InitializePlugIn(ByVal GraphDoc As TORTERIO.TORTERIO2DEngine.TORTERIODocuments.ISHGDocument, ByVal CurrXMLDoc As ISH.XMLStructure.XMLDocument.XMLDoc) As Boolean Implements IPlugIn.InitializePlugIn
 		ISHGScriptIconManager.RegisterHandler(New Beleg_AP_ScriptIconHandler(XMLProject.ActiveProject.DefaultDataSource, Nothing))
 		Return True
 	End Function
@@ -139,7 +139,7 @@ Public Class BelMan_Service
 
     End Sub
 
-    Public Sub GraphDocChanged(ByVal GraphDoc As ISH.ISH2DEngine.ISHDocuments.ISHGDocument) Implements IPlugIn.GraphDocChanged
+    Public Sub GraphDocChanged(ByVal GraphDoc As TORTERIO.TORTERIO2DEngine.TORTERIODocuments.ISHGDocument) Implements IPlugIn.GraphDocChanged
 
     End Sub
 
@@ -151,11 +151,11 @@ Public Class BelMan_Service
 
     End Sub
 
-    Public Sub SelectedGraphElementsChanged(ByVal Elements As ISH.ISHCollections.ISHHashArrayList) Implements IPlugIn.SelectedGraphElementsChanged
+    Public Sub SelectedGraphElementsChanged(ByVal Elements As TORTERIO.TORTERIOCollections.TORTERIOHashArrayList) Implements IPlugIn.SelectedGraphElementsChanged
 
     End Sub
 
-    Public Sub UpgradeElementProperties(ByVal BaseElement As ISH.ISH2DEngine.ISHGraphObjects.ISHGBase, ByVal Values As ISH.XMLStructure.ISHTypeDescriptor) Implements IPlugIn.UpgradeElementProperties
+    Public Sub UpgradeElementProperties(ByVal BaseElement As TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGBase, ByVal Values As ISH.XMLStructure.ISHTypeDescriptor) Implements IPlugIn.UpgradeElementProperties
 
     End Sub
 

@@ -11,14 +11,14 @@ Partial Class BelegMan
     Friend WithEvents cmbAbteilung As System.Windows.Forms.ComboBox
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents lblNoAbt As System.Windows.Forms.Label
-    Friend WithEvents dgBeleg As ISH.ISH_DataGridView
+    Friend WithEvents dgBeleg As TORTERIO.TORTERIO_DataGridView
     Friend WithEvents cmdRaumZuw As System.Windows.Forms.Button
     Friend WithEvents cmdAbtEdit As System.Windows.Forms.Button
     Friend WithEvents cmbUAbt As System.Windows.Forms.ComboBox
     Friend WithEvents chkOnlyZugew As System.Windows.Forms.CheckBox
     Friend WithEvents Label3 As Label
     Friend WithEvents Label2 As Label
-    Friend WithEvents dgPersList As ISH.ISH_DataGridView
+    Friend WithEvents dgPersList As TORTERIO.TORTERIO_DataGridView
     Friend WithEvents colName As DataGridViewTextBoxColumn
     Friend WithEvents cmdAbtList As Button
     Friend WithEvents cmdRefreshAbtList As Button

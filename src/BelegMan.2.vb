@@ -105,10 +105,10 @@ Partial Public Class BelegMan
 
     End Sub
 
-    Public Overrides Sub GraphDocChanged(ByVal GraphDoc As ISH.ISH2DEngine.ISHDocuments.ISHGDocument)
+    Public Overrides Sub GraphDocChanged(ByVal GraphDoc As TORTERIO.TORTERIO2DEngine.TORTERIODocuments.ISHGDocument)
     End Sub
 
-    Public Overrides Sub SelectedGraphElementsChanged(ByVal Elements As ISH.ISHCollections.ISHHashArrayList)
+    Public Overrides Sub SelectedGraphElementsChanged(ByVal Elements As TORTERIO.TORTERIOCollections.TORTERIOHashArrayList)
         If Not m_ucGBeleg Is Nothing Then
             m_ucGBeleg.SelectedGraphElementsChanged(Elements)
         End If

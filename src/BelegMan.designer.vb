@@ -33,14 +33,14 @@ Partial Class BelegMan
         Me.chkOnlyZugew = New System.Windows.Forms.CheckBox()
         Me.splMain = New System.Windows.Forms.SplitContainer()
         Me.dgvFilterPersTree = New ISH.DataGridFilterBox()
-        Me.dgPersList = New ISH.ISH_DataGridView()
+        Me.dgPersList = New TORTERIO.TORTERIO_DataGridView()
         Me.colName = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.chkShowAllPers = New System.Windows.Forms.CheckBox()
         Me.lblNoAbt = New System.Windows.Forms.Label()
         Me.panBeleg = New System.Windows.Forms.Panel()
-        Me.dgBeleg = New ISH.ISH_DataGridView()
+        Me.dgBeleg = New TORTERIO.TORTERIO_DataGridView()
         Me.colUAbt = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.colMitarbeiter = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.colFunktion = New System.Windows.Forms.DataGridViewTextBoxColumn()
@@ -67,7 +67,7 @@ Partial Class BelegMan
         Me.lblNoKeyData = New System.Windows.Forms.Label()
         Me.cmdReloadDataSources = New System.Windows.Forms.Button()
         Me.panTop = New System.Windows.Forms.Panel()
-        Me.hlp = New ISH.BLL.ISHHelpProvider()
+        Me.hlp = New TORTERIO.BLL.TORTERIOHelpProvider()
         Me.DataGridViewTextBoxColumn1 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.DataGridViewTextBoxColumn2 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.DataGridViewTextBoxColumn3 = New System.Windows.Forms.DataGridViewTextBoxColumn()
@@ -288,7 +288,7 @@ Partial Class BelegMan
         '
         'Panel1
         '
-        Me.Panel1.BackColor = Global.ISH.ISH_Theming.Theming.CurrentTheme.AccentColor
+        Me.Panel1.BackColor = Global.TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.AccentColor
         Me.Panel1.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Panel1.Location = New System.Drawing.Point(0, 98)
         Me.Panel1.Name = "Panel1"
@@ -428,8 +428,8 @@ Partial Class BelegMan
         DataGridViewCellStyle3.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
         DataGridViewCellStyle3.BackColor = System.Drawing.Color.White
         DataGridViewCellStyle3.Font = New System.Drawing.Font("Arial", 9.0!)
-        DataGridViewCellStyle3.ForeColor = Global.ISH.ISH_Theming.Theming.CurrentTheme.TextColor
-        DataGridViewCellStyle3.SelectionBackColor = Global.ISH.ISH_Theming.Theming.CurrentTheme.AccentColor
+        DataGridViewCellStyle3.ForeColor = Global.TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.TextColor
+        DataGridViewCellStyle3.SelectionBackColor = Global.TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.AccentColor
         DataGridViewCellStyle3.SelectionForeColor = System.Drawing.Color.White
         DataGridViewCellStyle3.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
         Me.dgPersList.DefaultCellStyle = DataGridViewCellStyle3
@@ -469,7 +469,7 @@ Partial Class BelegMan
         '
         Me.Label2.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Label2.BackColor = Global.ISH.ISH_Theming.Theming.CurrentTheme.PersNormalColor
+        Me.Label2.BackColor = Global.TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.PersNormalColor
         Me.Label2.Location = New System.Drawing.Point(0, 200)
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(184, 14)
@@ -528,8 +528,8 @@ Partial Class BelegMan
         DataGridViewCellStyle4.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
         DataGridViewCellStyle4.BackColor = System.Drawing.Color.White
         DataGridViewCellStyle4.Font = New System.Drawing.Font("Arial", 9.0!)
-        DataGridViewCellStyle4.ForeColor = Global.ISH.ISH_Theming.Theming.CurrentTheme.TextColor
-        DataGridViewCellStyle4.SelectionBackColor = Global.ISH.ISH_Theming.Theming.CurrentTheme.AccentColor
+        DataGridViewCellStyle4.ForeColor = Global.TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.TextColor
+        DataGridViewCellStyle4.SelectionBackColor = Global.TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.AccentColor
         DataGridViewCellStyle4.SelectionForeColor = System.Drawing.Color.White
         DataGridViewCellStyle4.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
         Me.dgBeleg.DefaultCellStyle = DataGridViewCellStyle4

@@ -374,7 +374,7 @@ Public Class Beleg_AP_ScriptIconHandler
   ''' <param name="allowWrite"></param>
   ''' <param name="versions"></param>
   ''' <remarks></remarks>
-  Public Sub OnXmlDocChanged(xmlDoc As ISH.XMLStructure.XMLDocument.XMLDoc, ds As ISH.XMLStructure.ISHDataSource, ByVal allowWrite As Boolean, ByVal versions As String)
+  Public Sub OnXmlDocChanged(xmlDoc As ISH.XMLStructure.XMLDocument.XMLDoc, ds As TORTERIO.XMLStructure.TORTERIODataSource, ByVal allowWrite As Boolean, ByVal versions As String)
     ' Rebuilds this handler's icons from the position table for the loaded plan. Icons owned by
     ' this handler are always removed first, so an empty versions string clears them and adds
     ' none.
@@ -383,7 +383,7 @@ Public Class Beleg_AP_ScriptIconHandler
 
       ' Aborts any running draw command before the icons it may be working on are removed.
       If (xmlDoc IsNot Nothing) AndAlso (xmlDoc.GraphDoc IsNot Nothing) AndAlso xmlDoc.GraphDoc.CMDActive Then
-        xmlDoc.GraphDoc.ExcecuteCmd(ISH.ISH2DEngine.ISHDocuments.ISHGDocument.DrawCommands.Abort)
+        xmlDoc.GraphDoc.ExcecuteCmd(TORTERIO.TORTERIO2DEngine.TORTERIODocuments.ISHGDocument.DrawCommands.Abort)
       End If
 
       ' Notifications are held back during the rebuild. They are re-enabled after the Try block,
@@ -1081,7 +1081,7 @@ Public Class Beleg_AP_ScriptIconHandler
   ''' Tests against a rectangle centered on the icon in model units. With empty bounds it is a
   ''' zero-size rectangle at the icon's point.
   ''' </summary>
-  Public Overrides Function AreaIntersects(area As ISHGeometrics.ISHPoint(), icon As ISHGScriptIcon) As Boolean
+  Public Overrides Function AreaIntersects(area As TORTERIOGeometrics.TORTERIOPoint(), icon As ISHGScriptIcon) As Boolean
 
     Dim tBounds As RectangleF = icon.GetBounds
 
@@ -1199,7 +1199,7 @@ Public Class Beleg_AP_ScriptIconHandler
 
   End Function
 
-  Public Function Extends(icon As ISHGScriptIcon) As Global.ISH.ISHGeometrics.ISHPoint()
+  Public Function Extends(icon As ISHGScriptIcon) As Global.TORTERIO.TORTERIOGeometrics.TORTERIOPoint()
     If icon.Tag IsNot Nothing AndAlso CType(icon.Tag, TagDataGenericScript).PaletteItemInstance IsNot Nothing AndAlso CType(icon.Tag, TagDataGenericScript).PaletteItemInstance.GraphObjectType = ISH2DEngine.GraphObjectType.gtGroupInstance Then
       Return CType(CType(icon.Tag, TagDataGenericScript).PaletteItemInstance, ISHGGroupInstance).Extends
 
@@ -1214,7 +1214,7 @@ Public Class Beleg_AP_ScriptIconHandler
   ''' measures the instance's screen outline at its current position. Only then are they moved to
   ''' the snapped point.
   ''' </summary>
-  Public Overrides Sub MoveGripPoint(GripPoint As ISHGGripPoint, Point As ISHGeometrics.ISHPoint, icon As ISHGScriptIcon)
+  Public Overrides Sub MoveGripPoint(GripPoint As ISHGGripPoint, Point As TORTERIOGeometrics.TORTERIOPoint, icon As ISHGScriptIcon)
 
     Dim tBaseInst As ISHGBase = Nothing
 
@@ -1378,7 +1378,7 @@ Public Class Beleg_AP_ScriptIconHandler
   ''' Otherwise the icon returns to the grip point's MoveBasePoint, a pending rotation is aborted,
   ''' and a message names the allowed room.
   ''' </summary>
-  Public Overrides Sub MoveGripPointEnd(gripPoint As ISHGGripPoint, point As ISHGeometrics.ISHPoint, icon As ISHGScriptIcon)
+  Public Overrides Sub MoveGripPointEnd(gripPoint As ISHGGripPoint, point As TORTERIOGeometrics.TORTERIOPoint, icon As ISHGScriptIcon)
 
     If icon?.Tag IsNot Nothing Then
 
@@ -1459,7 +1459,7 @@ Public Class Beleg_AP_ScriptIconHandler
   ''' For pins, the hit test uses the Bounds from the last Draw. Before the first Draw it is an
   ''' empty rectangle at the origin.
   ''' </summary>
-  Public Overrides Function PointInObject(Point As ISHGeometrics.ISHPoint,
+  Public Overrides Function PointInObject(Point As TORTERIOGeometrics.TORTERIOPoint,
                                          icon As ISHGScriptIcon) As Boolean
 
     If icon.Tag IsNot Nothing Then
@@ -1497,11 +1497,11 @@ Public Class Beleg_AP_ScriptIconHandler
 
   End Function
 
-  Public Overrides Function PointOnObject(Point As ISHGeometrics.ISHPoint, icon As ISHGScriptIcon) As Integer
+  Public Overrides Function PointOnObject(Point As TORTERIOGeometrics.TORTERIOPoint, icon As ISHGScriptIcon) As Integer
     Return -1
   End Function
 
-  Public Overrides Sub PopulateSnapPoint(Point As ISHGeometrics.ISHPoint, icon As ISHGScriptIcon)
+  Public Overrides Sub PopulateSnapPoint(Point As TORTERIOGeometrics.TORTERIOPoint, icon As ISHGScriptIcon)
     If icon.Tag IsNot Nothing AndAlso CType(icon.Tag, TagDataGenericScript).PaletteItemInstance IsNot Nothing AndAlso CType(icon.Tag, TagDataGenericScript).PaletteItemInstance.GraphObjectType = ISH2DEngine.GraphObjectType.gtGroupInstance Then
       CType(CType(icon.Tag, TagDataGenericScript).PaletteItemInstance, ISHGGroupInstance).PopulateSnapPoint(Point)
 

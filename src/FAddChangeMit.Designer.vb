@@ -60,7 +60,7 @@ Partial Class FAddChangeMit
 		'
 		'txtMitarbeiter
 		'
-		Me.txtMitarbeiter.BackColor = ISH.ISH_Theming.Theming.CurrentTheme.InfoColor
+		Me.txtMitarbeiter.BackColor = TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.InfoColor
 		Me.txtMitarbeiter.Location = New System.Drawing.Point(15, 35)
 		Me.txtMitarbeiter.Name = "txtMitarbeiter"
 		Me.txtMitarbeiter.ReadOnly = True

@@ -28,7 +28,7 @@ Partial Class ucAbtEdit
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ucAbtEdit))
         Me.splMain = New System.Windows.Forms.SplitContainer
         Me.dgvAbtFilter = New ISH.DataGridFilterBox
-        Me.dgAbt = New ISH.ISH_DataGridView
+        Me.dgAbt = New TORTERIO.TORTERIO_DataGridView
         Me.colAbtID = New System.Windows.Forms.DataGridViewTextBoxColumn
         Me.colStockwerk = New System.Windows.Forms.DataGridViewTextBoxColumn
         Me.colID = New System.Windows.Forms.DataGridViewTextBoxColumn
@@ -75,7 +75,7 @@ Partial Class ucAbtEdit
         Me.txtNameKurz = New System.Windows.Forms.TextBox
         Me.cmdNewAbt = New System.Windows.Forms.Button
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
-        Me.hlp = New ISH.BLL.ISHHelpProvider
+        Me.hlp = New TORTERIO.BLL.TORTERIOHelpProvider
         CType(Me.splMain, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.splMain.Panel1.SuspendLayout()
         Me.splMain.Panel2.SuspendLayout()
@@ -488,7 +488,7 @@ Partial Class ucAbtEdit
         '
         Me.Panel1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Panel1.BackColor = ISH.ISH_Theming.Theming.CurrentTheme.AccentColor
+        Me.Panel1.BackColor = TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.AccentColor
         Me.Panel1.Location = New System.Drawing.Point(0, 0)
         Me.Panel1.Name = "Panel1"
         Me.Panel1.Size = New System.Drawing.Size(869, 3)
@@ -611,7 +611,7 @@ Partial Class ucAbtEdit
         '
         'txtObjekt
         '
-        Me.txtObjekt.BackColor = ISH.ISH_Theming.Theming.CurrentTheme.InfoColor
+        Me.txtObjekt.BackColor = TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.InfoColor
         Me.hlp.SetHelpKeyword(Me.txtObjekt, "ms-its:hilfesystem.chm::/Belegungsmanagement.chm::/Belegungsmanagement.htm#Bele" & _
         "gAbtEdit")
         Me.hlp.SetHelpNavigator(Me.txtObjekt, System.Windows.Forms.HelpNavigator.Topic)
@@ -691,7 +691,7 @@ Partial Class ucAbtEdit
 
     End Sub
     Friend WithEvents splMain As System.Windows.Forms.SplitContainer
-    Friend WithEvents dgAbt As ISH.ISH_DataGridView
+    Friend WithEvents dgAbt As TORTERIO.TORTERIO_DataGridView
     Friend WithEvents lstNRZK As System.Windows.Forms.ListBox
     Friend WithEvents lstNRK As System.Windows.Forms.ListBox
     Friend WithEvents txtObjekt As System.Windows.Forms.TextBox

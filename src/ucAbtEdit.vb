@@ -27,7 +27,7 @@ Public Class ucAbtEdit
         m_ParentSplitter = ParentSplitter
         m_ParentSplitter.Panel1Collapsed = True
 
-        CType(hlp, ISH.BLL.ISHHelpProvider).InitializeHelpNamespaceFromType(GetType(BelegMan))
+        CType(hlp, TORTERIO.BLL.TORTERIOHelpProvider).InitializeHelpNamespaceFromType(GetType(BelegMan))
 
     End Sub
 

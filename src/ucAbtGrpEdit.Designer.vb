@@ -22,7 +22,7 @@ Partial Class ucAbtGrpEdit
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.dgAbtGrp = New ISH.ISH_DataGridView()
+        Me.dgAbtGrp = New TORTERIO.TORTERIO_DataGridView()
         CType(Me.dgAbtGrp, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -49,6 +49,6 @@ Partial Class ucAbtGrpEdit
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents dgAbtGrp As ISH.ISH_DataGridView
+    Friend WithEvents dgAbtGrp As TORTERIO.TORTERIO_DataGridView
 
 End Class

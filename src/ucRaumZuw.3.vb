@@ -30,7 +30,7 @@ Partial Public Class ucRaumZuw
 
             If dRow("PNR").ToString.Substring(0, 2) = "90" OrElse dRow("APFREI") = True Then
 
-                gridRow.DefaultCellStyle.BackColor = ISH.ISH_Theming.Theming.CurrentTheme.PersNormalColor
+                gridRow.DefaultCellStyle.BackColor = TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.PersNormalColor
                 dRow("ZUST_INFO") = "zusätzlicher Mitarbeiter"
 
             End If
@@ -350,7 +350,7 @@ Partial Public Class ucRaumZuw
             ' suche die richtige rkvid
             Dim gesId As String = String.Empty
 
-            For Each grpOb As ISH.ISH2DEngine.ISHGraphObjects.ISHGBase In ISH.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.GraphObjects
+            For Each grpOb As TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGBase In ISH.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.GraphObjects
                 If grpOb.RKVId.Length >= 14 Then
                     gesId = grpOb.RKVId.Substring(0, 14)
                     Exit For

@@ -50,6 +50,15 @@ Partial Public Class ucRaumZuw
 
     Private m_dtRaumTyp As DataTable
 
+    Private Property IucRaumZuw_Dock As DockStyle Implements IucRaumZuw.Dock
+        Get
+            Return Me.Dock
+        End Get
+        Set(ByVal value As DockStyle)
+            Me.Dock = value
+        End Set
+    End Property
+
     ''' <summary>
     ''' Auto binds to the Unicode SendMessageW on current Windows. WM_SETREDRAW ignores lParam, so
     ''' Nothing can be passed for it.

@@ -2,7 +2,7 @@ Partial Class ucRaumZuwML
     Inherits System.Windows.Forms.UserControl
     Implements GarlaRen.IucRaumZuw
 
-    Friend WithEvents dgRaum As ISH.ISH_DataGridView
+    Friend WithEvents dgRaum As TORTERIO.TORTERIO_DataGridView
     Friend WithEvents chkHideGroup As System.Windows.Forms.CheckBox
     Friend WithEvents cmdCancel As System.Windows.Forms.Button
     Friend WithEvents cmdSave As System.Windows.Forms.Button
@@ -11,7 +11,7 @@ Partial Class ucRaumZuwML
     Friend WithEvents chkAdditionalCols As System.Windows.Forms.CheckBox
     Friend WithEvents chkAskMove As System.Windows.Forms.CheckBox
     Friend WithEvents tsbOptions As System.Windows.Forms.ToolStripSplitButton
-    Friend WithEvents toolRaum As ISH.ISHToolStrip
+    Friend WithEvents toolRaum As TORTERIO.TORTERIOToolStrip
     Friend WithEvents mnuHideGroup As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuRoomTip As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuAdditionalCols As System.Windows.Forms.ToolStripMenuItem
@@ -25,11 +25,11 @@ Partial Class ucRaumZuwML
     Friend WithEvents tsbCreateRoomFromTemplate As System.Windows.Forms.ToolStripButton
     Friend WithEvents cmbAbteilungAbw As System.Windows.Forms.ComboBox
     Friend WithEvents tsbCreateRoomFromPlan As System.Windows.Forms.ToolStripButton
-    Friend WithEvents hlp As ISH.BLL.ISHHelpProvider
+    Friend WithEvents hlp As TORTERIO.BLL.TORTERIOHelpProvider
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
     Friend WithEvents ErrorProvider1 As System.Windows.Forms.ErrorProvider
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
-    Friend WithEvents dgRaumContainer As ISH.ISH_DataGridView
+    Friend WithEvents dgRaumContainer As TORTERIO.TORTERIO_DataGridView
     Friend WithEvents BottomToolStripPanel As System.Windows.Forms.ToolStripPanel
     Friend WithEvents TopToolStripPanel As System.Windows.Forms.ToolStripPanel
     Friend WithEvents RightToolStripPanel As System.Windows.Forms.ToolStripPanel

@@ -100,5 +100,14 @@ Partial Public Class ucRaumZuwML
     Private m_AddingNew As Boolean
     Private m_CommandCommitHandlerKey As String
 
+    Private Property IucRaumZuw_Dock As DockStyle Implements IucRaumZuw.Dock
+        Get
+            Return Me.Dock
+        End Get
+        Set(ByVal value As DockStyle)
+            Me.Dock = value
+        End Set
+    End Property
+
 
 End Class

@@ -84,7 +84,7 @@ Namespace Belegungsmanagement
         Sub New()
             m_Log = log4net.LogManager.GetLogger("BelMgmt DataProvider")
         End Sub
-        Sub New(ByVal PManager As PlugInLib.PlugInManager, ByVal ds As XMLStructure.ISHDataSource)
+        Sub New(ByVal PManager As PlugInLib.PlugInManager, ByVal ds As XMLStructure.TORTERIODataSource)
             m_Log = log4net.LogManager.GetLogger("BelMgmt DataProvider")
             m_PManager = PManager
             m_ds = ds

@@ -1,0 +1,60 @@
+' Stand-in helper: reads the stand-in host's settings file (stubs/host-settings.xml, or the file named by the
+' environment variable GARLAREN_HOST_SETTINGS). It holds the signed-in user, the rights per area, the data sources
+' and the host properties. "{PGPORT}" in a connection string is replaced by the port of the private PostgreSQL
+' (environment variable GARLAREN_PGPORT, default 55432).
+Imports System.IO
+Imports System.Xml
+
+Namespace TORTERIO
+    Public NotInheritable Class HostSettings
+
+        Private Shared s_Doc As XmlDocument
+
+        Public Shared ReadOnly Property PgPort As String
+            Get
+                Dim port As String = Environment.GetEnvironmentVariable("GARLAREN_PGPORT")
+                If String.IsNullOrEmpty(port) Then port = "55432"
+                Return port
+            End Get
+        End Property
+
+        Public Shared Property Document As XmlDocument
+            Get
+                If s_Doc Is Nothing Then
+                    s_Doc = New XmlDocument()
+                    Dim path As String = Environment.GetEnvironmentVariable("GARLAREN_HOST_SETTINGS")
+                    If String.IsNullOrEmpty(path) Then path = FindDefaultFile()
+                    If path IsNot Nothing AndAlso File.Exists(path) Then s_Doc.Load(path) Else s_Doc.LoadXml("<settings/>")
+                End If
+                Return s_Doc
+            End Get
+            Set(value As XmlDocument)
+                s_Doc = value
+            End Set
+        End Property
+
+        Private Shared Function FindDefaultFile() As String
+            Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+            While Not String.IsNullOrEmpty(dir)
+                Dim candidate As String = Path.Combine(dir, "stubs", "host-settings.xml")
+                If File.Exists(candidate) Then Return candidate
+                candidate = Path.Combine(dir, "host-settings.xml")
+                If File.Exists(candidate) Then Return candidate
+                dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
+            End While
+            Return Nothing
+        End Function
+
+        ''' <summary>Attribute value of the first element matching the XPath, or Nothing.</summary>
+        Public Shared Function Value(xpath As String, attribute As String) As String
+            Dim node As XmlElement = TryCast(Document.SelectSingleNode(xpath), XmlElement)
+            If node Is Nothing OrElse Not node.HasAttribute(attribute) Then Return Nothing
+            Return node.GetAttribute(attribute).Replace("{PGPORT}", PgPort)
+        End Function
+
+        Public Shared Function Nodes(xpath As String) As XmlNodeList
+            Return Document.SelectNodes(xpath)
+        End Function
+
+    End Class
+End Namespace
