@@ -78,7 +78,7 @@ Public Class FCopyAbt
             Dim dtAbtPers = FMBelegungLayer.GetPersIntersections(m_ds, cmbSrcVersions.SelectedValue, m_drSourceAbt("ID"), cmbDestVersions.SelectedValue)
             If Not dtAbtPers Is Nothing AndAlso dtAbtPers.Rows.Count > 0 Then
                 ' Idents are sorted and comma-joined, e.g. "B7", "A1" gives "A1, B7".
-                Dim lstPers = Join((From row As DataRow In dtAbtPers.Rows Select row("IDENT").ToString).OrderBy(Function(ident) ident).ToArray, ", ")
+                Dim lstPers = Join((From row As DataRow In dtAbtPers.Rows Select ident = row("IDENT").ToString).OrderBy(Function(ident) ident).ToArray, ", ")
                 MsgBox("Es wurde festgestellt das die unten angegebenen Personen bereits im Ziel vorhanden sind." + vbCrLf + lstPers, MsgBoxStyle.Exclamation, "Personen vorhanden...")
                 ' OK stays disabled until a destination version without overlapping persons is
                 ' chosen.

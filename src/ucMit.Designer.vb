@@ -441,6 +441,6 @@ Partial Class ucMit
   Friend WithEvents txtMitarbeiter As System.Windows.Forms.TextBox
   Friend WithEvents txtFNAM As System.Windows.Forms.TextBox
   Friend WithEvents Label9 As System.Windows.Forms.Label
-  Friend WithEvents hlp As HelpProvider
+  Friend WithEvents hlp As TORTERIO.BLL.TORTERIOHelpProvider
   Friend WithEvents cmdDuplicate As Button
 End Class

@@ -999,7 +999,7 @@ Module M_Shared
 
 			Dim cmd As System.Data.IDbCommand = dsixfms.Connection.CreateCommand
 
-			cmd.CommandText = "DELETE FROM T_FM_BELEGFLACHE WHERE VERS_ID=" & GVersion & " AND RKV_ID=@rkvid"
+			cmd.CommandText = "DELETE FROM T_FM_BELEGFLAECHE WHERE VERS_ID=" & GVersion & " AND RKV_ID=@rkvid"
 			cmd.Parameters.Add(dsixfms.GetNewParameter("rkvid", If(RKVId, String.Empty)))
 			Dim result As Integer = cmd.ExecuteNonQuery
 
