@@ -40,7 +40,9 @@ Namespace TORTERIO
                 If File.Exists(candidate) Then Return candidate
                 candidate = Path.Combine(dir, "host-settings.xml")
                 If File.Exists(candidate) Then Return candidate
-                dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
+                Dim parent As String = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
+                If String.IsNullOrEmpty(parent) OrElse parent = dir Then Exit While
+                dir = parent
             End While
             Return Nothing
         End Function
