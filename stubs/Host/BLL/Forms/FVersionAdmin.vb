@@ -61,7 +61,6 @@ Namespace TORTERIO.BLL
             dgVersions.Name = "dgVersions"
             dgVersions.Dock = DockStyle.Fill
             dgVersions.RowHeadersVisible = True
-            dgVersions.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
 
             Dim panButtons As New FlowLayoutPanel()
             panButtons.Dock = DockStyle.Bottom
@@ -113,7 +112,10 @@ Namespace TORTERIO.BLL
             m_Table.Columns("BESTAND").DefaultValue = False
             m_Table.Columns("NAME").DefaultValue = "Neue Version"
 
+            ' Without the new-row line while binding (Mono's grid fails to size columns on it).
+            dgVersions.AllowUserToAddRows = False
             dgVersions.DataSource = m_Table
+            dgVersions.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)
             dgVersions.AllowUserToAddRows = AllowNew
             dgVersions.AllowUserToDeleteRows = AllowDelete
             dgVersions.Columns("ID").ReadOnly = True
