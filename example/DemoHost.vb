@@ -67,8 +67,12 @@ Public Class DemoHost
         PlugInManager.Instance = New PlugInManager()
         Dim service As New GarlaRen.BelMan_Service()
         service.InitializePlugIn(doc.GraphDoc, doc)
+        Dim menu As New MenuStrip()
+        container.Controls.Add(menu)
+        container.MainMenuStrip = menu
         Dim plugIn As New GarlaRen.BelegMan()
         plugIn.ContainerForm = container
+        plugIn.ContainerFormMenu = menu
         plugIn.PlugInManager = PlugInManager.Instance
         plugIn.Dock = DockStyle.Fill
         Return plugIn

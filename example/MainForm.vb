@@ -58,8 +58,8 @@ Public Class MainForm
                     Dim keyNode As TreeNode = pubNode.Nodes.Add(entry.Key)
                     Dim values = TryCast(entry.Value, IDictionary(Of String, PropertyValue))
                     If values Is Nothing Then Continue For
-                    For Each pv In values
-                        keyNode.Nodes.Add(pv.Key & " = " & Convert.ToString(pv.Value.Value))
+                    For Each prop In values
+                        keyNode.Nodes.Add(prop.Key & " = " & Convert.ToString(prop.Value.Value))
                     Next
                 Next
             Next
