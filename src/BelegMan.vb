@@ -109,7 +109,6 @@ Partial Public Class BelegMan
         FillInitData()
         hlp.InitializeHelpNamespaceFromType(GetType(BelegMan))
         LoadHeader()
-        CheckDataSources()
         RegisterSearchProvider()
         ' The version comparison button is only shown and enabled when the "RKVView.Costumer"
         ' property matches this one value; for any other value it keeps its designer state.
@@ -136,7 +135,7 @@ Partial Public Class BelegMan
         BelegMan_Resize(Me, New EventArgs())
     End Sub
 
-    Private Sub FillInitData()
+    Private Sub FillInitData() Handles cmdReloadDataSources.Click
         ' A reload clears the version selection and its session entries, so other components don't
         ' see versions from the previous drawing.
         m_DVersions.Clear()

@@ -43,6 +43,7 @@ Public Module TestHost
         HostSettings.Document = settings
         XMLProject.ActiveProject = New XMLProject()
         PlugInManager.Instance = New PlugInManager()
+        GarlaRen.BelManSearchProvider.Instance = Nothing
         LogHandler.ShowMessageBox = False
         LogHandler.LastError = Nothing
         Errors.Clear()
