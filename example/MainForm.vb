@@ -14,23 +14,29 @@ Public Class MainForm
     Public Sub New(ByVal doc As XMLDoc, ByVal title As String)
         m_Doc = doc
         Text = "GarlaRen Beispiel-Host - " & title
-        Size = New Size(1400, 850)
-        Dim split As New SplitContainer With {.Dock = DockStyle.Fill, .SplitterDistance = 950}
-        Controls.Add(split)
+        Size = New Size(1550, 950)
         m_PlugIn = DemoHost.StartPlugIn(Me, doc)
-        split.Panel1.Controls.Add(m_PlugIn)
+        Controls.Add(m_PlugIn)
+        m_PlugIn.BringToFront()
 
         Dim tabs As New TabControl With {.Dock = DockStyle.Fill}
         tabs.TabPages.Add("rooms", "Räume der Zeichnung")
         tabs.TabPages("rooms").Controls.Add(m_Rooms)
         tabs.TabPages.Add("published", "Veröffentlichte Daten")
         tabs.TabPages("published").Controls.Add(m_Published)
+        Dim search As New SearchPanel With {.Dock = DockStyle.Fill}
+        tabs.TabPages.Add("search", "Suche")
+        tabs.TabPages("search").Controls.Add(search)
+        AddHandler search.LinkChosen, AddressOf SelectElement
+        tabs.TabPages.Add("drawing", "Zeichnung")
+        tabs.TabPages("drawing").Controls.Add(New DrawingView With {.Dock = DockStyle.Fill})
         Dim info As TabControl = PlugInManager.Instance.InfoPanel
-        info.Dock = DockStyle.Fill
-        Dim right As New SplitContainer With {.Dock = DockStyle.Fill, .Orientation = Orientation.Horizontal}
-        right.Panel1.Controls.Add(tabs)
-        right.Panel2.Controls.Add(info)
-        split.Panel2.Controls.Add(right)
+        info.Dock = DockStyle.Bottom
+        info.Height = 330
+        Dim right As New Panel With {.Dock = DockStyle.Right, .Width = 520}
+        right.Controls.Add(tabs)
+        right.Controls.Add(info)
+        Controls.Add(right)
 
         For Each obj As ISHGBase In doc.GraphDoc.GraphObjects
             If obj.GewerkID = 49 Then m_Rooms.Items.Add(obj.RKVId)
@@ -45,6 +51,13 @@ Public Class MainForm
         Dim room As String = CStr(m_Rooms.Items(e.Index))
         If e.NewValue = CheckState.Checked Then rooms.Add(room) Else rooms.Remove(room)
         DemoHost.SelectRooms(m_Doc, m_PlugIn, rooms)
+    End Sub
+
+    ''' <summary>A search link selects the room (or the desk's room) in the drawing, as the host navigates to it.</summary>
+    Private Sub SelectElement(ByVal rkvId As String)
+        For i As Integer = 0 To m_Rooms.Items.Count - 1
+            m_Rooms.SetItemChecked(i, rkvId.StartsWith(CStr(m_Rooms.Items(i))))
+        Next
     End Sub
 
     Private Sub ShowPublished(ByVal sender As Object, ByVal e As EventArgs)

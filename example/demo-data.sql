@@ -201,9 +201,10 @@ JOIN T_FM_BELEGPERS_AP ap ON ap.VersionID = p.VERSION_ID AND ap.raumnummer = p.R
 JOIN T_telvz_vwMitarbeiterErw t ON t.Id = p.PNR::int
 WHERE p.RKV_ID LIKE '100001%' AND NOT p.APFREI;
 
--- desk symbols in "Plan.dwf": the ground floor of object 001 in its Bestand version (layout above)
+-- desk symbols in "Plan.dwf": the ground floor of object 001 in its Bestand version (layout above); pins, in room 103
+-- the palette symbol "Schreibtisch" of the example's drawing view
 INSERT INTO T_FM_BELEGPERS_AP_POSITION (versionid, RAUMNUMMER, TISCHNUMMER, X, Y, Z_REL, ROTATION, SCALE, TEXTSCALE, SYMBOL_NAME, RKVIDRAUM, FILENAME, CRUID, CRDAT, CHUID, CHDAT)
-SELECT v.ID, d.r, d.t, d.x, d.y, 0, 0, 1, 1, NULL, d.rkv, 'Plan.dwf', 1, localtimestamp, 1, localtimestamp
+SELECT v.ID, d.r, d.t, d.x, d.y, 0, 0, 1, 1, CASE WHEN d.r = '103' THEN 'Schreibtisch' END, d.rkv, 'Plan.dwf', 1, localtimestamp, 1, localtimestamp
 FROM (VALUES ('101', '1', 2.0, 2.0, '100001-001-E00-001'),
              ('102', '1', 6.125, 2.25, '100001-001-E00-002'), ('102', '2', 8.375, 2.25, '100001-001-E00-002'),
              ('103', '1', 11.25, 3.0, '100001-001-E00-003'), ('103', '2', 12.75, 3.0, '100001-001-E00-003'),

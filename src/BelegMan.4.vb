@@ -346,7 +346,7 @@ Partial Public Class BelegMan
                                         End If
                                     End If
                                     If bDelete = True Then
-                                        APDeleteHighLevel(m_dssql, rdb.Item("RAUMNR"), rdb.Item("DVERNR"), rdb.Item("ROW_ID"), rdb.Item("VERSION_ID"), 1)
+                                        APDeleteHighLevel(m_dssql, rdb.Item("RAUMNR"), rdb.Item("DESK"), rdb.Item("ROW_ID"), rdb.Item("VERSION_ID"), 1)
                                     Else
                                         bCancel = True
                                         Exit For

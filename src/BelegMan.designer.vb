@@ -595,7 +595,7 @@ Partial Class BelegMan
         '
         'colAusgetreten
         '
-        Me.colAusgetreten.DataPropertyName = "IsGoneInAnyWayShapeOrForm"
+        Me.colAusgetreten.DataPropertyName = "IsAusgetreten"
         Me.colAusgetreten.HeaderText = "Ausgetreten"
         Me.colAusgetreten.Name = "colAusgetreten"
         Me.colAusgetreten.ReadOnly = True

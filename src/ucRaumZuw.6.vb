@@ -59,7 +59,7 @@ Partial Public Class ucRaumZuw
                End If
             Case "ROOM_GBELEG"
                If MsgBox("Wollen Sie die Grobbelegung zu diesem Raum wirklich löschen?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Raumzuweisung...") = MsgBoxResult.Yes Then
-                  Belegung.M_Shared.GBDeleteZuw(m_ds, dr.Item("RAUM_ID"), TORTERIO.SessionService.Get("GVERS"))
+                  Belegung.M_Shared.GBDeleteZuw(m_ds, dr.Item("RAUM_ID"), TORTERIO.SessionService.Get("GVERSID"))
                   Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(m_PlugInManager, dr.Item("RAUM_ID"), Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Grobbelegung)
                End If
             Case "CHANGEABT"

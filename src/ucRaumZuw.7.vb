@@ -209,9 +209,9 @@ Partial Public Class ucRaumZuw
                 tMnu.Items.Add(b)
             End If
 
-            ' GVERS comes from the session with -1 as default when it is absent.
-            Dim gbGefunden = GBCheckZuw(m_ds, dr("RAUM_ID").ToString, CInt(TORTERIO.SessionService.Get("GVERS", -1)))
-            Dim verstBestand = IsVersionBestand(CInt(TORTERIO.SessionService.Get("GVERS", -1)), m_ds)
+            ' GVERSID comes from the session with -1 as default when it is absent.
+            Dim gbGefunden = GBCheckZuw(m_ds, dr("RAUM_ID").ToString, CInt(TORTERIO.SessionService.Get("GVERSID", -1)))
+            Dim verstBestand = IsVersionBestand(CInt(TORTERIO.SessionService.Get("GVERSID", -1)), m_ds)
 
             If Not gbGefunden Then
                 tMnu.Items.Add("Grobbelegung löschen").Enabled = False

@@ -74,9 +74,9 @@ Partial Public Class ucRaumZuwML
 
                 Case "ROOM_GBELEG"
                     If MsgBox("Wollen Sie die Grobbelegung zu diesem Raum wirklich löschen?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Raumzuweisung...") = MsgBoxResult.Yes Then
-                        ' The version comes from the session value GVERS, not from the row's
+                        ' The version comes from the session value GVERSID, not from the row's
                         ' VERSION_ID.
-                        M_Shared.GBDeleteZuw(m_dsixfms, CStr(datarow("RAUM_ID")), CInt(TORTERIO.SessionService.Get("GVERS")))
+                        M_Shared.GBDeleteZuw(m_dsixfms, CStr(datarow("RAUM_ID")), CInt(TORTERIO.SessionService.Get("GVERSID")))
                         BELDataProvider.Instance.RemoveInfo(m_PlugInManager, CStr(datarow("RAUM_ID")), BELDataProvider.InfoPublisherEnum.Grobbelegung)
 
                     End If

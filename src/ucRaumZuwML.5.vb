@@ -310,8 +310,8 @@ Partial Public Class ucRaumZuwML
                 tMnu.Items.Add(mi2)
             End If
 
-            Dim bGruHas As Boolean = GBCheckZuw(m_dsixfms, dr.Item("RAUM_ID").ToString, CInt([Get]("GVERS", -1)))
-            Dim bIsVBest As Boolean = FMVersionLayer.IsVersionBestand(CInt([Get]("GVERS", -1)), m_dsixfms)
+            Dim bGruHas As Boolean = GBCheckZuw(m_dsixfms, dr.Item("RAUM_ID").ToString, CInt([Get]("GVERSID", -1)))
+            Dim bIsVBest As Boolean = FMVersionLayer.IsVersionBestand(CInt([Get]("GVERSID", -1)), m_dsixfms)
             ' The two policy checks below use And/Or, which do not short-circuit, so
             ' m_SecPolicyBest and m_SecPolicyPlan must both be set whatever the version type. If
             ' there is no coarse occupancy, the item is shown disabled. If there is one but the

@@ -73,9 +73,10 @@ Partial Public Class ucRaumZuwML
     'Release 4.05: Verhindert, dass gleich mit mit neuer row 2 Zuweisungen passieren
 
     ''' <summary>
-    ''' Boolean fields start as False, so anything gated on this stays off until code sets it.
+    ''' Starts True, so user edits of room type and Bemerkung are saved; switched off only while
+    ''' the handler itself writes rows.
     ''' </summary>
-    Private m_EnableEvents As Boolean
+    Private m_EnableEvents As Boolean = True
 
     Private m_doDragDrop As DataRow
     Private m_doDragDropContainer As DataRow

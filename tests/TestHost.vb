@@ -43,6 +43,8 @@ Public Module TestHost
         HostSettings.Document = settings
         XMLProject.ActiveProject = New XMLProject()
         PlugInManager.Instance = New PlugInManager()
+        ' The plug-in keeps its data provider in a shared field; a new host session registers a new one.
+        GarlaRen.Belegungsmanagement.BELDataProvider.Instance = Nothing
         GarlaRen.BelManSearchProvider.Instance = Nothing
         LogHandler.ShowMessageBox = False
         LogHandler.LastError = Nothing
@@ -93,21 +95,22 @@ Public Module TestHost
 
     ''' <summary>
     ''' A small site: one object with two rooms (20 and 30 m², types Einzelbüro and Doppelbüro), the department
-    ''' "Controlling" (ID 1), a rough Bestand version (ID 1) and a detail Bestand version (ID 2); persons 0000001 (room 1
+    ''' "Controlling" (ID 1), a rough Bestand version (ID 1) and a detail Bestand version (ID 2) (identity keys, in this
+    ''' order after the cleared database); persons 0000001 (room 1
     ''' desk 1) and 0000002 (room 2 desk 1), a free desk 2 in room 2, person 0000003 without a desk.
     ''' </summary>
     Public Sub MakeSite(ByVal ds As TORTERIODataSource)
         Insert(ds, "T_LIEGENSCHAFT", "LIEGID", LiegId, "Wirtschaftskoerper", "Test")
         Insert(ds, "T_OBJEKT", "LIEGID", LiegId, "OBJID", "001", "BEZ", "Testhaus")
-        Insert(ds, "T_FM_RAUMTYP", "ID", 1, "NAME", "Einzelbüro", "KOPF", 1, "M2", 12)
-        Insert(ds, "T_FM_RAUMTYP", "ID", 2, "NAME", "Doppelbüro", "KOPF", 2, "M2", 20)
+        Insert(ds, "T_FM_RAUMTYP", "NAME", "Einzelbüro", "KOPF", 1, "M2", 12)
+        Insert(ds, "T_FM_RAUMTYP", "NAME", "Doppelbüro", "KOPF", 2, "M2", 20)
         For Each room In {Tuple.Create(Room1, "E.001", 20), Tuple.Create(Room2, "E.002", 30)}
             Insert(ds, "QRR_RAUM", "RKV_ID", room.Item1, "TUERSNR", room.Item2, "RAUMBUCHNUMMER", room.Item2, "NUTZUNG", "Büro", "FLAECHE", room.Item3)
         Next
         Insert(ds, "QRR_ARBEITSPLATZ", "RKV_ID", Room2 & "-1", "ZU_RAUM_ID", Room2, "NUMMER", "1", "RAUMNR_DESK", "2-1")
-        Insert(ds, "T_FM_ABTEILUNG", "ID", 1, "NAME", "Controlling", "NAME_KURZ", "CO", "NAME_LANG", "Controlling", "KOPF", 3, "RKV_ID", ObjId, "FILTER_DSTNRK", "'4711'")
-        Insert(ds, "T_FM_VERSION", "ID", 1, "NAME", "Grob Bestand", "VERSION", 1, "BER_ID", 1, "RKV_ID", LiegId, "BESTAND", True)
-        Insert(ds, "T_FM_VERSION", "ID", 2, "NAME", "Detail Bestand", "VERSION", 1, "BER_ID", 2, "RKV_ID", ObjId, "BESTAND", True)
+        Insert(ds, "T_FM_ABTEILUNG", "NAME", "Controlling", "NAME_KURZ", "CO", "NAME_LANG", "Controlling", "KOPF", 3, "RKV_ID", ObjId, "FILTER_DSTNRK", "'4711'")
+        Insert(ds, "T_FM_VERSION", "NAME", "Grob Bestand", "VERSION", 1, "BER_ID", 1, "RKV_ID", LiegId, "BESTAND", True)
+        Insert(ds, "T_FM_VERSION", "NAME", "Detail Bestand", "VERSION", 1, "BER_ID", 2, "RKV_ID", ObjId, "BESTAND", True)
         For Each person In {Tuple.Create("0000001", "Muster", "Max"), Tuple.Create("0000002", "Beispiel", "Eva"), Tuple.Create("0000003", "Neu", "Nina")}
             Insert(ds, "T_FMS_PERSON", "PNR", person.Item1, "DVERNR", "1", "IDENT", person.Item2 & ", " & person.Item3, "FNAM", person.Item2, "VNAM", person.Item3,
                    "DSTNRK", "4711", "DSTNRZK", "4711", "PersType", 10, "AUSDAT", "", "PENSDT", "")

@@ -1,0 +1,327 @@
+Imports System.Drawing
+Imports System.Globalization
+Imports System.Reflection
+Imports System.Threading
+
+''' <summary>
+''' BelegMan's main screen: versions, object and departments; the person list with its filters; the occupancy grid
+''' with its edits; the info panel "Belegungsplanung"; the data published for the drawing. The site is
+''' TestHost.MakeSite plus what each test adds.
+''' </summary>
+Public Class MainScreenTests
+
+    Private Const Collector As String = "GarlaRen.LROOEDataCollector"
+    Private Const DefaultRight As String = "<right area=""*"" read=""true"" write=""true"" groupLevel=""100"" />"
+
+    ''' <summary>The stand-in host's settings file with another default right.</summary>
+    Private Shared Function SettingsWithRight(ByVal right As String) As String
+        Return IO.File.ReadAllText(IO.Path.Combine(TestHost.RepoDir(), "stubs", "host-settings.xml")).Replace(DefaultRight, right)
+    End Function
+
+    Private Shared Function ComboTexts(ByVal cmb As ComboBox) As String()
+        Return cmb.Items.Cast(Of Object)().Select(Function(i) cmb.GetItemText(i)).ToArray()
+    End Function
+
+    ''' <summary>The names the person list shows, in order.</summary>
+    Private Shared Function PersRows(ByVal plugIn As GarlaRen.BelegMan) As String()
+        Return plugIn.dgPersList.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(plugIn.colName.Name).Value)).ToArray()
+    End Function
+
+    Private Shared Function PersRow(ByVal plugIn As GarlaRen.BelegMan, ByVal name As String) As DataGridViewRow
+        Return plugIn.dgPersList.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(plugIn.colName.Name).Value) = name)
+    End Function
+
+    ''' <summary>The occupancy grid as "name|Unterabteilung|Funktion|Bemerkung|Ausgetreten", in order.</summary>
+    Private Shared Function GridRows(ByVal plugIn As GarlaRen.BelegMan) As String()
+        Return plugIn.dgBeleg.Rows.Cast(Of DataGridViewRow)().Select(
+            Function(r) String.Join("|", {plugIn.colMitarbeiter, plugIn.colUAbt, plugIn.colFunktion, plugIn.colBemerkung, plugIn.colAusgetreten}.
+                                         Select(Function(c) Convert.ToString(r.Cells(c.Index).Value)))).ToArray()
+    End Function
+
+    ''' <summary>The occupancy rows of version 2 as "IDENT|UABTEILUNG|FUNKTION|BEMERKUNG", by IDENT.</summary>
+    Private Shared Function DbRows(ByVal ds As TORTERIODataSource) As String()
+        Return ds.RunQuery("SELECT IDENT || '|' || coalesce(UABTEILUNG, '') || '|' || coalesce(FUNKTION, '') || '|' || coalesce(BEMERKUNG, '')" &
+                           " FROM T_FM_BELEGPERS WHERE VERSION_ID = 2 AND NOT APFREI ORDER BY IDENT").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray()
+    End Function
+
+    ''' <summary>What the plug-in published for the drawing under one publisher: key -> property values.</summary>
+    Private Shared Function Published(ByVal publisher As String) As Dictionary(Of String, IDictionary(Of String, PropertyValue))
+        Dim result As New Dictionary(Of String, IDictionary(Of String, PropertyValue))
+        Dim byPublisher = PlugInManager.Instance.Published(Collector)
+        If byPublisher.ContainsKey(publisher) Then
+            For Each entry In byPublisher(publisher)
+                result.Add(entry.Key, CType(entry.Value, IDictionary(Of String, PropertyValue)))
+            Next
+        End If
+        Return result
+    End Function
+
+    ''' <summary>Clicks a check box as the user does (it toggles and raises Click).</summary>
+    Private Shared Sub ClickCheckBox(ByVal chk As CheckBox)
+        GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(chk, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Clicks the entry with this text in a submenu of the grid's context menu.</summary>
+    Private Shared Sub ClickMenuEntry(ByVal menu As ToolStripMenuItem, ByVal text As String)
+        menu.DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = text).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Types a value into a cell of the occupancy grid and leaves the cell.</summary>
+    Private Shared Sub TypeIntoCell(ByVal plugIn As GarlaRen.BelegMan, ByVal row As Integer, ByVal col As DataGridViewColumn, ByVal value As String)
+        plugIn.dgBeleg.CurrentCell = plugIn.dgBeleg.Rows(row).Cells(col.Index)
+        plugIn.dgBeleg.BeginEdit(True)
+        plugIn.dgBeleg.EditingControl.Text = value
+        plugIn.dgBeleg.EndEdit()
+        plugIn.dgBeleg.CurrentCell = Nothing
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Job 1: versions, object and the departments of the object; the choice is remembered.</summary>
+    <Fact>
+    Public Sub ListsTheVersionsTheObjectAndItsDepartments()
+        Dim ds As TORTERIODataSource = TestHost.Reset()
+        TestHost.MakeSite(ds)
+        TestHost.Insert(ds, "T_FM_VERSION", "ID", 3, "NAME", "Detail Plan", "VERSION", 3, "BER_ID", 2, "RKV_ID", TestHost.ObjId, "BESTAND", False)
+        TestHost.Insert(ds, "T_FM_VERSION", "ID", 4, "NAME", "Grob Plan", "VERSION", 4, "BER_ID", 1, "RKV_ID", TestHost.LiegId, "BESTAND", False)
+        ' "Einkauf" is used only in the plan version.
+        TestHost.Insert(ds, "T_FM_ABTEILUNG", "ID", 2, "NAME", "Einkauf", "NAME_KURZ", "EK", "NAME_LANG", "Einkauf und<BR>Lager", "RKV_ID", TestHost.ObjId)
+        TestHost.Insert(ds, "T_FM_BELEGPERS", "VERSION_ID", 3, "ABT_ID", 2, "PNR", "0000003", "DVERNR", "1", "IDENT", "Neu, Nina", "APFREI", False,
+                        "RAUMNR", 0, "DESK", 0, "RKV_ID", TestHost.ObjId, "RKV_LEN", 10)
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+        Assert.Equal({"Grob Bestand (Bestand)", "Grob Plan"}, ComboTexts(plugIn.cmbGBelegVersion))
+        Assert.Equal({"Detail Bestand (Bestand)", "Detail Plan"}, ComboTexts(plugIn.cmbDBelegVersion))
+        Assert.Equal("Testhaus (" & TestHost.ObjId & ")", plugIn.cmbObjekt.Text)
+        Assert.True(plugIn.chkAbt.Checked)
+        Assert.Equal({"Bitte wählen... (1)", "Controlling (CO)"}, ComboTexts(plugIn.cmbAbteilung))
+
+        plugIn.cmbGBelegVersion.SelectedValue = 4
+        Assert.Equal(4, GarlaRen.My.Settings.GBelegVersion)
+        plugIn.cmbDBelegVersion.SelectedValue = "3"
+        Assert.Equal("3", GarlaRen.My.Settings.DBelegVersion)
+        plugIn.cmdRefreshAbtList.PerformClick()
+        Assert.Equal({"Bitte wählen... (1)", "Einkauf und Lager (EK)"}, ComboTexts(plugIn.cmbAbteilung))
+
+        ' Without "only used" every department of the object; "Aktualisieren" reads them again.
+        TestHost.Insert(ds, "T_FM_ABTEILUNG", "ID", 3, "NAME", "Archiv", "NAME_KURZ", "AR", "NAME_LANG", "Archiv", "RKV_ID", TestHost.ObjId)
+        plugIn.cmbDBelegVersion.SelectedValue = "2"
+        plugIn.chkAbt.Checked = False
+        Assert.Equal({"Bitte wählen... (3)", "Archiv (AR)", "Controlling (CO)", "Einkauf und Lager (EK)"}, ComboTexts(plugIn.cmbAbteilung))
+
+        ' The remembered detail version is chosen again when the drawing is loaded anew.
+        plugIn.cmbDBelegVersion.SelectedValue = "3"
+        plugIn.XMLDocChanged(XMLDoc.CurrentXMLDoc)
+        Assert.Equal("3", CStr(plugIn.cmbDBelegVersion.SelectedValue))
+        Assert.Equal(4, CInt(plugIn.cmbGBelegVersion.SelectedValue))
+    End Sub
+
+    ''' <summary>Job 2: a department shows its person list and its occupancy grid.</summary>
+    <Fact>
+    Public Sub DepartmentShowsItsPersonListAndOccupancyGrid()
+        Dim culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+        Try
+            Dim ds As TORTERIODataSource = TestHost.Reset()
+            TestHost.MakeSite(ds)
+            ' Eva left a month ago: in the grid as "Ausgetreten", no longer in the person list.
+            ds.ExcecuteNonQuery("UPDATE T_FMS_PERSON SET AUSDAT = @d WHERE PNR = '0000002'", ds.GetNewParameter("@d", Today.AddDays(-30).ToString("dd.MM.yyyy")))
+            TestHost.Insert(ds, "T_FMS_PERSON", "PNR", "0000004", "DVERNR", "1", "IDENT", "Ohne, Raum", "FNAM", "Ohne", "VNAM", "Raum", "DSTNRK", "4711", "DSTNRZK", "4711", "PersType", 10)
+            TestHost.Insert(ds, "T_FM_BELEGPERS", "VERSION_ID", 2, "ABT_ID", 1, "PNR", "0000004", "DVERNR", "1", "IDENT", "Ohne, Raum", "APFREI", False,
+                            "RAUMNR", 0, "DESK", 0, "IPA_PNR", "0000004", "IPA_DSTNRK", "4711", "RKV_ID", TestHost.ObjId, "RKV_LEN", 10)
+            Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+            plugIn.cmbAbteilung.SelectedValue = 1
+            Application.DoEvents()
+
+            Assert.True(plugIn.dgPersList.Visible)
+            Assert.False(plugIn.lblNoAbt.Visible)
+            Assert.Equal({"Anz. Mitarbeiter: 3", "Zusätzlicher Ausbildungsplatz...", "Zusätzlicher Mitarbeiter...", "Neu, Nina", "Ohne, Raum", "Muster, Max"}, PersRows(plugIn))
+            Assert.True(plugIn.dgPersList.Rows(0).DefaultCellStyle.Font.Bold)
+            Assert.Equal(Color.FromArgb(253, 255, 223), PersRow(plugIn, "Neu, Nina").DefaultCellStyle.BackColor)
+            Assert.Equal(Color.PeachPuff, PersRow(plugIn, "Ohne, Raum").DefaultCellStyle.BackColor)
+            Assert.Equal(TORTERIO_Theming.Theming.CurrentTheme.PersNormalColor, PersRow(plugIn, "Muster, Max").DefaultCellStyle.BackColor)
+
+            Assert.True(plugIn.panBeleg.Visible)
+            Assert.Equal({"Beispiel, Eva||||Ausgetreten", "Muster, Max||||", "Ohne, Raum||||"}, GridRows(plugIn))
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    ''' <summary>Job 3: sub-department, "Nur Angelegte anzeigen", "Alle anzeigen" and the text filter.</summary>
+    <Fact>
+    Public Sub FiltersThePersonList()
+        Dim ds As TORTERIODataSource = TestHost.Reset()
+        TestHost.MakeSite(ds)
+        ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET UABTEILUNG = CASE PNR WHEN '0000001' THEN 'Haushalt' ELSE 'Kasse' END")
+        ' A person of another office: only with "Alle anzeigen".
+        TestHost.Insert(ds, "T_FMS_PERSON", "PNR", "0000005", "DVERNR", "1", "IDENT", "Fremd, Fritz", "FNAM", "Fremd", "VNAM", "Fritz", "DSTNRK", "9999", "DSTNRZK", "9999", "PersType", 10)
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+        plugIn.cmbAbteilung.SelectedValue = 1
+        Application.DoEvents()
+        Assert.Equal({"Alle Unterabteilungen...", "Haushalt", "Kasse"}, ComboTexts(plugIn.cmbUAbt))
+        Dim header As String() = {"Anz. Mitarbeiter: 3", "Zusätzlicher Ausbildungsplatz...", "Zusätzlicher Mitarbeiter..."}
+
+        plugIn.cmbUAbt.SelectedValue = "Haushalt"
+        plugIn.chkOnlyZugew.Checked = True
+        Assert.Equal({"Anz. Mitarbeiter: 1", header(1), header(2), "Muster, Max"}, PersRows(plugIn))
+        plugIn.cmbUAbt.SelectedIndex = 0
+        Assert.Equal({"Anz. Mitarbeiter: 2", header(1), header(2), "Beispiel, Eva", "Muster, Max"}, PersRows(plugIn))
+        plugIn.chkOnlyZugew.Checked = False
+        Assert.Equal(header.Concat({"Neu, Nina", "Beispiel, Eva", "Muster, Max"}).ToArray(), PersRows(plugIn))
+
+        ClickCheckBox(plugIn.chkShowAllPers)
+        Assert.Equal({"Anz. Mitarbeiter: 4", header(1), header(2), "Fremd, Fritz (9999)", "Neu, Nina (4711)", "Beispiel, Eva (4711)", "Muster, Max (4711)"}, PersRows(plugIn))
+        ClickCheckBox(plugIn.chkShowAllPers)
+
+        ' The text filter keeps the three rows at the top.
+        plugIn.dgvFilterPersTree.SetFiltertext = "muster"
+        Assert.Equal(header.Concat({"Muster, Max"}).ToArray(), PersRows(plugIn))
+        plugIn.dgvFilterPersTree.SetFiltertext = ""
+        Assert.Equal(6, PersRows(plugIn).Length)
+    End Sub
+
+    ''' <summary>Job 4: texts edited in the grid and through the context menu; "Speichern" and "Verwerfen".</summary>
+    <Fact>
+    Public Sub EditsTheOccupancyTextsAndSavesOrDiscardsThem()
+        Dim ds As TORTERIODataSource = TestHost.Reset()
+        TestHost.MakeSite(ds)
+        ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET FUNKTION = 'Teamleitung', BEMERKUNG = 'Telearbeit' WHERE PNR = '0000002'")
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+        plugIn.cmbAbteilung.SelectedValue = 1
+        Application.DoEvents()
+        Assert.Equal({"Beispiel, Eva||Teamleitung|Telearbeit|", "Muster, Max||||"}, GridRows(plugIn))
+        Assert.False(plugIn.cmdSavePersGridChanges.Enabled)
+
+        TypeIntoCell(plugIn, 1, plugIn.colUAbt, "Haushalt")
+        plugIn.dgBeleg.SelectAll()
+        ClickMenuEntry(plugIn.mnuTextFunktion, "Teamleitung")
+        ClickMenuEntry(plugIn.mnuTextBemerkung, "(leer)")
+        Assert.Equal({"Beispiel, Eva||Teamleitung||", "Muster, Max|Haushalt|Teamleitung||"}, GridRows(plugIn))
+        Assert.Equal({"Beispiel, Eva||Teamleitung|Telearbeit", "Muster, Max|||"}, DbRows(ds))
+
+        plugIn.cmdSavePersGridChanges.PerformClick()
+        Assert.Equal({"Änderungen erfolgreich gespeichert!"}, TestHost.Messages)
+        Assert.Equal({"Beispiel, Eva||Teamleitung|", "Muster, Max|Haushalt|Teamleitung|"}, DbRows(ds))
+        Assert.False(plugIn.cmdSavePersGridChanges.Enabled)
+
+        TypeIntoCell(plugIn, 0, plugIn.colBemerkung, "Elternzeit")
+        Assert.True(plugIn.cmdCancelPersGridCahnges.Enabled)
+        plugIn.cmdCancelPersGridCahnges.PerformClick()
+        Assert.Equal({"Beispiel, Eva||Teamleitung||", "Muster, Max|Haushalt|Teamleitung||"}, GridRows(plugIn))
+        Assert.Equal({"Beispiel, Eva||Teamleitung|", "Muster, Max|Haushalt|Teamleitung|"}, DbRows(ds))
+    End Sub
+
+    ''' <summary>Job 5: the info panel sums the department's areas and the rooms selected in the drawing.</summary>
+    <Fact>
+    Public Sub InfoPanelShowsTheAreasOfTheDepartmentAndTheSelection()
+        Dim ds As TORTERIODataSource = TestHost.Reset()
+        TestHost.MakeSite(ds)
+        ' Floor level (Bestand): the whole ground floor (20 + 30 + 25 m²) is planned for Controlling; roughly it also
+        ' has room 1 (counted once, it is in the detailed occupancy) and a room of the upper floor (10 m²).
+        Dim room3 As String = "900001-001-E00-003"
+        Dim upper As String = "900001-001-O01-001"
+        TestHost.Insert(ds, "QRR_RAUM", "RKV_ID", room3, "TUERSNR", "E.003", "NUTZUNG", "Büro", "FLAECHE", 25)
+        TestHost.Insert(ds, "QRR_RAUM", "RKV_ID", upper, "TUERSNR", "1.001", "NUTZUNG", "Büro", "FLAECHE", 10)
+        TestHost.Insert(ds, "T_FM_VERSION", "ID", 5, "NAME", "Geschossebene", "VERSION", 5, "BER_ID", 3, "RKV_ID", TestHost.LiegId, "BESTAND", True)
+        TestHost.Insert(ds, "T_FM_BELEGFLAECHE", "BELEG_ID", 1, "BER_ID", 3, "VERS_ID", 5, "RKV_ID", "900001-001-E00")
+        TestHost.Insert(ds, "T_FM_BELEGFLAECHE", "BELEG_ID", 1, "BER_ID", 1, "VERS_ID", 1, "RKV_ID", TestHost.Room1)
+        TestHost.Insert(ds, "T_FM_BELEGFLAECHE", "BELEG_ID", 1, "BER_ID", 1, "VERS_ID", 1, "RKV_ID", upper)
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+        plugIn.cmbAbteilung.SelectedValue = 1
+        DemoHost.SelectRooms(XMLDoc.CurrentXMLDoc, plugIn, {TestHost.Room1, room3})
+        Application.DoEvents()
+
+        Dim tab As TabPage = PlugInManager.Instance.InfoPanel.TabPages("BelegungInfoPanel")
+        Assert.Equal("Belegungsplanung", tab.Text)
+        Dim info As GarlaRen.ucBelegInfo = tab.Controls.OfType(Of GarlaRen.ucBelegInfo)().Single()
+        Dim row As DataRow = CType(info.dgInfo.DataSource, DataTable).Rows.Cast(Of DataRow)().Single()
+        Assert.Equal({"Controlling", Format(75, "N2"), Format(60, "N2"), Format(15, "N2"), Format(45, "N2")},
+                     {"ABT", "MAXAREA", "USEDAREA", "LEFTAREA", "SELECTEDAREA"}.Select(Function(c) CStr(row(c))).ToArray())
+        Assert.Equal(Color.Blue, info.dgInfo.Rows(0).Cells(info.colLeftArea.Name).Style.ForeColor)
+
+        ' The placeholder department removes the panel.
+        plugIn.cmbAbteilung.SelectedValue = -1
+        DemoHost.SelectRooms(XMLDoc.CurrentXMLDoc, plugIn, {TestHost.Room2})
+        Assert.False(PlugInManager.Instance.InfoPanel.TabPages.ContainsKey("BelegungInfoPanel"))
+    End Sub
+
+    ''' <summary>Job 6: rough, detailed and desk data published for the drawing; the host's PublishAll; RemoveInfo.</summary>
+    <Fact>
+    Public Sub PublishesTheOccupancyForTheDrawing()
+        Dim ds As TORTERIODataSource = TestHost.Reset()
+        TestHost.MakeSite(ds)
+        TestHost.Insert(ds, "T_FM_BELEGFLAECHE", "BELEG_ID", 1, "BER_ID", 1, "VERS_ID", 1, "RKV_ID", TestHost.Room1)
+        TestHost.Insert(ds, "T_FM_VERSION", "ID", 3, "NAME", "Detail Plan", "VERSION", 3, "BER_ID", 2, "RKV_ID", TestHost.ObjId, "BESTAND", False)
+        TestHost.Insert(ds, "T_FM_BELEGPERS_RAUM", "VERSION_ID", 3, "RAUMNR", 1, "RAUMTYP", 1, "RKV_ID", TestHost.Room1)
+        TestHost.Insert(ds, "T_FM_BELEGPERS", "VERSION_ID", 3, "ABT_ID", 1, "PNR", "0000003", "DVERNR", "1", "IDENT", "Neu, Nina", "APFREI", False,
+                        "RAUMNR", 1, "DESK", 1, "RKV_ID", TestHost.ObjId, "RKV_LEN", 10)
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+
+        Dim grob = Published("BELEGMan")
+        Assert.Equal({TestHost.Room1}, grob.Keys.ToArray())
+        Assert.Equal({"CO", "Controlling", "Grob Bestand", "1"}, {"GBELEGAbtKurz", "GBELEGAbt", "GBELEGVersName", "GBELEGVersId"}.Select(Function(p) CStr(grob(TestHost.Room1)(p).Value)).ToArray())
+        Dim detail = Published("DBMan")
+        Assert.Equal({TestHost.Room1, TestHost.Room2}, detail.Keys.OrderBy(Function(k) k).ToArray())
+        Assert.Equal("Muster, Max", detail(TestHost.Room1)("DBPersonen").Value)
+        Assert.Equal({"Beispiel, Eva" & vbCrLf & "*** FREIER AP ***", "2", "1", "1", "Controlling", "Doppelbüro"},
+                     {"DBPersonen", "DBAnzahlAP", "AP", "DBAPCntCAD", "DBAbteilung", "DBRaumTyp"}.Select(Function(p) CStr(detail(TestHost.Room2)(p).Value)).ToArray())
+        Assert.Contains(Published("APMan").Values, Function(v) v.ContainsKey("DBAPPers1") AndAlso CStr(v("DBAPPers1").Value) = "Muster, Max")
+
+        ' The plan version publishes its rooms; the host's PublishAll publishes the Bestand again.
+        plugIn.cmbDBelegVersion.SelectedValue = "3"
+        Assert.Equal({TestHost.Room1}, Published("DBMan").Keys.ToArray())
+        Assert.Equal("Neu, Nina", Published("DBMan")(TestHost.Room1)("DBPersonen").Value)
+        Dim provider As IElementsDataProvider = PlugInManager.Instance.ElementsDataProviders("BELManData")
+        Assert.True(provider.SupportsPulishAll)
+        provider.PublishAll(XMLDoc.CurrentXMLDoc)
+        Assert.Equal("Muster, Max", Published("DBMan")(TestHost.Room1)("DBPersonen").Value)
+        Assert.True(Published("DBMan").ContainsKey(TestHost.Room2))
+
+        Dim recolour As Integer = PlugInManager.Instance.PublishCount("Eigenschaftenfärbung")
+        GarlaRen.Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(PlugInManager.Instance, TestHost.Room1, GarlaRen.Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Detailbelegung)
+        GarlaRen.Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(PlugInManager.Instance, TestHost.Room1, GarlaRen.Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Grobbelegung)
+        Assert.False(Published("DBMan").ContainsKey(TestHost.Room1))
+        Assert.True(Published("DBMan").ContainsKey(TestHost.Room2))
+        Assert.Empty(Published("BELEGMan"))
+        Assert.Equal(recolour + 2, PlugInManager.Instance.PublishCount("Eigenschaftenfärbung"))
+    End Sub
+
+    ''' <summary>The placeholder department shows "Keine Abteilung gewählt!"; without write right the person list has no
+    ''' "Zusätzlicher ..." rows and the grid cannot be edited.</summary>
+    <Fact>
+    Public Sub PlaceholderDepartmentAndReadOnlyRights()
+        Dim ds As TORTERIODataSource = TestHost.Reset(SettingsWithRight("<right area=""*"" read=""true"" write=""false"" groupLevel=""100"" />"))
+        TestHost.MakeSite(ds)
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+        Assert.Equal(-1, CInt(plugIn.cmbAbteilung.SelectedValue))
+        Assert.True(plugIn.lblNoAbt.Visible)
+        Assert.Equal("Keine Abteilung gewählt!", plugIn.lblNoAbt.Text)
+        Assert.False(plugIn.dgPersList.Visible)
+        Assert.False(plugIn.panBeleg.Visible)
+
+        plugIn.cmbAbteilung.SelectedValue = 1
+        Application.DoEvents()
+        Assert.False(plugIn.lblNoAbt.Visible)
+        Assert.Equal({"Anz. Mitarbeiter: 3", "Neu, Nina", "Beispiel, Eva", "Muster, Max"}, PersRows(plugIn))
+        Assert.True(plugIn.colFunktion.ReadOnly AndAlso plugIn.colUAbt.ReadOnly AndAlso plugIn.colBemerkung.ReadOnly)
+        Assert.False(plugIn.mnuTextFunktion.Enabled)
+
+        plugIn.cmbAbteilung.SelectedValue = -1
+        Assert.True(plugIn.lblNoAbt.Visible)
+        Assert.Equal("keine Abteilung gewählt!", plugIn.cmbUAbt.Text)
+    End Sub
+
+    ''' <summary>From group level 600 on, only the departments whose rows the user made are offered.</summary>
+    <Fact>
+    Public Sub HighGroupLevelOffersOnlyTheUsersDepartments()
+        Dim ds As TORTERIODataSource = TestHost.Reset(SettingsWithRight("<right area=""*"" read=""true"" write=""true"" groupLevel=""600"" />"))
+        TestHost.MakeSite(ds)
+        TestHost.Insert(ds, "T_FM_ABTEILUNG", "ID", 2, "NAME", "Einkauf", "NAME_KURZ", "EK", "NAME_LANG", "Einkauf", "RKV_ID", TestHost.ObjId)
+        TestHost.Insert(ds, "T_FM_BELEGPERS", "VERSION_ID", 2, "ABT_ID", 2, "PNR", "0000003", "DVERNR", "1", "IDENT", "Neu, Nina", "APFREI", False,
+                        "RAUMNR", 0, "DESK", 0, "RKV_ID", TestHost.ObjId, "RKV_LEN", 10, "CRUID", 1, "CHUID", 1)
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+        Assert.Equal({"Bitte wählen...(1)", "Einkauf (EK)"}, ComboTexts(plugIn.cmbAbteilung))
+        Assert.False(plugIn.chkShowAllPers.Visible)
+    End Sub
+
+End Class

@@ -1,0 +1,225 @@
+Imports System.Drawing
+Imports TORTERIO.TORTERIOGeometrics
+Imports TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects
+
+''' <summary>
+''' The desk symbols in the drawing (Beleg_AP_ScriptIconHandler): shown for the plan and versions, drawn, selected,
+''' moved and turned, as the host's drawing calls the handler. Room 1 of the test site lies at x, y 0..4.47, room 2
+''' at x 5.47..10.95 (DemoHost.BuildDrawing).
+''' </summary>
+Public Class ScriptIconTests
+
+    Private Shared ReadOnly Pin As New Guid("00000000-0000-0000-0000-000000000001")
+    Private Shared ReadOnly Desk As New Guid("00000000-0000-0000-0000-000000000002")
+
+    ''' <summary>A desk symbol of plan "Plan.dwf" in the detail version 2 of the test site.</summary>
+    Private Shared Sub InsertPosition(ByVal ds As TORTERIODataSource, ByVal uid As Guid, ByVal room As Integer, ByVal x As Double, ByVal y As Double,
+                                      Optional ByVal symbol As String = "", Optional ByVal version As Integer = 2, Optional ByVal file As String = "Plan.dwf")
+        TestHost.Insert(ds, "T_FM_BELEGPERS_AP_POSITION", "POS_UID", uid, "versionid", version, "RAUMNUMMER", room.ToString(), "TISCHNUMMER", "1",
+                        "X", x, "Y", y, "ROTATION", 10.0, "SCALE", 1.5, "SYMBOL_NAME", symbol, "RKVIDRAUM", If(room = 1, TestHost.Room1, TestHost.Room2), "FILENAME", file)
+    End Sub
+
+    ''' <summary>
+    ''' The test site with a pin in room 1 and a desk in room 2 (the symbol "Schreibtisch" of the host's palette when
+    ''' withPalette, else a pin too), shown in the plug-in; 20 px per metre.
+    ''' </summary>
+    Private Shared Function ShowSite(ByRef ds As TORTERIODataSource, Optional ByVal withPalette As Boolean = False) As XMLDoc
+        Markup.Core.Markup.Instance.Paletts.PalettsItems = Nothing
+        If withPalette Then LoadPalette()
+        ds = TestHost.Reset()
+        TestHost.MakeSite(ds)
+        InsertPosition(ds, Pin, 1, 2, 2)
+        InsertPosition(ds, Desk, 2, 8, 2, If(withPalette, "Schreibtisch", ""))
+        TestHost.ShowPlugIn(ds)
+        Dim doc As XMLDoc = XMLDoc.CurrentXMLDoc
+        doc.GraphDoc.Scale = 20
+        doc.GraphDoc.OffsetY = 200
+        Return doc
+    End Function
+
+    ''' <summary>The host's palette: the block "Schreibtisch" 1 x 0.5 m, scaled 2 by its palette item.</summary>
+    Private Shared Sub LoadPalette()
+        Dim paletteDoc As New XMLDoc("Palette.dwf.ish.xml")
+        paletteDoc.GraphDoc.GeomGroupDefinitions.Add(New ISHGGroupDefinition("Schreibtisch", New RectangleF(-0.5F, -0.25F, 1, 0.5F)), "Schreibtisch")
+        Dim item As New Markup.Core.PaletteItem With {.Item = New ISHGGroupInstance("Schreibtisch", "Schreibtisch", Nothing) With {.ScaleX = 2, .ScaleY = 2}, .XMLDoc = paletteDoc}
+        Markup.Core.Markup.Instance.Paletts.PalettsItems = New Dictionary(Of String, List(Of Markup.Core.PaletteItem)) From {{"Büro", New List(Of Markup.Core.PaletteItem) From {item}}}
+    End Sub
+
+    Private Shared Function Icon(ByVal doc As XMLDoc, ByVal uid As Guid) As ISHGScriptIcon
+        Return CType(doc.GraphDoc.GraphObjects(uid.ToString()), ISHGScriptIcon)
+    End Function
+
+    Private Shared Function Icons(ByVal doc As XMLDoc) As List(Of ISHGScriptIcon)
+        Return doc.GraphDoc.GraphObjects.OfType(Of ISHGScriptIcon)().ToList()
+    End Function
+
+    ''' <summary>The host paints every script icon through its handler.</summary>
+    Private Shared Function Paint(ByVal doc As XMLDoc) As Bitmap
+        Dim bmp As New Bitmap(300, 250)
+        Using g As Graphics = Graphics.FromImage(bmp)
+            g.Clear(Color.White)
+            doc.GraphDoc.Graph = g
+            For Each i As ISHGScriptIcon In Icons(doc)
+                i.ScriptHandler.Draw(g, i)
+            Next
+        End Using
+        Return bmp
+    End Function
+
+    Private Shared Function Position(ByVal ds As TORTERIODataSource, ByVal uid As Guid) As String
+        Return TestHost.Scalar(ds, "SELECT X || '/' || Y || '/' || ROTATION FROM T_FM_BELEGPERS_AP_POSITION WHERE POS_UID = @uid", "@uid", uid).ToString()
+    End Function
+
+    <Fact>
+    Public Sub ShowsTheIconsOfThePlanAndVersionReplacingEarlierOnes()
+        Dim ds As TORTERIODataSource = TestHost.Reset()
+        TestHost.MakeSite(ds)
+        InsertPosition(ds, Pin, 1, 2, 3)
+        InsertPosition(ds, Desk, 2, 8, 2)
+        InsertPosition(ds, Guid.NewGuid(), 1, 1, 1, version:=7)
+        InsertPosition(ds, Guid.NewGuid(), 1, 1, 1, file:="Anderer.dwf")
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+        Dim doc As XMLDoc = XMLDoc.CurrentXMLDoc
+
+        Assert.Equal({Pin.ToString(), Desk.ToString()}, Icons(doc).Select(Function(i) i.Name).OrderBy(Function(n) n).ToArray())
+        Dim pinIcon As ISHGScriptIcon = Icon(doc, Pin)
+        Assert.IsType(Of GarlaRen.Beleg_AP_ScriptIconHandler)(pinIcon.ScriptHandler)
+        Assert.Equal("1-1", pinIcon.RKVId)
+        Assert.Equal({2.0, 3.0, 10.0, 1.5}, {pinIcon.X, pinIcon.Y, pinIcon.Rotation, pinIcon.ScaleX})
+        Assert.Equal(GarlaRen.Beleg_AP_ScriptIconHandler.HandlerName, pinIcon.LayerName)
+
+        ' After the desk symbol in room 2 was removed and the pin moved, a refresh shows what is stored now.
+        ds.ExcecuteNonQuery("DELETE FROM T_FM_BELEGPERS_AP_POSITION WHERE POS_UID = @uid", ds.GetNewParameter("@uid", Desk))
+        ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS_AP_POSITION SET X = 4 WHERE POS_UID = @uid", ds.GetNewParameter("@uid", Pin))
+        GarlaRen.BelMan_Service.Beleg_AP_ScriptHandler.OnXmlDocChanged(doc, ds, True, plugIn.DVersIDs)
+        Assert.Equal(Pin.ToString(), Assert.Single(Icons(doc)).Name)
+        Assert.Equal(4.0, Icon(doc, Pin).X)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutVersionNoIconsAreShown()
+        Dim ds As TORTERIODataSource = Nothing
+        Dim doc As XMLDoc = ShowSite(ds)
+        Assert.Equal(2, Icons(doc).Count)
+
+        GarlaRen.BelMan_Service.Beleg_AP_ScriptHandler.OnXmlDocChanged(doc, ds, True, String.Empty)
+
+        Assert.Empty(Icons(doc))
+        Assert.Equal(2, doc.GraphDoc.GraphObjects.OfType(Of ISHGPolyLine)().Count(Function(p) p.GewerkID = 49))
+        Assert.Null(LogHandler.LastError)
+    End Sub
+
+    <Fact>
+    Public Sub DrawsPinAndPaletteSymbolAndSelectsWithGrip()
+        Try
+            Dim ds As TORTERIODataSource = Nothing
+            Dim doc As XMLDoc = ShowSite(ds, True)
+            Dim pinIcon As ISHGScriptIcon = Icon(doc, Pin)
+            Dim deskIcon As ISHGScriptIcon = Icon(doc, Desk)
+            Dim bmp As Bitmap = Paint(doc)
+
+            ' The pin is 1 m * SCALE 1.5 = 30 px wide; bitmap pixel (72, 190) of the 144 x 200 picture lies on the point.
+            Dim pinBounds As RectangleF = CType(pinIcon.Tag, GarlaRen.Beleg_AP_ScriptIconHandler.TagDataGenericScript).Bounds
+            Dim pinScreen As PointF = doc.GraphDoc.TransformPoint(pinIcon)
+            Assert.Equal({40.0F, 160.0F}, {pinScreen.X, pinScreen.Y})
+            Assert.Equal({25.0F, 120.0F, 30.0F}, {pinBounds.X, pinBounds.Y, pinBounds.Width})
+            Assert.Equal(41.67, pinBounds.Height, 2)
+            ' The palette symbol: its block scaled 2 (palette) * 1.5 (row), painted around the point.
+            Dim inst As ISHGGroupInstance = CType(CType(deskIcon.Tag, GarlaRen.Beleg_AP_ScriptIconHandler.TagDataGenericScript).PaletteItemInstance, ISHGGroupInstance)
+            Assert.Equal({"Schreibtisch", "3", "10"}, {inst.BlockName, inst.ScaleX.ToString(), inst.Rotation.ToString()})
+            Dim deskScreen As PointF = doc.GraphDoc.TransformPoint(deskIcon)
+            Assert.Equal(Color.LightSteelBlue.ToArgb(), bmp.GetPixel(CInt(deskScreen.X), CInt(deskScreen.Y)).ToArgb())
+
+            ' A click on the pin finds it; selecting shows its grip at the point and paints it red.
+            Dim hit As ArrayList = doc.GraphDoc.GetGraphElementsByPoint(New PointF(pinScreen.X, pinScreen.Y - 20))
+            Assert.Contains(pinIcon, hit.Cast(Of Object)())
+            pinIcon.SelectMe()
+            Dim grip As ISHGGripPoint = CType(doc.GraphDoc.GripPoints(Pin.ToString() & "ICO_0"), ISHGGripPoint)
+            Assert.True(pinIcon.Selected)
+            Assert.Equal({2.0, 2.0}, {grip.X, grip.Y})
+            Dim red As Color = Paint(doc).GetPixel(CInt(pinScreen.X), CInt(pinScreen.Y - 20))
+            Assert.True(red.R - red.G > 60, red.ToString())
+
+            ' Selecting the desk deselects the pin and drops its grip.
+            deskIcon.SelectMe()
+            Assert.False(pinIcon.Selected)
+            Assert.Null(doc.GraphDoc.GripPoints(Pin.ToString() & "ICO_0"))
+            Assert.NotNull(doc.GraphDoc.GripPoints(Desk.ToString() & "ICO_0"))
+            Assert.Same(deskIcon, Assert.Single(doc.GraphDoc.SelectedObjects.Cast(Of Object)()))
+
+            ' Without write rights an icon is selected but gets no grip.
+            deskIcon.DeselectMe()
+            GarlaRen.BelMan_Service.Beleg_AP_ScriptHandler.OnXmlDocChanged(doc, ds, False, "2")
+            Icon(doc, Pin).SelectMe()
+            Assert.True(Icon(doc, Pin).Selected)
+            Assert.Null(doc.GraphDoc.GripPoints(Pin.ToString() & "ICO_0"))
+        Finally
+            Markup.Core.Markup.Instance.Paletts.PalettsItems = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MovingAnIconInsideItsRoomSavesThePosition()
+        Dim ds As TORTERIODataSource = Nothing
+        Dim doc As XMLDoc = ShowSite(ds)
+        Dim pinIcon As ISHGScriptIcon = Icon(doc, Pin)
+        Paint(doc)
+        pinIcon.SelectMe()
+        Dim grip As ISHGGripPoint = CType(doc.GraphDoc.GripPoints(Pin.ToString() & "ICO_0"), ISHGGripPoint)
+
+        pinIcon.ScriptHandler.MoveGripPoint(grip, New TORTERIOPoint(3, 1.5), pinIcon)
+        Assert.Equal({3.0, 1.5}, {pinIcon.X, pinIcon.Y})
+        pinIcon.ScriptHandler.MoveGripPointEnd(grip, New TORTERIOPoint(3.5, 1.25), pinIcon)
+
+        Assert.Equal("3.5/1.25/10", Position(ds, Pin))
+        Assert.Equal({3.5, 1.25}, {pinIcon.X, pinIcon.Y})
+        Assert.Empty(TestHost.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub MovingAnIconOutOfItsRoomPutsItBackAndNamesTheRoom()
+        Dim ds As TORTERIODataSource = Nothing
+        Dim doc As XMLDoc = ShowSite(ds)
+        Dim pinIcon As ISHGScriptIcon = Icon(doc, Pin)
+        Paint(doc)
+        pinIcon.SelectMe()
+        Dim grip As ISHGGripPoint = CType(doc.GraphDoc.GripPoints(Pin.ToString() & "ICO_0"), ISHGGripPoint)
+
+        ' Into room 2, then outside every room: both go back to where the drag started.
+        For Each target As TORTERIOPoint In {New TORTERIOPoint(7, 2), New TORTERIOPoint(30, 30)}
+            pinIcon.ScriptHandler.MoveGripPoint(grip, target, pinIcon)
+            pinIcon.ScriptHandler.MoveGripPointEnd(grip, target, pinIcon)
+            Assert.Equal({2.0, 2.0}, {pinIcon.X, pinIcon.Y})
+        Next
+
+        Assert.Equal("2/2/10", Position(ds, Pin))
+        Assert.Equal(2, TestHost.Messages.Count)
+        Assert.All(TestHost.Messages, Sub(m) Assert.Equal("Der Arbeitsplatz kann in diesem Raum nicht positioniert werden! " & vbNewLine &
+                                                          " Er darf nur im Raum """ & TestHost.Room1 & """ positioniert werden.", m))
+    End Sub
+
+    <Fact>
+    Public Sub RotatingAPaletteSymbolSavesTheRotation()
+        Try
+            Dim ds As TORTERIODataSource = Nothing
+            Dim doc As XMLDoc = ShowSite(ds, True)
+            Dim deskIcon As ISHGScriptIcon = Icon(doc, Desk)
+            Paint(doc)
+            deskIcon.SelectMe()
+
+            deskIcon.RotateDelta(20)
+            deskIcon.RotateDelta(15)
+            deskIcon.RotateEnd(False)
+            Assert.Equal("8/2/45", Position(ds, Desk))
+
+            ' An aborted turn stores nothing and turns the symbol back.
+            deskIcon.RotateDelta(30)
+            deskIcon.RotateEnd(True)
+            Assert.Equal("8/2/45", Position(ds, Desk))
+            Assert.Equal(45.0, CType(deskIcon.Tag, GarlaRen.Beleg_AP_ScriptIconHandler.TagDataGenericScript).PaletteItemInstance.Rotation)
+        Finally
+            Markup.Core.Markup.Instance.Paletts.PalettsItems = Nothing
+        End Try
+    End Sub
+
+End Class
