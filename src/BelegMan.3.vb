@@ -20,7 +20,7 @@ Partial Public Class BelegMan
                 cmdAbtEdit.Enabled = (AbtIDObjectDependend <> -1) And m_SecPolicy.AllowRead
                 cmdRaumZuw.Enabled = cmbAbteilung.Enabled
 
-                splMain.Panel1Collapsed = AbtIDObjectDependend = -1 OrElse SelectedObjectIdsIsMultiobject
+                splMain.Panel1Collapsed = AbtIDObjectDependend = -1 AndAlso UseRaumZuwML OrElse SelectedObjectIdsIsMultiobject
 
             End If
             Call M_InfoPanel.UpdateInfoPanel(Me.AbtIDObjectDependend, Me.PlugInManager, m_dssql)

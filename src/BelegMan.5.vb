@@ -521,7 +521,7 @@ Partial Public Class BelegMan
                     m_tRepForm.ReportControl.UserObjects.Add("getraumlistesortet", deGetRaumlisteSortiert)
 
                     'Werte f Berichtstitel
-                    m_Versanzeige &= "Grob:" & FMVersionLayer.GetVersionsVersionID(m_dssql, gVersSQL)
+                    m_Versanzeige = "Grob:" & FMVersionLayer.GetVersionsVersionID(m_dssql, gVersSQL)
                     m_Versanzeige = String.Concat(m_Versanzeige, " Detail:", FMVersionLayer.GetVersionsVersionID(m_dssql, dVersSQL))
                     m_Versanzeige &= " Fl:" & FMVersionLayer.GetVersionsVersionID(m_dssql, sFloorlevelVersionIds)
                     ' A trailing ", " is cut off, e.g. "Fl:4, " becomes "Fl:4".

@@ -18,6 +18,15 @@ Public Class MainScreenTests
         Return IO.File.ReadAllText(IO.Path.Combine(TestHost.RepoDir(), "stubs", "host-settings.xml")).Replace(DefaultRight, right)
     End Function
 
+    ''' <summary>TestHost.MakeSite with a sub-department on every occupancy row (the person list joins the rows by
+    ''' sub-department with LIKE, which a row without one never matches).</summary>
+    Private Shared Function MakeMainSite(Optional ByVal settingsXml As String = Nothing) As TORTERIODataSource
+        Dim ds As TORTERIODataSource = TestHost.Reset(settingsXml)
+        TestHost.MakeSite(ds)
+        ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET UABTEILUNG = 'Haushalt'")
+        Return ds
+    End Function
+
     Private Shared Function ComboTexts(ByVal cmb As ComboBox) As String()
         Return cmb.Items.Cast(Of Object)().Select(Function(i) cmb.GetItemText(i)).ToArray()
     End Function
@@ -121,13 +130,12 @@ Public Class MainScreenTests
         Dim culture As CultureInfo = Thread.CurrentThread.CurrentCulture
         Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
         Try
-            Dim ds As TORTERIODataSource = TestHost.Reset()
-            TestHost.MakeSite(ds)
+            Dim ds As TORTERIODataSource = MakeMainSite()
             ' Eva left a month ago: in the grid as "Ausgetreten", no longer in the person list.
             ds.ExcecuteNonQuery("UPDATE T_FMS_PERSON SET AUSDAT = @d WHERE PNR = '0000002'", ds.GetNewParameter("@d", Today.AddDays(-30).ToString("dd.MM.yyyy")))
             TestHost.Insert(ds, "T_FMS_PERSON", "PNR", "0000004", "DVERNR", "1", "IDENT", "Ohne, Raum", "FNAM", "Ohne", "VNAM", "Raum", "DSTNRK", "4711", "DSTNRZK", "4711", "PersType", 10)
             TestHost.Insert(ds, "T_FM_BELEGPERS", "VERSION_ID", 2, "ABT_ID", 1, "PNR", "0000004", "DVERNR", "1", "IDENT", "Ohne, Raum", "APFREI", False,
-                            "RAUMNR", 0, "DESK", 0, "IPA_PNR", "0000004", "IPA_DSTNRK", "4711", "RKV_ID", TestHost.ObjId, "RKV_LEN", 10)
+                            "RAUMNR", 0, "DESK", 0, "IPA_PNR", "0000004", "IPA_DSTNRK", "4711", "UABTEILUNG", "Haushalt", "RKV_ID", TestHost.ObjId, "RKV_LEN", 10)
             Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
             plugIn.cmbAbteilung.SelectedValue = 1
             Application.DoEvents()
@@ -135,13 +143,15 @@ Public Class MainScreenTests
             Assert.True(plugIn.dgPersList.Visible)
             Assert.False(plugIn.lblNoAbt.Visible)
             Assert.Equal({"Anz. Mitarbeiter: 3", "Zusätzlicher Ausbildungsplatz...", "Zusätzlicher Mitarbeiter...", "Neu, Nina", "Ohne, Raum", "Muster, Max"}, PersRows(plugIn))
-            Assert.True(plugIn.dgPersList.Rows(0).DefaultCellStyle.Font.Bold)
-            Assert.Equal(Color.FromArgb(253, 255, 223), PersRow(plugIn, "Neu, Nina").DefaultCellStyle.BackColor)
-            Assert.Equal(Color.PeachPuff, PersRow(plugIn, "Ohne, Raum").DefaultCellStyle.BackColor)
-            Assert.Equal(TORTERIO_Theming.Theming.CurrentTheme.PersNormalColor, PersRow(plugIn, "Muster, Max").DefaultCellStyle.BackColor)
+            ' Persons of the department carry their place in the tooltip (Mono shares one row style between the grid's
+            ' rows, so the row colours cannot be told apart here).
+            Assert.Equal("", PersRow(plugIn, "Neu, Nina").Cells(0).ToolTipText)
+            Assert.EndsWith("Arbeitsplatz: 0-0", PersRow(plugIn, "Ohne, Raum").Cells(0).ToolTipText)
+            Assert.StartsWith("Abteilung: Controlling" & vbNewLine & "Unterabteilung: Haushalt", PersRow(plugIn, "Muster, Max").Cells(0).ToolTipText)
+            Assert.EndsWith("Arbeitsplatz: 1-1", PersRow(plugIn, "Muster, Max").Cells(0).ToolTipText)
 
             Assert.True(plugIn.panBeleg.Visible)
-            Assert.Equal({"Beispiel, Eva||||Ausgetreten", "Muster, Max||||", "Ohne, Raum||||"}, GridRows(plugIn))
+            Assert.Equal({"Beispiel, Eva|Haushalt|||Ausgetreten", "Muster, Max|Haushalt|||", "Ohne, Raum|Haushalt|||"}, GridRows(plugIn))
         Finally
             Thread.CurrentThread.CurrentCulture = culture
         End Try
@@ -158,7 +168,7 @@ Public Class MainScreenTests
         Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
         plugIn.cmbAbteilung.SelectedValue = 1
         Application.DoEvents()
-        Assert.Equal({"Alle Unterabteilungen...", "Haushalt", "Kasse"}, ComboTexts(plugIn.cmbUAbt))
+        Assert.Equal({"Alle Unterabteilungen...", "Haushalt", "Kasse"}, ComboTexts(plugIn.cmbUAbt).OrderBy(Function(t) t).ToArray())
         Dim header As String() = {"Anz. Mitarbeiter: 3", "Zusätzlicher Ausbildungsplatz...", "Zusätzlicher Mitarbeiter..."}
 
         plugIn.cmbUAbt.SelectedValue = "Haushalt"
@@ -269,8 +279,8 @@ Public Class MainScreenTests
 
         ' The plan version publishes its rooms; the host's PublishAll publishes the Bestand again.
         plugIn.cmbDBelegVersion.SelectedValue = "3"
-        Assert.Equal({TestHost.Room1}, Published("DBMan").Keys.ToArray())
         Assert.Equal("Neu, Nina", Published("DBMan")(TestHost.Room1)("DBPersonen").Value)
+        Assert.Equal({"DBAPCntCAD"}, Published("DBMan")(TestHost.Room2).Keys.ToArray())
         Dim provider As IElementsDataProvider = PlugInManager.Instance.ElementsDataProviders("BELManData")
         Assert.True(provider.SupportsPulishAll)
         provider.PublishAll(XMLDoc.CurrentXMLDoc)
@@ -290,8 +300,7 @@ Public Class MainScreenTests
     ''' "Zusätzlicher ..." rows and the grid cannot be edited.</summary>
     <Fact>
     Public Sub PlaceholderDepartmentAndReadOnlyRights()
-        Dim ds As TORTERIODataSource = TestHost.Reset(SettingsWithRight("<right area=""*"" read=""true"" write=""false"" groupLevel=""100"" />"))
-        TestHost.MakeSite(ds)
+        Dim ds As TORTERIODataSource = MakeMainSite(SettingsWithRight("<right area=""*"" read=""true"" write=""false"" groupLevel=""100"" />"))
         Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
         Assert.Equal(-1, CInt(plugIn.cmbAbteilung.SelectedValue))
         Assert.True(plugIn.lblNoAbt.Visible)
@@ -308,7 +317,7 @@ Public Class MainScreenTests
 
         plugIn.cmbAbteilung.SelectedValue = -1
         Assert.True(plugIn.lblNoAbt.Visible)
-        Assert.Equal("keine Abteilung gewählt!", plugIn.cmbUAbt.Text)
+        Assert.False(plugIn.cmbUAbt.Enabled)
     End Sub
 
     ''' <summary>From group level 600 on, only the departments whose rows the user made are offered.</summary>

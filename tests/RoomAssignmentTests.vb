@@ -27,9 +27,8 @@ Public Class RoomAssignmentTests
     Private Function Open(Optional ByVal prepare As Action(Of TORTERIODataSource) = Nothing, Optional ByVal settingsXml As String = Nothing) As ucRaumZuw
         m_Ds = TestHost.Reset(settingsXml)
         TestHost.MakeSite(m_Ds)
-        TestHost.Insert(m_Ds, "T_FM_ABTEILUNG", "ID", 2, "NAME", "Einkauf", "NAME_KURZ", "EK", "NAME_LANG", "Einkauf", "KOPF", 2, "RKV_ID", TestHost.ObjId, "FILTER_DSTNRK", "'4711'")
-        TestHost.Insert(m_Ds, "T_FM_RAUMTYP", "ID", 3, "NAME", "Gruppenbüro", "KOPF", 4, "M2", 40)
-        m_Ds.ExcecuteNonQuery("SELECT setval(pg_get_serial_sequence('dbo.t_fm_raumtyp', 'id'), 3)")
+        TestHost.Insert(m_Ds, "T_FM_ABTEILUNG", "NAME", "Einkauf", "NAME_KURZ", "EK", "NAME_LANG", "Einkauf", "KOPF", 2, "RKV_ID", TestHost.ObjId, "FILTER_DSTNRK", "'4711'")
+        TestHost.Insert(m_Ds, "T_FM_RAUMTYP", "NAME", "Gruppenbüro", "KOPF", 4, "M2", 40)
         m_Ds.ExcecuteNonQuery("UPDATE T_FM_VERSION SET VERSION = 7 WHERE ID = 1")
         AddDesk(m_Ds, 0, 0, "0000003", "Neu, Nina")
         If prepare IsNot Nothing Then prepare(m_Ds)
@@ -73,7 +72,7 @@ Public Class RoomAssignmentTests
     End Function
 
     Private Shared Function RowOf(ByVal uc As ucRaumZuw, ByVal ident As String) As Integer
-        Return Array.FindIndex(Shown(uc), Function(s) s.Contains(" " & ident))
+        Return Array.FindIndex(Shown(uc), Function(s) s.Contains(ident))
     End Function
 
     ''' <summary>Calls a protected On... method of a control, as the control does on user input.</summary>
@@ -115,13 +114,18 @@ Public Class RoomAssignmentTests
     Private Shared Sub ClickMenu(ByVal uc As ucRaumZuw, ByVal row As Integer, ByVal item As String)
         uc.dgRaum.Rows(row).Selected = True
         Dim menu As ContextMenuStrip = ContextMenu(uc, row)
-        Dim mi As ToolStripItem = menu.Items.Find(item, True).Single()
+        Dim mi As ToolStripItem = Items(menu.Items).Single(Function(i) i.Name = item)
         If mi.Owner Is menu Then
             Raise(menu, "OnItemClicked", New ToolStripItemClickedEventArgs(mi))
         Else
             Raise(mi.OwnerItem, "OnDropDownItemClicked", New ToolStripItemClickedEventArgs(mi))
         End If
     End Sub
+
+    ''' <summary>The items of a menu with those of its submenus.</summary>
+    Private Shared Function Items(ByVal list As ToolStripItemCollection) As IEnumerable(Of ToolStripItem)
+        Return list.Cast(Of ToolStripItem)().SelectMany(Function(i) {i}.Concat(If(TypeOf i Is ToolStripMenuItem, Items(CType(i, ToolStripMenuItem).DropDownItems), {})))
+    End Function
 
     Private Shared Sub SelectInDrawing(ByVal rkvId As String)
         XMLDoc.CurrentXMLDoc.GraphDoc.DeselectObjects()
@@ -139,10 +143,274 @@ Public Class RoomAssignmentTests
 #End Region
 
     <Fact>
-    Public Sub Explore()
+    Public Sub ListShowsTheDepartmentsRoomsWithColoursAndInfo()
+        Dim uc As ucRaumZuw = Open(Sub(ds)
+                                       ' Fritz of Einkauf sits in room 1; Eva's office code differs from the department's;
+                                       ' Anna has left; Otto's personnel number is no longer in the personnel data
+                                       AddDesk(ds, 1, 2, "0000004", "Fremd, Fritz", abt:=2)
+                                       ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET IPA_DSTNRK = '4712' WHERE PNR = '0000002'")
+                                       TestHost.Insert(ds, "T_FMS_PERSON", "PNR", "0000005", "DVERNR", "1", "IDENT", "Alt, Anna", "DSTNRK", "4711", "DSTNRZK", "4711",
+                                                       "PersType", 10, "AUSDAT", "01.01.2020", "PENSDT", "")
+                                       AddDesk(ds, 2, 3, "0000005", "Alt, Anna")
+                                       AddDesk(ds, 2, 4, "0000006", "Weg, Otto", ipaPnr:="0000099")
+                                   End Sub)
+        Assert.Equal({"1-1 Muster, Max ()", "1-2 Fremd, Fritz ()", "2-1 Beispiel, Eva ()", "2-2 *** FREIER AP (Neuer, Arbeitsplatz) *** ()", "2-3 Alt, Anna ()", "2-4 Weg, Otto ()"},
+                     Shown(uc).OrderBy(Function(s) s).ToArray())
+        Dim info = Function(ident As String) CStr(uc.dgRaum.Rows(RowOf(uc, ident)).Cells(uc.colInfo.Name).Value)
+        Dim colour = Function(ident As String) uc.dgRaum.Rows(RowOf(uc, ident)).DefaultCellStyle.BackColor
+        Assert.Equal("Abweichung der Abteilung", info("Fremd"))
+        Assert.Equal(Drawing.Color.LightPink, colour("Fremd"))
+        Assert.Equal("Abweichung der Dienststelle zur Personaldatenbank", info("Beispiel"))
+        Assert.Equal(Drawing.Color.Khaki, colour("Beispiel"))
+        Assert.Equal("freier Arbeitsplatz", info("*** FREIER"))
+        Assert.Equal(Drawing.Color.LightSteelBlue, colour("*** FREIER"))
+        Assert.Equal("Person Ausgetreten", info("Alt, Anna"))
+        Assert.Equal("Mitarbeiter nicht mehr in Personaldatenbank vorhanden", info("Weg, Otto"))
+        Assert.Equal(Drawing.Color.LightSalmon, colour("Weg, Otto"))
+        Dim first As DataGridViewRow = uc.dgRaum.Rows(RowOf(uc, "Muster"))
+        Assert.Equal({"E.001", "12"}, {CStr(first.Cells(uc.colTSNR.Name).FormattedValue), CDec(first.Cells(uc.colArea.Name).Value).ToString("0")})
+    End Sub
+
+    <Fact>
+    Public Sub SubDepartmentFilterAndAnotherDepartmentsView()
+        Dim uc As ucRaumZuw = Open(Sub(ds)
+                                       ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET UABTEILUNG = CASE PNR WHEN '0000001' THEN 'Kosten' ELSE 'Budget' END")
+                                       AddRoom3(ds)
+                                       AddDesk(ds, 3, 1, "0000004", "Fremd, Fritz", abt:=2)
+                                   End Sub)
+        Assert.Equal({"Budget", "Kosten"}, uc.tscUAbtFilter.Items.Cast(Of String)().ToArray())
+        uc.tscUAbtFilter.SelectedItem = "Kosten"
+        uc.tsbEnableFilter.PerformClick()
+        Assert.Equal({"1-1 Muster, Max ()"}, Shown(uc))
+        uc.tsbEnableFilter.PerformClick()
+        Assert.Equal(3, Shown(uc).Length)
+
+        uc.cmbAbteilungAbw.SelectedValue = 2
+        Application.DoEvents()
+        Assert.Equal({"3-1 Fremd, Fritz ()"}, Shown(uc))
+    End Sub
+
+    <Fact>
+    Public Sub DraggedPersonReplacesTheDesk()
         Dim uc As ucRaumZuw = Open()
-        Console.WriteLine(String.Join(vbLf, Shown(uc)))
-        Console.WriteLine("pers " & m_PlugIn.dgPersList.Rows.Count & " " & LogHandler.LastError)
+        DropPerson(uc, "0000003", RowOf(uc, "Beispiel"))
+        Assert.Equal("2-1", DesksOf("0000003"))
+        Assert.Equal("0-0", DesksOf("0000002"))
+        Assert.Contains("2-1 Neu, Nina ()", Shown(uc))
+
+        ' onto a free desk: the free desk goes, the person takes its place; from a room the old desk stays free
+        DropPerson(uc, "0000001", RowOf(uc, "*** FREIER"))
+        Assert.Equal("2-2", DesksOf("0000001"))
+        Assert.Equal(CLng(1), Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 1 AND DESK = 1 AND APFREI = true"))
+        Assert.Equal(CLng(0), Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND APFREI = true"))
+    End Sub
+
+    <Fact>
+    Public Sub DragWithShiftAltCtrlAddsADeskSharesOrMakesANewRoom()
+        Dim uc As ucRaumZuw = Open(Sub(ds)
+                                       AddRoom3(ds)
+                                       AddDesk(ds, 3, 1, "0000004", "Fremd, Fritz")
+                                       AddDesk(ds, 0, 0, "0000005", "Alt, Anna")
+                                   End Sub)
+        DropPerson(uc, "0000003", RowOf(uc, "Fremd"), Shift)
+        Assert.Equal("3-2", DesksOf("0000003"))
+
+        DropPerson(uc, "0000005", RowOf(uc, "Beispiel"), Alt)
+        Assert.Equal("2-1", DesksOf("0000005"))
+        Assert.Equal("2-1", DesksOf("0000002"))
+        Dim eva As DataGridViewRow = uc.dgRaum.Rows(RowOf(uc, "Beispiel"))
+        Assert.Equal("Alt, Anna", CStr(eva.Cells("DSH0").Value))
+
+        DropPerson(uc, "0000001", -1, Ctrl)
+        Assert.Equal("4-1", DesksOf("0000001"))
+        Assert.Equal(CLng(1), Value("SELECT count(*) FROM T_FM_BELEGPERS_RAUM WHERE VERSION_ID = 2 AND RAUMNR = 4 AND RAUMTYP = 1"))
+        Assert.Equal(CLng(1), Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 1 AND DESK = 1 AND APFREI = true"))
+        Assert.Contains("4-1 Muster, Max ()", Shown(uc))
+    End Sub
+
+    <Fact>
+    Public Sub DropOnAFullRoomOrOnNoRowIsRefused()
+        Dim uc As ucRaumZuw = Open()
+        DropPerson(uc, "0000003", RowOf(uc, "Beispiel"), Shift)
+        DropPerson(uc, "0000003", -1)
+        Assert.Equal({"Dieser Raum ist bereits völlig belegt!", "Die Maus befand sich über keinen Raum!"}, TestHost.Messages)
+        Assert.Equal("0-0", DesksOf("0000003"))
+        Assert.Equal("2-1", DesksOf("0000002"))
+    End Sub
+
+    <Fact>
+    Public Sub DesksSwapByDraggingInsideTheListAfterTheQuestion()
+        Dim uc As ucRaumZuw = Open()
+        Dim max As DataRow = CType(uc.dgRaum.Rows(RowOf(uc, "Muster")).DataBoundItem, DataRowView).Row
+        TestHost.Answers.Enqueue(DialogResult.No)
+        Drop(uc, max, RowOf(uc, "Beispiel"), 0, DragDropEffects.Move)
+        Assert.Equal("1-1", DesksOf("0000001"))
+
+        max = CType(uc.dgRaum.Rows(RowOf(uc, "Muster")).DataBoundItem, DataRowView).Row
+        Drop(uc, max, RowOf(uc, "Beispiel"), 0, DragDropEffects.Move)
+        Assert.Equal({"Wollen Sie den Arbeitsplatz wirklich verschieben?", "Wollen Sie den Arbeitsplatz wirklich verschieben?"}, TestHost.Messages)
+        Assert.Equal("2-1", DesksOf("0000001"))
+        Assert.Equal("1-1", DesksOf("0000002"))
+        Assert.Contains("1-1 Beispiel, Eva ()", Shown(uc))
+    End Sub
+
+    <Fact>
+    Public Sub RoomTypeChangesInTheListUnlessTooFewDesks()
+        Dim uc As ucRaumZuw = Open()
+        Dim eva As DataRowView = CType(uc.dgRaum.Rows(RowOf(uc, "Beispiel")).DataBoundItem, DataRowView)
+        eva("ID") = 1
+        eva.EndEdit()
+        Assert.Equal({"Der neue Raumtyp kann die bereits vorhandene Anzahl von Arbeitsplätzen nicht mehr aufnehmen!" & vbCrLf & "Die Änderungen wurden verworfen!"}, TestHost.Messages)
+        Assert.Equal(2, CInt(Value("SELECT RAUMTYP FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR = 2")))
+        Assert.Equal(2, CInt(eva("ID")))
+
+        eva("ID") = 3
+        eva.EndEdit()
+        Assert.Equal(3, CInt(Value("SELECT RAUMTYP FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR = 2")))
+        Assert.Equal(40D, CDec(uc.dgRaum.Rows(RowOf(uc, "*** FREIER")).Cells(uc.colArea.Name).Value))
+        Assert.Single(TestHost.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuDeletesADeskSharerAndAnEmployee()
+        Dim uc As ucRaumZuw = Open(Sub(ds) AddDesk(ds, 2, 1, "0000004", "Fremd, Fritz"))
+        ClickMenu(uc, RowOf(uc, "Beispiel"), "DSH0")
+        Assert.Equal("0-0", DesksOf("0000004"))
+
+        ClickMenu(uc, RowOf(uc, "Beispiel"), "CLEAR_ROOT")
+        Assert.Equal("0-0", DesksOf("0000002"))
+        Assert.Equal({"2-1 *** FREIER AP (Beispiel, Eva) ***", "2-2 *** FREIER AP (Neuer, Arbeitsplatz) ***"},
+                     Shown(uc).Where(Function(s) s.StartsWith("2-")).Select(Function(s) s.Replace(" ()", "")).ToArray())
+        Assert.Equal(2, TestHost.Messages.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuWithoutWriteRightsOffersNoDeletion()
+        Dim uc As ucRaumZuw = Open(settingsXml:="<settings><user id=""1"" name=""test"" mandantId=""1"" />" &
+            "<right area=""*"" read=""true"" write=""false"" groupLevel=""100"" />" &
+            "<datasource name=""DRARALIO_SQLServer"" default=""true"" connection=""Host=127.0.0.1;Port={PGPORT};Database=garlaren;Username=postgres;Pooling=false"" />" &
+            "<property key=""RKVView.BelegMan.MultiLineRaumZuw"" value=""False"" /></settings>")
+        Dim menu As ContextMenuStrip = ContextMenu(uc, RowOf(uc, "Beispiel"))
+        Assert.False(menu.Items(0).Enabled)
+        Assert.Equal("Keine Rechte zum löschen!", menu.Items(0).Text)
+        Assert.DoesNotContain("CLEAR_ROOT", Items(menu.Items).Select(Function(i) i.Name))
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuDissolvesADeskAndARoom()
+        Dim uc As ucRaumZuw = Open()
+        ClickMenu(uc, RowOf(uc, "*** FREIER"), "CLEAR_AP")
+        Assert.Equal(CLng(0), Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 2"))
+        ClickMenu(uc, RowOf(uc, "Muster"), "CLEAR_ROOM")
+        Assert.Equal(CLng(0), Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 1"))
+        Assert.Equal(CLng(0), Value("SELECT count(*) FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR = 1"))
+        Assert.Equal({"2-1 Beispiel, Eva ()"}, Shown(uc))
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuLinksAndUnlinksRoomAndDeskOfTheDrawing()
+        Dim uc As ucRaumZuw = Open(Sub(ds)
+                                       TestHost.Insert(ds, "QRR_RAUM", "RKV_ID", Room3, "TUERSNR", "E.003", "RAUMBUCHNUMMER", "R-3", "NUTZUNG", "Büro", "FLAECHE", 40)
+                                       TestHost.Insert(ds, "QRR_ARBEITSPLATZ", "RKV_ID", Room3 & "-7", "ZU_RAUM_ID", Room3, "NUMMER", "007", "RAUMNR_DESK", "3-7")
+                                   End Sub)
+        SelectInDrawing(Room3)
+        ClickMenu(uc, RowOf(uc, "Muster"), "ROOM_ADD")
+        Assert.Equal(Room3, Value("SELECT RKV_ID FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR = 1"))
+        Assert.Equal("E.003", CStr(uc.dgRaum.Rows(RowOf(uc, "Muster")).Cells(uc.colTSNR.Name).Value))
+
+        SelectInDrawing(Room3 & "-7")
+        ClickMenu(uc, RowOf(uc, "Muster"), "AP_ADD")
+        Assert.Equal(CLng(1), Value("SELECT count(*) FROM T_FM_BELEGPERS_AP WHERE ap_rkv_id = @r AND raumnummer = '1' AND tischnummer = '7' AND VersionID = 2", "@r", Room3 & "-7"))
+        Assert.Equal("1-7", DesksOf("0000001"))
+
+        ClickMenu(uc, RowOf(uc, "Muster"), "AP_DELETE")
+        Assert.Equal(CLng(0), Value("SELECT count(*) FROM T_FM_BELEGPERS_AP"))
+        SelectInDrawing(Room3)
+        ClickMenu(uc, RowOf(uc, "Muster"), "ROOM_DELETE")
+        Assert.True(IsDBNull(Value("SELECT RKV_ID FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR = 1")))
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuDeletesTheRoomsRoughOccupancy()
+        Dim uc As ucRaumZuw = Open(Sub(ds) TestHost.Insert(ds, "T_FM_BELEGFLAECHE", "BELEG_ID", 1, "BER_ID", 1, "VERS_ID", 1, "RKV_ID", TestHost.Room1))
+        ClickMenu(uc, RowOf(uc, "Muster"), "ROOM_GBELEG")
+        Assert.Equal({"Wollen Sie die Grobbelegung zu diesem Raum wirklich löschen?"}, TestHost.Messages)
+        Assert.Equal(CLng(0), Value("SELECT count(*) FROM T_FM_BELEGFLAECHE"))
+        Assert.DoesNotContain("ROOM_GBELEG", Items(ContextMenu(uc, RowOf(uc, "Muster")).Items).Select(Function(i) i.Name))
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuChangesTheRoomsDepartment()
+        Dim uc As ucRaumZuw = Open(Sub(ds) AddDesk(ds, 0, 0, "0000004", "Fremd, Fritz", abt:=2))
+        OnDialog(Sub(f)
+                     Dim dlg As FChangeAbt = CType(f, FChangeAbt)
+                     dlg.cmbAbteilung.SelectedValue = 2
+                     dlg.cmdOK.PerformClick()
+                 End Sub)
+        ClickMenu(uc, RowOf(uc, "Beispiel"), "CHANGEABT")
+        Assert.Equal(CLng(2), Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND ABT_ID = 2"))
+        Assert.Equal(1, CInt(Value("SELECT ABT_ID FROM T_FM_BELEGPERS WHERE RAUMNR = 1")))
+        Assert.Equal({"1-1 Muster, Max ()"}, Shown(uc))
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuAppendsADeskUnlessTheRoomIsFull()
+        Dim uc As ucRaumZuw = Open(Sub(ds) ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS_RAUM SET RAUMTYP = 3 WHERE RAUMNR = 2"))
+        ClickMenu(uc, RowOf(uc, "Beispiel"), "APPENDDESK")
+        Assert.Equal(CLng(1), Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 3 AND APFREI = true AND ABT_ID = 1"))
+        Assert.Contains("2-3 *** FREIER AP (Neuer Arbeitsplatz) *** ()", Shown(uc))
+
+        ClickMenu(uc, RowOf(uc, "Muster"), "APPENDDESK")
+        Assert.Equal({"Die Kapazität von diesem Raum ist leider ausgeschöpft! Der zusätzliche Arbeitsplatz konnte nicht angelegt werden."}, TestHost.Messages)
+        Assert.Equal(CLng(1), Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 1"))
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuGoesToTheRoomAndSearchesInAColumn()
+        Dim uc As ucRaumZuw = Open()
+        ClickMenu(uc, RowOf(uc, "Muster"), "GoToRoom")
+        Assert.Equal(TestHost.Room1, m_PlugIn.PlugInManager.LastZoomElement)
+
+        Dim menu As ContextMenuStrip = ContextMenu(uc, RowOf(uc, "Muster"))
+        Dim box As ToolStripTextBox = CType(menu.Items("SEARCHBOX"), ToolStripTextBox)
+        box.Text = "beispiel"
+        box.GetType().GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, {New KeyPressEventArgs(ChrW(13))})
+        Assert.True(uc.dgRaum.Rows(RowOf(uc, "Beispiel")).Selected)
+    End Sub
+
+    <Fact>
+    Public Sub RoomIsCreatedFromARoomTypeAndRoomTypesAreEdited()
+        Dim uc As ucRaumZuw = Open()
+        uc.tscRoomTypes.ComboBox.SelectedValue = 3
+        uc.tsbCreateRoomFromTemplate.PerformClick()
+        Assert.Equal({"Arbeitsplätze wurden erfolgreich angelegt!"}, TestHost.Messages)
+        Assert.Equal(CLng(4), Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 3 AND APFREI = true AND ABT_ID = 1"))
+        Assert.Equal(3, CInt(Value("SELECT RAUMTYP FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR = 3")))
+        Assert.Equal(4, Shown(uc).Count(Function(s) s.StartsWith("3-")))
+
+        OnDialog(Sub(f)
+                     Dim dlg As FRoomType = CType(f, FRoomType)
+                     Dim table As DataTable = CType(dlg.dgRaumTyp.DataSource, DataTable)
+                     table.Select("NAME = 'Einzelbüro'")(0)("KOPF") = 2
+                     table.Rows.Add(Nothing, "Großraum", 10, Nothing, 100)
+                     dlg.cmdOK.PerformClick()
+                 End Sub)
+        uc.tsbEditRoomTemplate.PerformClick()
+        Assert.Equal(2, CInt(Value("SELECT KOPF FROM T_FM_RAUMTYP WHERE NAME = 'Einzelbüro'")))
+        Assert.Equal(10, CInt(Value("SELECT KOPF FROM T_FM_RAUMTYP WHERE NAME = 'Großraum'")))
+        Assert.Contains("Großraum", uc.tscRoomTypes.ComboBox.Items.Cast(Of DataRowView)().Select(Function(r) CStr(r("NAME"))))
+    End Sub
+
+    <Fact>
+    Public Sub HoveringARowShowsTheRoomInfo()
+        Dim uc As ucRaumZuw = Open()
+        uc.mnuRoomTip.PerformClick()
+        Dim r As Drawing.Rectangle = uc.dgRaum.GetCellDisplayRectangle(uc.colMit.Index, RowOf(uc, "Muster"), False)
+        Raise(uc.dgRaum, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, r.X + 5, r.Y + 5, 0))
+        Assert.True(uc.wbInfo.Visible)
+        Assert.Equal("Türschildnummer: E.001 Raumbuchnummer: E.001 Raumnutzung: Büro", uc.wbInfo.Controls(0).Text.Replace(vbCrLf, " "))
+        Raise(uc.dgRaum, "OnMouseLeave", EventArgs.Empty)
+        Assert.False(uc.wbInfo.Visible)
     End Sub
 
 End Class

@@ -58,10 +58,15 @@ Public Class RoughOccupancyTests
         Next
     End Sub
 
-    ''' <summary>The rough data published for the drawing (empty while sqlGBelegInfoPublish is not written).</summary>
+    ''' <summary>The rough data published for the drawing: room key -> properties.</summary>
     Private Shared Function Published() As Dictionary(Of String, Object)
         Dim byPublisher = PlugInManager.Instance.Published("GarlaRen.LROOEDataCollector")
         Return If(byPublisher.ContainsKey("BELEGMan"), byPublisher("BELEGMan"), New Dictionary(Of String, Object))
+    End Function
+
+    ''' <summary>The department short name published for a room.</summary>
+    Private Shared Function PublishedAbt(ByVal room As String) As String
+        Return CStr(CType(Published()(room), IDictionary(Of String, PropertyValue))("GBELEGAbtKurz").Value)
     End Function
 
     <Fact>
@@ -118,7 +123,7 @@ Public Class RoughOccupancyTests
         Assert.Equal({RoomA & "=CO", RoomB & "=CO"}, Assignments(ds))
         Assert.Equal({RoomA & "=CO", RoomB & "=CO"}, Rows(m_Uc.dgBeleg))
         Assert.Equal({RoomB & "=CO"}, Rows(m_Uc.dgSelected))
-        If GarlaRen.My.Resources.sqlGBelegInfoPublish <> "" Then Assert.True(Published().ContainsKey(RoomB))
+        Assert.Equal("CO", PublishedAbt(RoomB))
     End Sub
 
     <Fact>
@@ -211,6 +216,7 @@ Public Class RoughOccupancyTests
         m_Uc.cmdChangeAbt.PerformClick()
         Assert.Equal({RoomA & "=EK", RoomB & "=EK", RoomC & "=EK", TestHost.Room1 & "=CO"}, Assignments(ds))
         Assert.Empty(Rows(m_Uc.dgBeleg))
+        Assert.Equal("EK", PublishedAbt(RoomA))
     End Sub
 
     <Fact>

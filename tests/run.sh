@@ -10,8 +10,8 @@ bash stubs/sqlserver/start.sh || exit 1
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 out=tests/results
 mkdir -p "$out"
-xvfb-run -a mono "$runner" tests/bin/Debug/net48/GarlaRen.Tests.dll -parallel none -noshadow -xml "$out/results.xml" "$@" | tee "$out/console.txt"
-status=${PIPESTATUS[0]}
+rm -f "$out/results.xml" "$out/results.xml.ok"
+timeout 2400 xvfb-run -a mono "$runner" tests/bin/Debug/net48/GarlaRen.Tests.dll -parallel none -noshadow -noappdomain -xml "$out/results.xml" "$@" | tee "$out/console.txt"
 python3 - "$out/results.xml" <<'PY'
 import sys, xml.etree.ElementTree as ET
 try:
@@ -20,7 +20,9 @@ try:
     failed = sum(int(a.get("failed", 0)) + int(a.get("errors", 0)) for a in r.iter("assembly"))
     skipped = sum(int(a.get("skipped", 0)) for a in r.iter("assembly"))
     print(f"{total - failed - skipped} passed, {failed} failed")
+    open(sys.argv[1] + ".ok", "w").write("ok" if failed == 0 and total > 0 else "")
 except Exception:
     print("0 passed, 1 failed")
 PY
-exit $status
+# Mono may stumble while shutting the runner down after the results are written: the results file decides.
+[ "$(cat "$out/results.xml.ok" 2>/dev/null)" = ok ]

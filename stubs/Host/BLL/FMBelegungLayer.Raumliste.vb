@@ -10,7 +10,7 @@ Namespace TORTERIO.BLL
         ''' One row per room and department: SOURCE "DETAIL" for the detailed versions dversid (rooms of
         ''' T_FM_BELEGPERS_RAUM with their persons), "GROB" for the rough versions gversid and "FL" for the
         ''' floor-level versions flversid (rooms of T_FM_BELEGFLAECHE). All ids are comma lists; rkvids
-        ''' (quoted or not) limits the rooms, an empty list keeps all. Columns: SOURCE, VERSION_ID,
+        ''' (quoted or not; room, floor or object keys, matched as prefixes) limits the rooms, an empty list keeps all. Columns: SOURCE, VERSION_ID,
         ''' RKV_ID, RAUMNR, TUERSNR, NUTZUNG, FLAECHE, RAUMTYP, KOPF, ABT_ID, ABTEILUNG, ABTEILUNG_KURZ,
         ''' ABTEILUNG_LANG, DIREKTION, PERSONEN, ARBEITSPLAETZE, FREIE_AP.
         ''' </summary>
@@ -22,17 +22,17 @@ Namespace TORTERIO.BLL
                 " CAST(count(*) FILTER (WHERE p.APFREI) AS integer) AS FREIE_AP" &
                 " FROM T_FM_BELEGPERS_RAUM r INNER JOIN T_FM_BELEGPERS p ON p.VERSION_ID = r.VERSION_ID AND p.RAUMNR = r.RAUMNR" &
                 " LEFT JOIN T_FM_ABTEILUNG a ON a.ID = p.ABT_ID LEFT JOIN T_FM_RAUMTYP t ON t.ID = r.RAUMTYP LEFT JOIN QRR_RAUM q ON q.RKV_ID = r.RKV_ID" &
-                " WHERE r.VERSION_ID = ANY(@dvers) AND (cardinality(@rkv) = 0 OR r.RKV_ID = ANY(@rkv))" &
+                " WHERE r.VERSION_ID = ANY(@dvers) AND (cardinality(@rkv) = 0 OR r.RKV_ID LIKE ANY(@rkv))" &
                 " GROUP BY r.VERSION_ID, r.RKV_ID, r.RAUMNR, q.TUERSNR, q.NUTZUNG, q.FLAECHE, t.NAME, t.KOPF, a.ID, a.NAME, a.NAME_KURZ, a.NAME_LANG, a.Direktion" &
                 " UNION ALL" &
                 " SELECT CASE f.BER_ID WHEN 1 THEN 'GROB' ELSE 'FL' END, f.VERS_ID, f.RKV_ID, NULL, q.TUERSNR, q.NUTZUNG, q.FLAECHE, NULL, NULL," &
                 " a.ID, a.NAME, a.NAME_KURZ, a.NAME_LANG, a.Direktion, NULL, NULL, NULL" &
                 " FROM T_FM_BELEGFLAECHE f LEFT JOIN T_FM_ABTEILUNG a ON a.ID = f.BELEG_ID LEFT JOIN QRR_RAUM q ON q.RKV_ID = f.RKV_ID" &
                 " WHERE ((f.BER_ID = 1 AND f.VERS_ID = ANY(@gvers)) OR (f.BER_ID = 3 AND f.VERS_ID = ANY(@flvers)))" &
-                " AND (cardinality(@rkv) = 0 OR f.RKV_ID = ANY(@rkv))" &
+                " AND (cardinality(@rkv) = 0 OR f.RKV_ID LIKE ANY(@rkv))" &
                 " ORDER BY 1, 5, 3, 11"
             Return ds.RunQuery(sql, ds.GetNewParameter("@dvers", SqlLists.Ints(dversid)), ds.GetNewParameter("@gvers", SqlLists.Ints(gversid)),
-                               ds.GetNewParameter("@flvers", SqlLists.Ints(flversid)), ds.GetNewParameter("@rkv", SqlLists.Texts(rkvids)))
+                               ds.GetNewParameter("@flvers", SqlLists.Ints(flversid)), ds.GetNewParameter("@rkv", SqlLists.Texts(rkvids).Select(Function(k) k & "%").ToArray()))
         End Function
 
         ''' <summary>

@@ -7,5 +7,14 @@ Namespace TORTERIO
             MyBase.New()
             Me.DoubleBuffered = True
         End Sub
+
+        ''' <summary>
+        ''' Under Mono a row's InheritedStyle has no font of the grid (Nothing); new rows take it from the row
+        ''' template, as the host's grid shows them.
+        ''' </summary>
+        Protected Overrides Sub OnDefaultCellStyleChanged(ByVal e As EventArgs)
+            MyBase.OnDefaultCellStyleChanged(e)
+            Me.RowTemplate.DefaultCellStyle.Font = If(Me.DefaultCellStyle.Font, Me.Font)
+        End Sub
     End Class
 End Namespace

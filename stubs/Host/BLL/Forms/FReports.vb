@@ -229,21 +229,8 @@ Namespace TORTERIO.BLL.DRARALIO
             RaiseEvent RestoreReportWindows(Me, EventArgs.Empty)
         End Sub
 
-        Private Function GetSQLParameter(name As String) As String
-            Dim value As String = Nothing
-            If SQLParameters.TryGetValue(name, value) AndAlso Not String.IsNullOrEmpty(value) Then Return value
-            Return "-1"
-        End Function
-
-        ''' <summary>The rooms the report covers: the selected rooms, else the drawing's floors.</summary>
-        Private Function GetRKVIds() As String
-            If Not String.IsNullOrEmpty(m_SelectedObjects) AndAlso m_SelectedObjects.Trim(" "c, ","c) <> "" Then Return m_SelectedObjects
-            If m_ObjectList IsNot Nothing AndAlso String.Join("", m_ObjectList).Trim() <> "" Then Return String.Join(",", m_ObjectList)
-            Return "''"
-        End Function
-
-        ''' <summary>Loads the chosen report's data through the user objects, lets the handlers of
-        ''' UpdateReportDataSetEvent refresh it and shows it.</summary>
+        ''' <summary>Lets the handlers of UpdateReportDataSetEvent load the chosen report's data (the plug-in does it
+        ''' through the user objects it registered) and shows it.</summary>
         Private Sub RunReport()
             Dim reportName As String = SelectedReport
             If reportName = String.Empty Then Return
@@ -261,34 +248,6 @@ Namespace TORTERIO.BLL.DRARALIO
                 Dim ds As TORTERIODataSource = XMLProject.ActiveProject.DefaultDataSource
                 Dim data As New DataSet("Report")
 
-                Dim getRaumliste As [Delegate] = GetUserObject("getraumliste")
-                If getRaumliste IsNot Nothing Then
-                    Dim dt As DataTable = getRaumliste.DynamicInvoke(ds, GetSQLParameter("@dversid"), GetSQLParameter("@gversid"),
-                                                                     GetSQLParameter("@flversid"), GetRKVIds())
-                    Dim lower As String = reportName.ToLower()
-                    Dim abteilungen As Dictionary(Of String, Object) = Nothing
-                    Dim direktionen As Dictionary(Of String, Object) = Nothing
-
-                    If lower.Contains("gruppiert") AndAlso GetUserObject("getraumlistegrouped") IsNot Nothing AndAlso dt IsNot Nothing Then
-                        Dim args As Object() = {dt, New Dictionary(Of String, Object), reportName, lower.Contains("direktion")}
-                        dt = GetUserObject("getraumlistegrouped").DynamicInvoke(args)
-                        abteilungen = args(1)
-                    ElseIf lower.Contains("sortiert") AndAlso GetUserObject("getraumlistesortet") IsNot Nothing AndAlso dt IsNot Nothing Then
-                        Dim args As Object() = {dt, New Dictionary(Of String, Object), New Dictionary(Of String, Object)}
-                        dt = GetUserObject("getraumlistesortet").DynamicInvoke(args)
-                        abteilungen = args(1)
-                        direktionen = args(2)
-                    End If
-
-                    If dt IsNot Nothing Then
-                        If dt.DataSet IsNot Nothing Then dt = dt.Copy()
-                        dt.TableName = "Raumliste"
-                        data.Tables.Add(dt)
-                    End If
-                    AddDictionaryTable(data, "Abteilungen", abteilungen)
-                    AddDictionaryTable(data, "Direktionen", direktionen)
-                End If
-
                 Dim e As New UpdateReportDataSetEventArgs(reportName, ds, data)
                 RaiseEvent UpdateReportDataSetEvent(Me, e)
                 m_ReportControl.ShowData(e.ReportData)
@@ -300,22 +259,5 @@ Namespace TORTERIO.BLL.DRARALIO
             End Try
         End Sub
 
-        Private Function GetUserObject(name As String) As [Delegate]
-            Dim obj As Object = Nothing
-            If m_ReportControl.UserObjects.TryGetValue(name, obj) Then Return TryCast(obj, [Delegate])
-            Return Nothing
-        End Function
-
-        ''' <summary>The totals the grouping and sorting user objects hand back, as a table.</summary>
-        Private Shared Sub AddDictionaryTable(data As DataSet, name As String, values As Dictionary(Of String, Object))
-            If values Is Nothing OrElse values.Count = 0 Then Return
-            Dim dt As New DataTable(name)
-            dt.Columns.Add("Name", GetType(String))
-            dt.Columns.Add("Wert", GetType(String))
-            For Each kv As KeyValuePair(Of String, Object) In values
-                dt.Rows.Add(kv.Key, If(kv.Value Is Nothing, "", kv.Value.ToString()))
-            Next
-            data.Tables.Add(dt)
-        End Sub
     End Class
 End Namespace
