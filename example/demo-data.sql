@@ -4,16 +4,16 @@
 -- the demo rows (site 100001, persons 0012001-0012099), so loading it again resets the demo site;
 -- other sites, room types in use and T_FM_VERSION_BEREICH stay. One transaction: all or nothing.
 --
--- Keys: site LIEGID '100001'; object '100001-001' / '100001-002' (10 chars); floor = object + '-E00' / '-O01'
+-- Keys: site LIEGID '100001'; object '100001-001' / '100001-002' (10 chars); floor = object + '-000' / '-001'
 -- (14); room = floor + '-001'..'-003'; drawing desk (QRR_ARBEITSPLATZ) = room + '-' + n, n = 1..desks.
 --
 -- DRAWING LAYOUT (the example builds its drawing "Plan.dwf" this way; the desk positions below follow it):
 --   Rooms (GewerkID 49) are squares of side s = sqrt(FLAECHE) metres, lower left corner (x0, y0).
 --   Rooms of one floor in room key order side by side along x: the first at x0 = 0, each next one
---   1 m right of the previous one's right edge. Floors of an object in floor key order (E00, O01):
+--   1 m right of the previous one's right edge. Floors of an object in floor key order (000, 001):
 --   y0 = 20 * floor index. Objects in key order (001, 002): x offset 100 * object index.
 --   Desk n of k desks (GewerkID 196) of a room sits at (x0 + s * (2n - 1) / (2k), y0 + s / 2).
---   E.g. 100001-001-E00-003 (36 m2, 4 desks): x 10.5 .. 16.5, y 0 .. 6; desk 1 at (11.25, 3).
+--   E.g. 100001-001-000-003 (36 m2, 4 desks): x 10.5 .. 16.5, y 0 .. 6; desk 1 at (11.25, 3).
 --
 -- Versions: VERSION is set to the ID, since the room controls read the session value "GVERS" (the
 -- VERSION column) as a version id. Detailed versions of both objects share their names, so the
@@ -57,18 +57,18 @@ INSERT INTO fmsProject (rkv_key, NAME, classid) VALUES ('100001-001', 'Hauptgeb�
 -- obj, floor, no, TUERSNR, FLAECHE, room type, RAUMNR in the detailed versions, desks, in the Bestand versions
 CREATE TEMP TABLE demo_raum (obj text, fl text, nr text, tnr text, qm numeric, typ text, raumnr int, desks int, best boolean) ON COMMIT DROP;
 INSERT INTO demo_raum VALUES
-('001', 'E00', '001', 'E.001', 16.00, 'Einzelbüro', 101, 1, true),
-('001', 'E00', '002', 'E.002', 20.25, 'Doppelbüro', 102, 2, true),
-('001', 'E00', '003', 'E.003', 36.00, 'Gruppenbüro', 103, 4, true),
-('001', 'O01', '001', '1.001', 20.25, 'Doppelbüro', 104, 2, true),
-('001', 'O01', '002', '1.002', 16.00, 'Einzelbüro', 105, 1, true),
-('001', 'O01', '003', '1.003', 25.00, 'Doppelbüro', 106, 2, false),
-('002', 'E00', '001', 'E.001', 20.25, 'Doppelbüro', 201, 2, true),
-('002', 'E00', '002', 'E.002', 30.25, 'Gruppenbüro', 202, 4, true),
-('002', 'E00', '003', 'E.003', 16.00, 'Einzelbüro', 203, 1, true),
-('002', 'O01', '001', '1.001', 12.25, 'Einzelbüro', 204, 1, true),
-('002', 'O01', '002', '1.002', 20.25, 'Doppelbüro', 205, 2, true),
-('002', 'O01', '003', '1.003', 25.00, 'Doppelbüro', 206, 2, false);
+('001', '000', '001', 'E.001', 16.00, 'Einzelbüro', 101, 1, true),
+('001', '000', '002', 'E.002', 20.25, 'Doppelbüro', 102, 2, true),
+('001', '000', '003', 'E.003', 36.00, 'Gruppenbüro', 103, 4, true),
+('001', '001', '001', '1.001', 20.25, 'Doppelbüro', 104, 2, true),
+('001', '001', '002', '1.002', 16.00, 'Einzelbüro', 105, 1, true),
+('001', '001', '003', '1.003', 25.00, 'Doppelbüro', 106, 2, false),
+('002', '000', '001', 'E.001', 20.25, 'Doppelbüro', 201, 2, true),
+('002', '000', '002', 'E.002', 30.25, 'Gruppenbüro', 202, 4, true),
+('002', '000', '003', 'E.003', 16.00, 'Einzelbüro', 203, 1, true),
+('002', '001', '001', '1.001', 12.25, 'Einzelbüro', 204, 1, true),
+('002', '001', '002', '1.002', 20.25, 'Doppelbüro', 205, 2, true),
+('002', '001', '003', '1.003', 25.00, 'Doppelbüro', 206, 2, false);
 ALTER TABLE demo_raum ADD rkv text;
 UPDATE demo_raum SET rkv = '100001-' || obj || '-' || fl || '-' || nr;
 
@@ -130,7 +130,7 @@ SELECT n, 0, b, r, best, 1, localtimestamp, 1, localtimestamp FROM (VALUES
 UPDATE T_FM_VERSION SET VERSION = ID WHERE RKV_ID LIKE '100001%';
 
 -- ---------------------------------------------------------------- detailed occupancy
--- rooms of each detailed version: the Bestand versions lack the rooms ...-O01-003 (106, 206)
+-- rooms of each detailed version: the Bestand versions lack the rooms ...-001-003 (106, 206)
 INSERT INTO T_FM_BELEGPERS_RAUM (VERSION_ID, RAUMNR, RAUMTYP, RKV_ID, CRUID, CRDAT, CHUID, CHDAT)
 SELECT v.ID, r.raumnr, (SELECT min(t.ID) FROM T_FM_RAUMTYP t WHERE t.NAME = r.typ), r.rkv, 1, localtimestamp, 1, localtimestamp
 FROM demo_raum r JOIN T_FM_VERSION v ON v.BER_ID = 2 AND v.RKV_ID = '100001-' || r.obj AND (r.best OR NOT v.BESTAND);
@@ -205,21 +205,21 @@ WHERE p.RKV_ID LIKE '100001%' AND NOT p.APFREI;
 -- the palette symbol "Schreibtisch" of the example's drawing view
 INSERT INTO T_FM_BELEGPERS_AP_POSITION (versionid, RAUMNUMMER, TISCHNUMMER, X, Y, Z_REL, ROTATION, SCALE, TEXTSCALE, SYMBOL_NAME, RKVIDRAUM, FILENAME, CRUID, CRDAT, CHUID, CHDAT)
 SELECT v.ID, d.r, d.t, d.x, d.y, 0, 0, 1, 1, CASE WHEN d.r = '103' THEN 'Schreibtisch' END, d.rkv, 'Plan.dwf', 1, localtimestamp, 1, localtimestamp
-FROM (VALUES ('101', '1', 2.0, 2.0, '100001-001-E00-001'),
-             ('102', '1', 6.125, 2.25, '100001-001-E00-002'), ('102', '2', 8.375, 2.25, '100001-001-E00-002'),
-             ('103', '1', 11.25, 3.0, '100001-001-E00-003'), ('103', '2', 12.75, 3.0, '100001-001-E00-003'),
-             ('103', '3', 14.25, 3.0, '100001-001-E00-003'), ('103', '4', 15.75, 3.0, '100001-001-E00-003')) d(r, t, x, y, rkv)
+FROM (VALUES ('101', '1', 2.0, 2.0, '100001-001-000-001'),
+             ('102', '1', 6.125, 2.25, '100001-001-000-002'), ('102', '2', 8.375, 2.25, '100001-001-000-002'),
+             ('103', '1', 11.25, 3.0, '100001-001-000-003'), ('103', '2', 12.75, 3.0, '100001-001-000-003'),
+             ('103', '3', 14.25, 3.0, '100001-001-000-003'), ('103', '4', 15.75, 3.0, '100001-001-000-003')) d(r, t, x, y, rkv)
 JOIN T_FM_VERSION v ON v.BER_ID = 2 AND v.RKV_ID = '100001-001' AND v.BESTAND;
 
 -- ---------------------------------------------------------------- rough occupancy (rooms per department)
 -- obj, floor-room, department, in Bestand (B) / plan (P) / both (*), vermietet
 INSERT INTO T_FM_BELEGFLAECHE (BELEG_ID, BER_ID, VERS_ID, RKV_ID, vermietet, CRUID, CRDAT, CHUID, CHDAT)
 SELECT a.ID, 1, v.ID, '100001-' || g.obj || '-' || g.raum, g.verm, 1, localtimestamp, 1, localtimestamp
-FROM (VALUES ('001', 'E00-001', 'FI', '*', false), ('001', 'E00-002', 'FI', '*', false), ('001', 'E00-003', 'FI', '*', false),
-             ('001', 'O01-001', 'PE', '*', false), ('001', 'O01-002', 'PE', '*', false), ('001', 'O01-003', 'PE', 'P', false),
-             ('002', 'E00-001', 'IT', '*', false), ('002', 'E00-002', 'BW', '*', false), ('002', 'E00-003', 'BW', '*', false),
-             ('002', 'O01-001', 'IT', 'B', false), ('002', 'O01-001', 'BW', 'P', false), ('002', 'O01-002', 'IT', '*', false),
-             ('002', 'O01-003', 'BW', 'B', true), ('002', 'O01-003', 'IT', 'P', false)) g(obj, raum, abt, vk, verm)
+FROM (VALUES ('001', '000-001', 'FI', '*', false), ('001', '000-002', 'FI', '*', false), ('001', '000-003', 'FI', '*', false),
+             ('001', '001-001', 'PE', '*', false), ('001', '001-002', 'PE', '*', false), ('001', '001-003', 'PE', 'P', false),
+             ('002', '000-001', 'IT', '*', false), ('002', '000-002', 'BW', '*', false), ('002', '000-003', 'BW', '*', false),
+             ('002', '001-001', 'IT', 'B', false), ('002', '001-001', 'BW', 'P', false), ('002', '001-002', 'IT', '*', false),
+             ('002', '001-003', 'BW', 'B', true), ('002', '001-003', 'IT', 'P', false)) g(obj, raum, abt, vk, verm)
 JOIN T_FM_ABTEILUNG a ON a.RKV_ID = '100001-' || g.obj AND a.NAME_KURZ = g.abt
 JOIN T_FM_VERSION v ON v.BER_ID = 1 AND v.RKV_ID = '100001' AND (g.vk = '*' OR v.BESTAND = (g.vk = 'B'));
 
