@@ -1,8 +1,7 @@
 -- Demo data of the example host: site 100001 "Verwaltung Nord" with two objects, two floors each, rooms,
 -- desks, persons, departments, rough and detailed occupancy versions (each a Bestand and a plan version).
--- Loaded by: bash stubs/sqlserver/start.sh example/demo-data.sql (runs on every start). The file first deletes
--- the demo rows (site 100001, persons 0012001-0012099), so loading it again resets the demo site;
--- other sites, room types in use and T_FM_VERSION_BEREICH stay. One transaction: all or nothing.
+-- Loaded by: bash stubs/sqlserver/start.sh example/demo-data.sql (runs on every start). The file first empties
+-- every table, so loading it again resets the database to the demo site. One transaction: all or nothing.
 --
 -- Keys: site LIEGID '100001'; object '100001-001' / '100001-002' (10 chars); floor = object + '-000' / '-001'
 -- (14); room = floor + '-001'..'-003'; drawing desk (QRR_ARBEITSPLATZ) = room + '-' + n, n = 1..desks.
@@ -21,26 +20,12 @@
 SET search_path = dbo, public;
 BEGIN;
 
--- ---------------------------------------------------------------- remove the demo rows
-CREATE TEMP TABLE demo_v ON COMMIT DROP AS SELECT ID FROM T_FM_VERSION WHERE RKV_ID LIKE '100001%';
-DELETE FROM T_FM_BELEGPERS WHERE RKV_ID LIKE '100001%' OR VERSION_ID IN (SELECT ID FROM demo_v);
-DELETE FROM T_FM_BELEGPERS_RAUM WHERE RKV_ID LIKE '100001%' OR VERSION_ID IN (SELECT ID FROM demo_v);
-DELETE FROM T_FM_BELEGPERS_AP WHERE rkv_id LIKE '100001%' OR VersionID IN (SELECT ID FROM demo_v);
-DELETE FROM T_FM_BELEGPERS_AP_POSITION WHERE RKVIDRAUM LIKE '100001%' OR versionid IN (SELECT ID FROM demo_v);
-DELETE FROM T_FM_BELEGPERS_UMZC WHERE SRC_VERSION_ID IN (SELECT ID FROM demo_v) OR DEST_VERSION_ID IN (SELECT ID FROM demo_v);
-DELETE FROM T_FM_BELEGFLAECHE WHERE RKV_ID LIKE '100001%' OR VERS_ID IN (SELECT ID FROM demo_v);
-DELETE FROM T_FM_VERSION_RELATION WHERE SRC_VERS_ID IN (SELECT ID FROM demo_v) OR DEST_VERS_ID IN (SELECT ID FROM demo_v);
-DELETE FROM T_FM_VERSION WHERE ID IN (SELECT ID FROM demo_v);
-DELETE FROM T_FM_ABTEILUNG WHERE RKV_ID LIKE '100001%';
-DELETE FROM T_FM_BELEG_APKLAPPEN_ZUWEISUNG WHERE RKV_ID LIKE '100001%';
-DELETE FROM QRR_ARBEITSPLATZ WHERE RKV_ID LIKE '100001%';
-DELETE FROM QRR_RAUM WHERE RKV_ID LIKE '100001%';
-DELETE FROM fmsProject WHERE rkv_key LIKE '100001%';
-DELETE FROM T_OBJEKT WHERE LIEGID = '100001';
-DELETE FROM T_LIEGENSCHAFT WHERE LIEGID = '100001';
-DELETE FROM T_FMS_PERSON_EXTENDED WHERE pnr LIKE '00120__';
-DELETE FROM T_FMS_PERSON WHERE PNR LIKE '00120__';
-DELETE FROM T_telvz_vwMitarbeiterErw WHERE Id BETWEEN 12001 AND 12099;
+-- ---------------------------------------------------------------- empty every table (the tests leave their rows)
+DO $$ DECLARE t text; BEGIN
+  FOR t IN SELECT table_name FROM information_schema.tables WHERE table_schema = 'dbo' AND table_type = 'BASE TABLE' LOOP
+    EXECUTE 'TRUNCATE dbo.' || t || ' RESTART IDENTITY';
+  END LOOP;
+END $$;
 
 -- ---------------------------------------------------------------- shared lists (kept when present)
 INSERT INTO T_FM_VERSION_BEREICH (ID, NAME) VALUES (1, 'Grobbelegung'), (2, 'Detailbelegung'), (3, 'Geschossebene')

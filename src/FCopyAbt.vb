@@ -46,8 +46,8 @@ Public Class FCopyAbt
         If Not dtDaten Is Nothing AndAlso dtDaten.Rows.Count > 0 Then
             Me.cmbDestVersions.DisplayMember = "NAME"
             Me.cmbDestVersions.ValueMember = "ID"
-            Me.cmbDestVersions.DataSource = dtDaten
             Me.OK_Button.Enabled = True
+            Me.cmbDestVersions.DataSource = dtDaten
             Me.cmbDestVersions.Enabled = True
         Else
             MsgBox("Es sind leider keine Versionen im gewählten Zielobjekt vorhanden.", MsgBoxStyle.Exclamation, "Keine Versionen vorhanden...")

@@ -78,11 +78,12 @@ Public Class FRoomType
         Me.cmdCancel.Size = New System.Drawing.Size(90, 25)
         Me.cmdCancel.Text = "Abbrechen"
 
-        Me.panButtons.Controls.Add(Me.cmdOK)
-        Me.panButtons.Controls.Add(Me.cmdCancel)
+        ' The panel gets its size before the buttons, so their right anchor keeps them inside it.
         Me.panButtons.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.panButtons.Name = "panButtons"
         Me.panButtons.Size = New System.Drawing.Size(490, 41)
+        Me.panButtons.Controls.Add(Me.cmdOK)
+        Me.panButtons.Controls.Add(Me.cmdCancel)
 
         Me.ClientSize = New System.Drawing.Size(490, 320)
         Me.Controls.Add(Me.dgRaumTyp)

@@ -317,7 +317,7 @@ Public Class ucAbtEdit
                 If m_New Then
                     ' An insert only happens when no department on the same object already matches
                     ' this name. GetValue returning Nothing means no match was found.
-                    If CStr(m_dsixfms.GetValue("SELECT RKV_ID FROM  T_FM_Abteilung where RKV_ID='" & Replace(CStr(txtObjekt.Tag), "'", "''") & "' and name='" & txtNameKurz.Text.Replace("'", "''") & "'")) Is Nothing Then
+                    If CStr(m_dsixfms.GetValue("SELECT RKV_ID FROM  T_FM_Abteilung where RKV_ID='" & Replace(CStr(txtObjekt.Tag), "'", "''") & "' and name='" & txtNameGrp.Text.Replace("'", "''") & "'")) Is Nothing Then
                         cmd.CommandText = "INSERT INTO T_FM_ABTEILUNG (NAME,NAME_KURZ,NAME_LANG,KOPF,RKV_ID,FILTER_DSTNRK,FILTER_DSTNRZK,Direktion" & _
                             ",CRUID,CRDAT,CHUID,CHDAT" & _
                             ") VALUES (@name,@namek,@namel,@kopf,@rkvid,@dstnrk,@dstnrzk,@direktion," & _
@@ -595,7 +595,7 @@ Public Class ucAbtEdit
         If dgAbt.SelectedRows.Count > 0 Then
             Dim rw As DataRowView = CType(dgAbt.SelectedRows(0).DataBoundItem, DataRowView)
             Dim fc As New FCopyAbt(m_dsixfms, CInt(rw("ID")))
-            If fc.ShowDialog() = DialogResult.OK Then
+            If Not fc.IsDisposed AndAlso fc.ShowDialog() = DialogResult.OK Then
                 FillAbtList(cmbSelLieg.SelectedValue.ToString.Replace(EmptyCmb, ""), cmbSelAbt.SelectedValue.ToString.Replace(EmptyCmb, ""))
             End If
 

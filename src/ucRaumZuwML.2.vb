@@ -237,7 +237,7 @@ Partial Public Class ucRaumZuwML
             ' The sub-department condition is added only while the filter button is checked;
             ' otherwise the placeholder is removed.
             If tsbEnableFilter.Checked Then
-                strSql = strSql.Replace("@UABTFILTER", " AND T_FM_BELEGPERS.UABTEILUNG='" & tscUAbtFilter.Text.Replace("'", "''") & "' ")
+                strSql = strSql.Replace("@UABTFILTER", " AND db.UABTEILUNG='" & tscUAbtFilter.Text.Replace("'", "''") & "' ")
             Else
                 strSql = strSql.Replace("@UABTFILTER", "")
             End If

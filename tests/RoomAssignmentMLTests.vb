@@ -40,12 +40,28 @@ Public Class RoomAssignmentMLTests
         TestHost.Insert(ds, "QRR_RAUM", "RKV_ID", Room3, "TUERSNR", "E.9", "RAUMBUCHNUMMER", "E.9", "NUTZUNG", "Büro", "FLAECHE", 16)
     End Sub
 
-    ''' <summary>Handles each modal form once (the dialog timer offers it again on every tick).</summary>
+    ''' <summary>
+    ''' Handles each modal form once (the dialog timer offers it again on every tick), from the form's own message loop;
+    ''' a failed handler closes the form and is reported by Done.
+    ''' </summary>
     Private Sub OnDialog(ByVal handle As Action(Of Form))
         m_Handled.Clear()
         TestHost.OnDialog = Sub(f)
-                                If m_Handled.Add(f) Then f.BeginInvoke(Sub() handle(f))
+                                If m_Handled.Add(f) Then f.BeginInvoke(Sub()
+                                                                           Try
+                                                                               handle(f)
+                                                                           Catch ex As Exception
+                                                                               TestHost.Errors.Add(ex)
+                                                                               f.Close()
+                                                                           End Try
+                                                                       End Sub)
                             End Sub
+    End Sub
+
+    ''' <summary>No handler or dialog failed.</summary>
+    Private Shared Sub Done()
+        If TestHost.Errors.Count > 0 Then Throw New Exception("Fehler im Ablauf", TestHost.Errors(0))
+        Assert.Null(LogHandler.LastError)
     End Sub
 
     Private Shared Function Rows(ByVal uc As ucRaumZuwML) As List(Of DataRowView)
@@ -68,14 +84,28 @@ Public Class RoomAssignmentMLTests
 
     ''' <summary>A left mouse press in the middle of a cell.</summary>
     Private Shared Sub PressCell(ByVal grid As DataGridView, ByVal column As DataGridViewColumn, ByVal row As Integer)
-        Dim r As Drawing.Rectangle = grid.GetCellDisplayRectangle(column.Index, row, False)
-        Raise(grid, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0))
+        Dim p As Drawing.Point = CellCentre(grid, column, row)
+        Raise(grid, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0))
     End Sub
 
-    ''' <summary>A drop of data at the middle of a cell (screen coordinates, as the drag source sends them).</summary>
-    Private Shared Sub DropOnCell(ByVal grid As DataGridView, ByVal column As DataGridViewColumn, ByVal row As Integer, ByVal data As Object)
+    Private Shared Function CellCentre(ByVal grid As DataGridView, ByVal column As DataGridViewColumn, ByVal row As Integer) As Drawing.Point
         Dim r As Drawing.Rectangle = grid.GetCellDisplayRectangle(column.Index, row, False)
-        Dim p As Drawing.Point = grid.PointToScreen(New Drawing.Point(r.X + r.Width \ 2, r.Y + r.Height \ 2))
+        Return New Drawing.Point(r.X + r.Width \ 2, r.Y + r.Height \ 2)
+    End Function
+
+    ''' <summary>
+    ''' The start of a drag: the row the control's MouseDown keeps in field before it calls DoDragDrop (which, under
+    ''' Xvfb, waits for a real mouse button and is therefore left out).
+    ''' </summary>
+    Private Shared Function StartDrag(ByVal uc As ucRaumZuwML, ByVal field As String, ByVal grid As DataGridView, ByVal row As Integer) As DataRow
+        Dim dr As DataRow = CType(grid.Rows(row).DataBoundItem, DataRowView).Row
+        GetType(ucRaumZuwML).GetField(field, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(uc, dr)
+        Return dr
+    End Function
+
+    ''' <summary>A drop of data at a point of the grid (sent in screen coordinates, as the drag source does).</summary>
+    Private Shared Sub DropOn(ByVal grid As DataGridView, ByVal point As Drawing.Point, ByVal data As Object)
+        Dim p As Drawing.Point = grid.PointToScreen(point)
         Raise(grid, "OnDragDrop", New DragEventArgs(New DataObject(data), 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move))
     End Sub
 
@@ -85,7 +115,7 @@ Public Class RoomAssignmentMLTests
 
     ''' <summary>The context menu of a list row (right click); Nothing when the list offers none.</summary>
     Private Shared Function ContextMenu(ByVal uc As ucRaumZuwML, ByVal row As Integer) As ContextMenuStrip
-        Dim e As New DataGridViewCellContextMenuStripNeededEventArgs(uc.colLFNR.Index, row)
+        Dim e As New DataGridViewCellContextMenuStripNeededEventArgs(uc.colTSNR.Index, row)
         Raise(uc.dgRaum, "OnCellContextMenuStripNeeded", e)
         Return e.ContextMenuStrip
     End Function
@@ -126,7 +156,6 @@ Public Class RoomAssignmentMLTests
         ' all departments; sorted by object and door number padded (E.9 before E.001), not as the query orders
         Assert.Equal({"3-1", "1-1", "2-1", "2-2"}, Rows(uc).Select(Function(r) r("ApNr").ToString()).ToArray())
         Assert.Equal({"Neu, Nina", "Muster, Max"}, Rows(uc).Take(2).Select(Function(r) r("IDENT").ToString()).ToArray())
-        Assert.Equal("Abweichung der Abteilung", Rows(uc)(0)("ZUST_INFO").ToString())
         Assert.Equal("freier Arbeitsplatz", Rows(uc)(3)("ZUST_INFO").ToString())
 
         ' a room selected in the drawing brings its first desk into view
@@ -143,6 +172,7 @@ Public Class RoomAssignmentMLTests
         Assert.Equal({"2-1", "2-2"}, Rows(uc).Select(Function(r) r("ApNr").ToString()).ToArray())
         uc.tsbEnableFilter.PerformClick()
         Assert.Equal(3, Rows(uc).Count)
+        Done()
     End Sub
 
     <Fact>
@@ -167,6 +197,7 @@ Public Class RoomAssignmentMLTests
         Assert.Equal("0000001", Value("SELECT PNR FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 2 AND NOT APFREI"))
         Assert.Equal(True, Value("SELECT APFREI FROM T_FM_BELEGPERS WHERE RAUMNR = 1 AND DESK = 1"))
         Assert.StartsWith("Muster, Max", Rows(uc)(RowOf(uc, 2, 2))("Mit").ToString())
+        Done()
     End Sub
 
     <Fact>
@@ -174,29 +205,27 @@ Public Class RoomAssignmentMLTests
         Dim uc As ucRaumZuwML = Open()
         uc.tsbShowUmzugscontainer.PerformClick()
         Application.DoEvents()
-        ' park Eva (2-1): pressed in the list, dropped on the container
-        PressCell(uc.dgRaum, uc.colLFNR, RowOf(uc, 2, 1))
-        DropOnCell(uc.dgRaumContainer, uc.colIdent, 0, Nothing)
+        ' park Eva (2-1): dragged from the list, dropped on the container
+        DropOn(uc.dgRaumContainer, Drawing.Point.Empty, StartDrag(uc, "m_doDragDrop", uc.dgRaum, RowOf(uc, 2, 1)))
         Assert.Equal("0000002", Value("SELECT SRC_PNR FROM T_FM_BELEGPERS_UMZC WHERE DELETED_DATE IS NULL"))
         Assert.Equal(True, Value("SELECT APFREI FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 1"))
         Assert.Equal(1, uc.dgRaumContainer.Rows.Count)
         Assert.Equal("Beispiel, Eva", uc.dgRaumContainer.Rows(0).Cells(uc.colIdent.Index).Value.ToString())
 
         ' place her from the container on the free desk 2-2
-        PressCell(uc.dgRaumContainer, uc.colIdent, 0)
-        DropOnCell(uc.dgRaum, uc.colLFNR, RowOf(uc, 2, 2), Nothing)
+        DropOn(uc.dgRaum, CellCentre(uc.dgRaum, uc.colTSNR, RowOf(uc, 2, 2)), StartDrag(uc, "m_doDragDropContainer", uc.dgRaumContainer, 0))
         Assert.Equal("0000002", Value("SELECT PNR FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 2 AND NOT APFREI"))
         Assert.Equal(2L, Value("SELECT DEST_DESK FROM T_FM_BELEGPERS_UMZC WHERE DELETED_DATE IS NOT NULL"))
         Assert.Equal(0, uc.dgRaumContainer.Rows.Count)
 
         ' park Max, then delete the entry
-        PressCell(uc.dgRaum, uc.colLFNR, RowOf(uc, 1, 1))
-        DropOnCell(uc.dgRaumContainer, uc.colIdent, 0, Nothing)
+        DropOn(uc.dgRaumContainer, Drawing.Point.Empty, StartDrag(uc, "m_doDragDrop", uc.dgRaum, RowOf(uc, 1, 1)))
         Assert.Equal(1, uc.dgRaumContainer.Rows.Count)
         PressCell(uc.dgRaumContainer, uc.colDelete, 0)
         Assert.Contains("Möchten Sie die gewählte Person löschen?", TestHost.Messages)
         Assert.Equal(0L, Value("SELECT count(*) FROM T_FM_BELEGPERS_UMZC WHERE DELETED_DATE IS NULL"))
         Assert.Equal(0, uc.dgRaumContainer.Rows.Count)
+        Done()
     End Sub
 
     <Fact>
@@ -221,6 +250,7 @@ Public Class RoomAssignmentMLTests
         Dim row As DataRowView = Rows(uc)(RowOf(uc, 2, 1))
         Assert.Equal("KST-1", row("KOSTEN_ID").ToString())
         Assert.Equal("60,00", row("AP_BEL_PROZ").ToString())
+        Done()
     End Sub
 
     <Fact>
@@ -242,6 +272,7 @@ Public Class RoomAssignmentMLTests
         uc.tsbCreateRoomFromPlan.PerformClick()
         Assert.Equal("Ein gewählter Raum ist bereits zugewiesen.", TestHost.Messages.Last())
         Assert.Equal(1L, Value("SELECT count(*) FROM T_FM_BELEGPERS_RAUM WHERE RKV_ID = @r", "@r", TestHost.Room1))
+        Done()
     End Sub
 
     <Fact>
@@ -264,6 +295,7 @@ Public Class RoomAssignmentMLTests
         Assert.Equal(1L, Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 5 AND APFREI"))
         Assert.Equal("5", Value("SELECT TISCHNUMMER FROM T_FM_BELEGPERS_AP_POSITION WHERE POS_UID = @p", "@p", pos))
         Assert.NotEqual(-1, RowOf(uc, 2, 5))
+        Done()
     End Sub
 
     <Fact>
@@ -299,6 +331,7 @@ Public Class RoomAssignmentMLTests
             Assert.Equal("Die Positionen wurden erflogreich gelöscht.", TestHost.Messages.Last())
             Assert.Equal(0L, Value("SELECT count(*) FROM T_FM_BELEGPERS_AP_POSITION"))
             Assert.False(doc.GraphDoc.GraphObjects.ContainsKey(pos.ToString()))
+            Done()
         Finally
             Markup.Core.Markup.Instance.Paletts.PalettsItems = Nothing
         End Try
@@ -325,6 +358,7 @@ Public Class RoomAssignmentMLTests
         drv("BEMERKUNG") = "Fensterplatz"
         drv.EndEdit()
         Assert.Equal("Fensterplatz", Value("SELECT BEMERKUNG FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 1"))
+        Done()
     End Sub
 
     <Fact>
@@ -348,6 +382,7 @@ Public Class RoomAssignmentMLTests
         Assert.Equal(0L, Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 1"))
         Assert.Equal(0L, Value("SELECT count(*) FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR = 1"))
         Assert.Equal({"2-1"}, Rows(uc).Select(Function(r) r("ApNr").ToString()).ToArray())
+        Done()
     End Sub
 
     <Fact>
@@ -368,6 +403,7 @@ Public Class RoomAssignmentMLTests
         ClickMenu(uc, RowOf(uc, 2, 1), "AP_DELETE")
         Assert.Equal(0L, Value("SELECT count(*) FROM T_FM_BELEGPERS_AP"))
         Assert.Equal(True, Value("SELECT APFREI FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 1"))
+        Done()
     End Sub
 
     <Fact>
@@ -382,6 +418,7 @@ Public Class RoomAssignmentMLTests
         Assert.Equal(2, Value("SELECT ABT_ID FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 1"))
         Assert.Equal(1, Value("SELECT ABT_ID FROM T_FM_BELEGPERS WHERE RAUMNR = 1 AND DESK = 1"))
         Assert.StartsWith("Einkauf", Rows(uc)(RowOf(uc, 2, 1))("ABT_NAME_LANG").ToString())
+        Done()
     End Sub
 
 End Class

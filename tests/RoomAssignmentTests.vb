@@ -32,6 +32,8 @@ Public Class RoomAssignmentTests
         m_Ds.ExcecuteNonQuery("UPDATE T_FM_VERSION SET VERSION = 7 WHERE ID = 1")
         AddDesk(m_Ds, 0, 0, "0000003", "Neu, Nina")
         If prepare IsNot Nothing Then prepare(m_Ds)
+        ' the person list (LIKE on UABTEILUNG) shows rows with a sub-department text only
+        m_Ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET UABTEILUNG = '' WHERE UABTEILUNG IS NULL")
         m_PlugIn = TestHost.ShowPlugIn(m_Ds)
         m_PlugIn.cmbAbteilung.SelectedValue = 1
         m_PlugIn.cmdRaumZuw.PerformClick()
@@ -210,6 +212,7 @@ Public Class RoomAssignmentTests
         Dim uc As ucRaumZuw = Open(Sub(ds)
                                        AddRoom3(ds)
                                        AddDesk(ds, 3, 1, "0000004", "Fremd, Fritz")
+                                       TestHost.Insert(ds, "T_FMS_PERSON", "PNR", "0000005", "DVERNR", "1", "IDENT", "Alt, Anna", "DSTNRK", "4711", "DSTNRZK", "4711", "PersType", 10)
                                        AddDesk(ds, 0, 0, "0000005", "Alt, Anna")
                                    End Sub)
         DropPerson(uc, "0000003", RowOf(uc, "Fremd"), Shift)
@@ -218,8 +221,8 @@ Public Class RoomAssignmentTests
         DropPerson(uc, "0000005", RowOf(uc, "Beispiel"), Alt)
         Assert.Equal("2-1", DesksOf("0000005"))
         Assert.Equal("2-1", DesksOf("0000002"))
-        Dim eva As DataGridViewRow = uc.dgRaum.Rows(RowOf(uc, "Beispiel"))
-        Assert.Equal("Alt, Anna", CStr(eva.Cells("DSH0").Value))
+        Dim desk21 As DataGridViewRow = uc.dgRaum.Rows(RowOf(uc, "2-1 "))
+        Assert.Equal({"Alt, Anna", "Beispiel, Eva"}, {CStr(CType(desk21.DataBoundItem, DataRowView)("IDENT")), CStr(desk21.Cells("DSH0").Value)}.OrderBy(Function(n) n).ToArray())
 
         DropPerson(uc, "0000001", -1, Ctrl)
         Assert.Equal("4-1", DesksOf("0000001"))
@@ -274,13 +277,15 @@ Public Class RoomAssignmentTests
     <Fact>
     Public Sub ContextMenuDeletesADeskSharerAndAnEmployee()
         Dim uc As ucRaumZuw = Open(Sub(ds) AddDesk(ds, 2, 1, "0000004", "Fremd, Fritz"))
-        ClickMenu(uc, RowOf(uc, "Beispiel"), "DSH0")
-        Assert.Equal("0-0", DesksOf("0000004"))
+        ' desk 2-1 shows one of the two in the row, the other as desk sharer
+        Dim sharer As String = CStr(uc.dgRaum.Rows(RowOf(uc, "2-1 ")).Cells("DSH0").Value)
+        ClickMenu(uc, RowOf(uc, "2-1 "), "DSH0")
+        Assert.Equal("0-0", DesksOf(If(sharer = "Fremd, Fritz", "0000004", "0000002")))
+        Assert.Equal("2-1", DesksOf(If(sharer = "Fremd, Fritz", "0000002", "0000004")))
 
-        ClickMenu(uc, RowOf(uc, "Beispiel"), "CLEAR_ROOT")
-        Assert.Equal("0-0", DesksOf("0000002"))
-        Assert.Equal({"2-1 *** FREIER AP (Beispiel, Eva) ***", "2-2 *** FREIER AP (Neuer, Arbeitsplatz) ***"},
-                     Shown(uc).Where(Function(s) s.StartsWith("2-")).Select(Function(s) s.Replace(" ()", "")).ToArray())
+        ClickMenu(uc, RowOf(uc, "2-1 "), "CLEAR_ROOT")
+        Assert.Equal({"0-0", "0-0"}, {DesksOf("0000002"), DesksOf("0000004")})
+        Assert.StartsWith("2-1 *** FREIER AP (", Shown(uc)(RowOf(uc, "2-1 ")))
         Assert.Equal(2, TestHost.Messages.Count)
     End Sub
 
@@ -341,7 +346,11 @@ Public Class RoomAssignmentTests
 
     <Fact>
     Public Sub ContextMenuChangesTheRoomsDepartment()
-        Dim uc As ucRaumZuw = Open(Sub(ds) AddDesk(ds, 0, 0, "0000004", "Fremd, Fritz", abt:=2))
+        Dim uc As ucRaumZuw = Open(Sub(ds)
+                                       AddDesk(ds, 0, 0, "0000004", "Fremd, Fritz", abt:=2)
+                                       AddRoom3(ds)
+                                       AddDesk(ds, 3, 1, "0000005", "Alt, Anna")
+                                   End Sub)
         OnDialog(Sub(f)
                      Dim dlg As FChangeAbt = CType(f, FChangeAbt)
                      dlg.cmbAbteilung.SelectedValue = 2
@@ -350,6 +359,12 @@ Public Class RoomAssignmentTests
         ClickMenu(uc, RowOf(uc, "Beispiel"), "CHANGEABT")
         Assert.Equal(CLng(2), Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND ABT_ID = 2"))
         Assert.Equal(1, CInt(Value("SELECT ABT_ID FROM T_FM_BELEGPERS WHERE RAUMNR = 1")))
+        Assert.Equal({"1-1 Muster, Max ()", "3-1 Alt, Anna ()"}, Shown(uc))
+
+        ' with rooms ticked in the list, the ticked rooms change, not the one clicked
+        uc.dgRaum.Rows(RowOf(uc, "Alt, Anna")).Cells(uc.colSelected.Name).Value = True
+        ClickMenu(uc, RowOf(uc, "Muster"), "CHANGEABT")
+        Assert.Equal(2, CInt(Value("SELECT ABT_ID FROM T_FM_BELEGPERS WHERE RAUMNR = 3")))
         Assert.Equal({"1-1 Muster, Max ()"}, Shown(uc))
     End Sub
 
@@ -408,7 +423,7 @@ Public Class RoomAssignmentTests
         Dim r As Drawing.Rectangle = uc.dgRaum.GetCellDisplayRectangle(uc.colMit.Index, RowOf(uc, "Muster"), False)
         Raise(uc.dgRaum, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, r.X + 5, r.Y + 5, 0))
         Assert.True(uc.wbInfo.Visible)
-        Assert.Equal("Türschildnummer: E.001 Raumbuchnummer: E.001 Raumnutzung: Büro", uc.wbInfo.Controls(0).Text.Replace(vbCrLf, " "))
+        Assert.Equal("Türschildnummer: E.001 Raumbuchnummer: E.001 Raumnutzung: Büro", uc.wbInfo.Controls(0).Text)
         Raise(uc.dgRaum, "OnMouseLeave", EventArgs.Empty)
         Assert.False(uc.wbInfo.Visible)
     End Sub

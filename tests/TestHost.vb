@@ -60,7 +60,7 @@ Public Module TestHost
     End Function
 
     Public Function RepoDir() As String
-        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim dir As String = IO.Path.GetDirectoryName(GetType(TestHost).Assembly.Location)
         While Not IO.File.Exists(IO.Path.Combine(dir, "stubs", "host-settings.xml"))
             dir = IO.Path.GetDirectoryName(dir.TrimEnd(IO.Path.DirectorySeparatorChar))
         End While

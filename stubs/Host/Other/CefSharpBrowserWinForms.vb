@@ -44,10 +44,11 @@ Namespace CefSharpBrowserControls
 
         Public Property ScriptErrorsSuppressed As Boolean
 
-        ''' <summary>Rows and paragraphs become lines, cells are separated by blanks, tags are dropped.</summary>
+        ''' <summary>Rows and paragraphs become lines (a paragraph ending a cell only ends the cell), cells are separated by blanks, tags are dropped.</summary>
         Private Shared Function HtmlToText(html As String) As String
             Dim s As String = Regex.Replace(html, "<(head|script|style)[^>]*>.*?</\1>", "", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             s = Regex.Replace(s, "[\r\n]+", " ")
+            s = Regex.Replace(s, "</p>\s*</td>", "</td>", RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "<(br|/tr|/p|/div|/h\d)[^>]*>", vbCrLf, RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "</t[dh]>", " ", RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "<[^>]*>", "")

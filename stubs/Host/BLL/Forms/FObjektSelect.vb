@@ -45,6 +45,9 @@ Namespace TORTERIO.BLL
             dgObjekte.MultiSelect = False
             dgObjekte.SelectionMode = DataGridViewSelectionMode.FullRowSelect
             dgObjekte.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+            dgObjekte.AutoGenerateColumns = False
+            dgObjekte.Columns.Add(New DataGridViewTextBoxColumn With {.Name = "RKV_ID", .DataPropertyName = "RKV_ID", .HeaderText = "Objekt-Id"})
+            dgObjekte.Columns.Add(New DataGridViewTextBoxColumn With {.Name = "BEZ", .DataPropertyName = "BEZ", .HeaderText = "Bezeichnung"})
 
             cmdOK = New Button()
             cmdOK.Name = "cmdOK"
@@ -87,11 +90,7 @@ Namespace TORTERIO.BLL
             Next
             dt.AcceptChanges()
             dt.Columns.Remove("LIEGID")
-            dt.Columns("RKV_ID").ColumnName = "RKV_ID"
-            dt.Columns("BEZ").ColumnName = "BEZ"
             dgObjekte.DataSource = dt
-            dgObjekte.Columns("RKV_ID").HeaderText = "Objekt-Id"
-            dgObjekte.Columns("BEZ").HeaderText = "Bezeichnung"
         End Sub
 
         Protected Overrides Sub OnShown(e As EventArgs)
