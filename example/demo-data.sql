@@ -14,9 +14,8 @@
 --   Desk n of k desks (GewerkID 196) of a room sits at (x0 + s * (2n - 1) / (2k), y0 + s / 2).
 --   E.g. 100001-001-000-003 (36 m2, 4 desks): x 10.5 .. 16.5, y 0 .. 6; desk 1 at (11.25, 3).
 --
--- Versions: VERSION is set to the ID, since the room controls read the session value "GVERS" (the
--- VERSION column) as a version id. Detailed versions of both objects share their names, so the
--- combined version list of the site shows one Bestand and one plan entry.
+-- Versions: detailed versions of both objects share their names, so the combined version list of the
+-- site shows one Bestand and one plan entry.
 SET search_path = dbo, public;
 BEGIN;
 

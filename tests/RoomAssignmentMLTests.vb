@@ -234,13 +234,11 @@ Public Class RoomAssignmentMLTests
         OnDialog(Sub(f)
                      Dim dlg As FProzentAufteilung = CType(f, FProzentAufteilung)
                      Assert.Equal(2, dlg.dgAP.Rows.Count)
-                     For i As Integer = 0 To 1
-                         dlg.dgAP.CurrentCell = dlg.dgAP.Rows(i).Cells(dlg.colKosten.Index)
-                         dlg.dgAP.BeginEdit(False)
-                         dlg.dgAP.CurrentCell.Value = "KST-" & (i + 1)
-                         dlg.dgAP.CurrentCell = dlg.dgAP.Rows(i).Cells(dlg.colProzent.Index)
-                         dlg.dgAP.BeginEdit(False)
-                         dlg.dgAP.CurrentCell.Value = If(i = 0, 60D, 40D)
+                     For Each entry In {Tuple.Create(0, dlg.colKosten, "KST-1"), Tuple.Create(0, dlg.colProzent, "60"),
+                                        Tuple.Create(1, dlg.colKosten, "KST-2"), Tuple.Create(1, dlg.colProzent, "40")}
+                         dlg.dgAP.CurrentCell = dlg.dgAP.Rows(entry.Item1).Cells(entry.Item2.Index)
+                         dlg.dgAP.BeginEdit(True)
+                         dlg.dgAP.EditingControl.Text = entry.Item3
                      Next
                      dlg.cmdOK.PerformClick()
                  End Sub)

@@ -73,8 +73,9 @@ Public Class RoomAssignmentTests
         Return uc.dgRaum.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(uc.colAPlatz.Name).Value) & " " & CStr(r.Cells(uc.colMit.Name).Value)).ToArray()
     End Function
 
-    Private Shared Function RowOf(ByVal uc As ucRaumZuw, ByVal ident As String) As Integer
-        Return Array.FindIndex(Shown(uc), Function(s) s.Contains(ident))
+    ''' <summary>The first list row showing the text (a name, or a desk as "2-1 ").</summary>
+    Private Shared Function RowOf(ByVal uc As ucRaumZuw, ByVal text As String) As Integer
+        Return Array.FindIndex(Shown(uc), Function(s) s.Contains(text))
     End Function
 
     ''' <summary>Calls a protected On... method of a control, as the control does on user input.</summary>

@@ -18,14 +18,22 @@ Namespace TORTERIO
         End Sub
 
         ''' <summary>
-        ''' Under Mono a cell of an image column without a value is formatted from an empty text and throws while
-        ''' painting; the stand-in shows the column's Image, as the host's grid does.
+        ''' Under Mono, setting a cell of a row (row.Cells(name) = cell) inserts the new cell in front of the old one
+        ''' instead of replacing it, so the row's later cells move one column to the right; the stand-in removes the
+        ''' old cell, as the host's grid replaces it.
         ''' </summary>
-        Protected Overrides Sub OnCellFormatting(ByVal e As DataGridViewCellFormattingEventArgs)
-            MyBase.OnCellFormatting(e)
-            If e.Value Is Nothing AndAlso e.ColumnIndex >= 0 AndAlso TypeOf Columns(e.ColumnIndex) Is DataGridViewImageColumn Then
-                e.Value = CType(Columns(e.ColumnIndex), DataGridViewImageColumn).Image
-                e.FormattingApplied = True
+        Protected Overrides Sub OnRowsAdded(ByVal e As DataGridViewRowsAddedEventArgs)
+            MyBase.OnRowsAdded(e)
+            For i As Integer = e.RowIndex To e.RowIndex + e.RowCount - 1
+                AddHandler Rows(i).Cells.CollectionChanged, AddressOf RowCellsChanged
+            Next
+        End Sub
+
+        Private Sub RowCellsChanged(ByVal sender As Object, ByVal e As System.ComponentModel.CollectionChangeEventArgs)
+            Dim cells As DataGridViewCellCollection = CType(sender, DataGridViewCellCollection)
+            Dim cell As DataGridViewCell = TryCast(e.Element, DataGridViewCell)
+            If e.Action = System.ComponentModel.CollectionChangeAction.Add AndAlso cell IsNot Nothing AndAlso cells.Count > Columns.Count Then
+                cells.RemoveAt(cell.ColumnIndex + 1)
             End If
         End Sub
 
