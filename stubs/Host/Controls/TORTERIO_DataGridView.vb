@@ -22,10 +22,11 @@ Namespace TORTERIO
         ''' instead of replacing it, so the row's later cells move one column to the right; the stand-in removes the
         ''' old cell, as the host's grid replaces it.
         ''' </summary>
-        Protected Overrides Sub OnRowsAdded(ByVal e As DataGridViewRowsAddedEventArgs)
-            MyBase.OnRowsAdded(e)
-            For i As Integer = e.RowIndex To e.RowIndex + e.RowCount - 1
-                AddHandler Rows(i).Cells.CollectionChanged, AddressOf RowCellsChanged
+        Protected Overrides Sub OnDataBindingComplete(ByVal e As DataGridViewBindingCompleteEventArgs)
+            MyBase.OnDataBindingComplete(e)
+            For Each row As DataGridViewRow In Rows
+                RemoveHandler row.Cells.CollectionChanged, AddressOf RowCellsChanged
+                AddHandler row.Cells.CollectionChanged, AddressOf RowCellsChanged
             Next
         End Sub
 
@@ -35,6 +36,24 @@ Namespace TORTERIO
             If e.Action = System.ComponentModel.CollectionChangeAction.Add AndAlso cell IsNot Nothing AndAlso cells.Count > Columns.Count Then
                 cells.RemoveAt(cell.ColumnIndex + 1)
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Under Mono a combo box cell shows its value (e.g. a room type's ID), not the item's text; the stand-in shows
+        ''' the DisplayMember of the column's item with that value, as the host's grid does.
+        ''' </summary>
+        Protected Overrides Sub OnCellFormatting(ByVal e As DataGridViewCellFormattingEventArgs)
+            MyBase.OnCellFormatting(e)
+            Dim column As DataGridViewComboBoxColumn = If(e.ColumnIndex >= 0, TryCast(Columns(e.ColumnIndex), DataGridViewComboBoxColumn), Nothing)
+            Dim items As DataTable = If(column Is Nothing, Nothing, TryCast(column.DataSource, DataTable))
+            If e.FormattingApplied OrElse items Is Nothing OrElse e.Value Is Nothing OrElse column.DisplayMember = String.Empty Then Return
+            For Each item As DataRow In items.Rows
+                If item(column.ValueMember).ToString() = e.Value.ToString() Then
+                    e.Value = item(column.DisplayMember).ToString()
+                    e.FormattingApplied = True
+                    Return
+                End If
+            Next
         End Sub
 
         ''' <summary>

@@ -1,1 +1,0 @@
-' Stand-in for the host's business layer (TORTERIO.BLL).

@@ -1,1 +1,0 @@
-' Stand-in for the host's project and document structure (TORTERIO.XMLStructure).
