@@ -99,7 +99,7 @@ Partial Public Class ucRaumZuwML
     Private m_LastSearchText As String
     Private m_LastSerchColumnIndex As Integer
     Private m_AddingNew As Boolean
-    Private m_CommandCommitHandlerKey As String
+    Private m_CommandCommitHandlerKey As String = Guid.NewGuid.ToString
 
     Private Property IucRaumZuw_Dock As DockStyle Implements IucRaumZuw.Dock
         Get

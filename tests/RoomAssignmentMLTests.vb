@@ -120,9 +120,14 @@ Public Class RoomAssignmentMLTests
         Return e.ContextMenuStrip
     End Function
 
-    ''' <summary>Clicks the named item of a list row's context menu.</summary>
+    ''' <summary>A left click on a list row: it becomes the current and only selected row.</summary>
+    Private Shared Sub SelectRow(ByVal uc As ucRaumZuwML, ByVal row As Integer)
+        uc.dgRaum.CurrentCell = uc.dgRaum.Rows(row).Cells(uc.colTSNR.Index)
+    End Sub
+
+    ''' <summary>Clicks the named item of a list row's context menu (after a left click on the row).</summary>
     Private Shared Sub ClickMenu(ByVal uc As ucRaumZuwML, ByVal row As Integer, ByVal item As String)
-        uc.dgRaum.Rows(row).Selected = True
+        SelectRow(uc, row)
         Dim menu As ContextMenuStrip = ContextMenu(uc, row)
         Dim mi As ToolStripItem = menu.Items.Find(item, True).Single()
         If mi.Owner Is menu Then
@@ -159,8 +164,9 @@ Public Class RoomAssignmentMLTests
         Assert.Equal("freier Arbeitsplatz", Rows(uc)(3)("ZUST_INFO").ToString())
 
         ' a room selected in the drawing brings its first desk into view
+        Assert.False(uc.dgRaum.Rows(RowOf(uc, 2, 1)).Selected)
         DemoHost.SelectRooms(XMLDoc.CurrentXMLDoc, m_PlugIn, {TestHost.Room2})
-        Assert.Equal(RowOf(uc, 2, 1), uc.dgRaum.SelectedRows(0).Index)
+        Assert.True(uc.dgRaum.Rows(RowOf(uc, 2, 1)).Selected)
 
         ' one department, filtered by its sub-department
         m_PlugIn.cmbAbteilung.SelectedValue = 1
@@ -203,8 +209,6 @@ Public Class RoomAssignmentMLTests
     <Fact>
     Public Sub MovingContainerParksPlacesAndDeletes()
         Dim uc As ucRaumZuwML = Open()
-        uc.tsbShowUmzugscontainer.PerformClick()
-        Application.DoEvents()
         ' park Eva (2-1): dragged from the list, dropped on the container
         DropOn(uc.dgRaumContainer, Drawing.Point.Empty, StartDrag(uc, "m_doDragDrop", uc.dgRaum, RowOf(uc, 2, 1)))
         Assert.Equal("0000002", Value("SELECT SRC_PNR FROM T_FM_BELEGPERS_UMZC WHERE DELETED_DATE IS NULL"))
@@ -244,7 +248,7 @@ Public Class RoomAssignmentMLTests
                  End Sub)
         ClickCell(uc, uc.colZuw, RowOf(uc, 2, 1))
         Assert.Equal("KST-1", Value("SELECT KOSTEN_ID FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 1"))
-        Assert.Equal(40D, Value("SELECT AP_BEL_PROZ FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 2"))
+        Assert.Equal(40D, CDec(Value("SELECT AP_BEL_PROZ FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 2")))
         Dim row As DataRowView = Rows(uc)(RowOf(uc, 2, 1))
         Assert.Equal("KST-1", row("KOSTEN_ID").ToString())
         Assert.Equal("60,00", row("AP_BEL_PROZ").ToString())
@@ -307,7 +311,7 @@ Public Class RoomAssignmentMLTests
             Dim doc As XMLDoc = XMLDoc.CurrentXMLDoc
             Assert.Equal("AP_Tisch", uc.tscbSymbol.Text)
             Dim row As Integer = RowOf(uc, 1, 1)
-            uc.dgRaum.Rows(row).Selected = True
+            SelectRow(uc, row)
 
             ' a point outside the desk's room is refused
             uc.tsbPosAP.PerformClick()
@@ -324,11 +328,21 @@ Public Class RoomAssignmentMLTests
             Assert.True(doc.GraphDoc.GraphObjects.ContainsKey(pos.ToString()))
             Assert.False(doc.GraphDoc.IsAESuspended)
 
-            uc.dgRaum.Rows(row).Selected = True
+            SelectRow(uc, row)
             uc.tsbPosAPDelete.PerformClick()
             Assert.Equal("Die Positionen wurden erflogreich gelöscht.", TestHost.Messages.Last())
             Assert.Equal(0L, Value("SELECT count(*) FROM T_FM_BELEGPERS_AP_POSITION"))
             Assert.False(doc.GraphDoc.GraphObjects.ContainsKey(pos.ToString()))
+
+            ' again in the room assignment opened anew (another department chosen): desk 2-1 in the centre of room 2
+            m_PlugIn.cmbAbteilung.SelectedValue = 1
+            m_PlugIn.cmdRaumZuw.PerformClick()
+            uc = Current()
+            SelectRow(uc, RowOf(uc, 2, 1))
+            uc.tsbPosAP.PerformClick()
+            doc.GraphDoc.CommitPointCommand(New TORTERIOPoint(8.2, 2.7))
+            Assert.Equal(1L, Value("SELECT count(*) FROM T_FM_BELEGPERS_AP_POSITION WHERE RAUMNUMMER = '2' AND TISCHNUMMER = '1'"))
+            Assert.False(doc.GraphDoc.IsAESuspended)
             Done()
         Finally
             Markup.Core.Markup.Instance.Paletts.PalettsItems = Nothing
@@ -406,7 +420,12 @@ Public Class RoomAssignmentMLTests
 
     <Fact>
     Public Sub ContextMenuChangesDepartment()
-        Dim uc As ucRaumZuwML = Open(Sub(ds) TestHost.Insert(ds, "T_FM_ABTEILUNG", "ID", 2, "NAME", "Einkauf", "NAME_KURZ", "EK", "NAME_LANG", "Einkauf", "KOPF", 1, "RKV_ID", TestHost.ObjId))
+        ' a second department of the object, in use (Nina, without a room)
+        Dim uc As ucRaumZuwML = Open(Sub(ds)
+                                         TestHost.Insert(ds, "T_FM_ABTEILUNG", "ID", 2, "NAME", "Einkauf", "NAME_KURZ", "EK", "NAME_LANG", "Einkauf", "KOPF", 1, "RKV_ID", TestHost.ObjId)
+                                         TestHost.Insert(ds, "T_FM_BELEGPERS", "VERSION_ID", 2, "ABT_ID", 2, "PNR", "0000003", "DVERNR", "1", "IDENT", "Neu, Nina",
+                                                         "APFREI", False, "RAUMNR", 0, "DESK", 0, "RKV_ID", TestHost.ObjId, "RKV_LEN", 10)
+                                     End Sub)
         OnDialog(Sub(f)
                      Dim dlg As FChangeAbt = CType(f, FChangeAbt)
                      dlg.cmbAbteilung.SelectedValue = 2
