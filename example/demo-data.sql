@@ -207,4 +207,12 @@ FROM (VALUES ('001', '000-001', 'FI', '*', false), ('001', '000-002', 'FI', '*',
 JOIN T_FM_ABTEILUNG a ON a.RKV_ID = '100001-' || g.obj AND a.NAME_KURZ = g.abt
 JOIN T_FM_VERSION v ON v.BER_ID = 1 AND v.RKV_ID = '100001' AND (g.vk = '*' OR v.BESTAND = (g.vk = 'B'));
 
+-- floor-level occupancy (BER_ID 3): the rooms each department may use at most ("Max. Fläche" in the info panel)
+INSERT INTO T_FM_BELEGFLAECHE (BELEG_ID, BER_ID, VERS_ID, RKV_ID, vermietet, CRUID, CRDAT, CHUID, CHDAT)
+SELECT a.ID, 3, v.ID, q.RKV_ID, false, 1, localtimestamp, 1, localtimestamp
+FROM QRR_RAUM q JOIN T_FM_ABTEILUNG a ON a.RKV_ID = left(q.RKV_ID, 10)
+ AND a.NAME_KURZ = CASE substr(q.RKV_ID, 8, 7) WHEN '001-000' THEN 'FI' WHEN '001-001' THEN 'PE' WHEN '002-000' THEN 'BW' ELSE 'IT' END
+JOIN T_FM_VERSION v ON v.BER_ID = 3 AND v.RKV_ID = '100001'
+WHERE q.RKV_ID LIKE '100001-%';
+
 COMMIT;
