@@ -71,68 +71,31 @@ Public Class FProzentAufteilung
         Me.colProzent.Name = "colProzent"
         Me.colProzent.DefaultCellStyle.Format = "N2"
 
-        Me.dgAP.AutoGenerateColumns = False
         Me.dgAP.AllowUserToAddRows = False
         Me.dgAP.AllowUserToDeleteRows = False
-        Me.dgAP.RowHeadersWidth = 24
-        Me.dgAP.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colDesk, Me.colMit, Me.colKosten, Me.colProzent})
-        Me.dgAP.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgAP.Name = "dgAP"
-
-        Me.cmdOK.Anchor = System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right
-        Me.cmdOK.Location = New System.Drawing.Point(296, 8)
-        Me.cmdOK.Name = "cmdOK"
-        Me.cmdOK.Size = New System.Drawing.Size(90, 25)
-        Me.cmdOK.Text = "OK"
-        Me.cmdCancel.Anchor = System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right
-        Me.cmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.cmdCancel.Location = New System.Drawing.Point(392, 8)
-        Me.cmdCancel.Name = "cmdCancel"
-        Me.cmdCancel.Size = New System.Drawing.Size(90, 25)
-        Me.cmdCancel.Text = "Abbrechen"
-
-        Me.panButtons.Controls.Add(Me.cmdOK)
-        Me.panButtons.Controls.Add(Me.cmdCancel)
-        Me.panButtons.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.panButtons.Name = "panButtons"
-        Me.panButtons.Size = New System.Drawing.Size(490, 41)
-
-        Me.ClientSize = New System.Drawing.Size(490, 300)
-        Me.Controls.Add(Me.dgAP)
-        Me.Controls.Add(Me.panButtons)
-        Me.CancelButton = Me.cmdCancel
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        LayoutGridDialog(Me, Me.dgAP, New System.Windows.Forms.DataGridViewColumn() {Me.colDesk, Me.colMit, Me.colKosten, Me.colProzent},
+                         Me.panButtons, Me.cmdOK, Me.cmdCancel, 300)
         Me.Name = "FProzentAufteilung"
         Me.Text = "Kostenstellen zuweisen"
         Me.ResumeLayout(False)
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOK.Click
-        dgAP.EndEdit()
-        BindingContext(m_dtAP).EndCurrentEdit()
+        SaveGridRows(Me, dgAP, m_dtAP, "Fehler beim Speichern der Kostenstellen!", AddressOf SaveRow)
+    End Sub
 
-        ' With no current user the change is stamped with user id 0.
-        Dim uid As Integer = 0
-        If DRARALIOSecurityProvider.CurrentUser IsNot Nothing Then uid = DRARALIOSecurityProvider.CurrentUser.ID
-
-        Try
-            For Each dr As DataRow In m_dtAP.Rows
-                If dr.RowState = DataRowState.Modified Then
-                    m_ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET KOSTEN_ID=@kst, AP_BEL_PROZ=@proz, CHUID=@uid, CHDAT=GetDate() WHERE ROW_ID=@rowid",
-                                          m_ds.GetNewParameter("@kst", dr("KOSTEN_ID")),
-                                          m_ds.GetNewParameter("@proz", dr("AP_BEL_PROZ")),
-                                          m_ds.GetNewParameter("@uid", uid),
-                                          m_ds.GetNewParameter("@rowid", dr("ROW_ID")))
-                End If
-            Next
-            m_dtAP.AcceptChanges()
-            Me.DialogResult = System.Windows.Forms.DialogResult.OK
-        Catch ex As Exception
-            LogHandler.ShowError(GetType(FProzentAufteilung), "Fehler beim Speichern der Kostenstellen!" & vbNewLine & ex.Message, ex)
-        End Try
+    Private Sub SaveRow(ByVal dr As DataRow)
+        If dr.RowState = DataRowState.Modified Then
+            ' With no current user the change is stamped with user id 0.
+            Dim uid As Integer = 0
+            If DRARALIOSecurityProvider.CurrentUser IsNot Nothing Then uid = DRARALIOSecurityProvider.CurrentUser.ID
+            m_ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET KOSTEN_ID=@kst, AP_BEL_PROZ=@proz, CHUID=@uid, CHDAT=GetDate() WHERE ROW_ID=@rowid",
+                                  m_ds.GetNewParameter("@kst", dr("KOSTEN_ID")),
+                                  m_ds.GetNewParameter("@proz", dr("AP_BEL_PROZ")),
+                                  m_ds.GetNewParameter("@uid", uid),
+                                  m_ds.GetNewParameter("@rowid", dr("ROW_ID")))
+        End If
     End Sub
 
     Private Sub dgAP_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgAP.DataError

@@ -45,7 +45,27 @@ Namespace TORTERIO.TORTERIO2DEngine.TORTERIODocuments
         Public Property RotationNullPoint As New TORTERIOPoint
     End Class
 
+    ''' <summary>Suspending of the automatic updates (AE), counted; shared by ISHGDocument and XMLDoc.</summary>
+    Public MustInherit Class AESuspendable
+        Private m_AESuspendCount As Integer
+
+        Public Sub SuspendAE()
+            m_AESuspendCount += 1
+        End Sub
+
+        Public Sub ResumeAE()
+            If m_AESuspendCount > 0 Then m_AESuspendCount -= 1
+        End Sub
+
+        Public ReadOnly Property IsAESuspended As Boolean
+            Get
+                Return m_AESuspendCount > 0
+            End Get
+        End Property
+    End Class
+
     Public Class ISHGDocument
+        Inherits AESuspendable
 
         Public Enum DrawCommands
             Abort
@@ -69,7 +89,6 @@ Namespace TORTERIO.TORTERIO2DEngine.TORTERIODocuments
         Private ReadOnly m_CommandHandlers As New List(Of KeyValuePair(Of String, CommandCommitAbort))
         Private m_ActiveCommand As DrawCommands
         Private m_CMDActive As Boolean
-        Private m_AESuspendCount As Integer
 
         ''' <summary>Raised by NotifySubscribers unless DropNotifySubscribers is set (e may be Nothing).</summary>
         Public Event Changed(ByVal sender As Object, ByVal e As EventArgs)
@@ -181,20 +200,6 @@ Namespace TORTERIO.TORTERIO2DEngine.TORTERIODocuments
             If DropNotifySubscribers Then Return
             RaiseEvent Changed(If(sender, Me), e)
         End Sub
-
-        Public Sub SuspendAE()
-            m_AESuspendCount += 1
-        End Sub
-
-        Public Sub ResumeAE()
-            If m_AESuspendCount > 0 Then m_AESuspendCount -= 1
-        End Sub
-
-        Public ReadOnly Property IsAESuspended As Boolean
-            Get
-                Return m_AESuspendCount > 0
-            End Get
-        End Property
 #End Region
 
 #Region "Commands"

@@ -5,8 +5,8 @@ Imports TORTERIO.TORTERIO2DEngine.TORTERIODocuments
 
 Namespace TORTERIO.XMLStructure.XMLDocument
     Public Class XMLDoc
+        Inherits AESuspendable
         Private Shared s_MainXMLDoc As XMLDoc
-        Private m_AESuspendCount As Integer
 
         ''' <summary>The drawing shown by the host.</summary>
         Public Shared Property CurrentXMLDoc As XMLDoc
@@ -47,19 +47,5 @@ Namespace TORTERIO.XMLStructure.XMLDocument
 
         ''' <summary>Themes (ISHTheme) by name.</summary>
         Public ReadOnly Property Themes As New TORTERIOHashArrayList
-
-        Public Sub SuspendAE()
-            m_AESuspendCount += 1
-        End Sub
-
-        Public Sub ResumeAE()
-            If m_AESuspendCount > 0 Then m_AESuspendCount -= 1
-        End Sub
-
-        Public ReadOnly Property IsAESuspended As Boolean
-            Get
-                Return m_AESuspendCount > 0
-            End Get
-        End Property
     End Class
 End Namespace

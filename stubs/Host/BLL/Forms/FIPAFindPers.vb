@@ -18,10 +18,7 @@ Namespace TORTERIO.BLL.Forms
             Me.Size = New Size(640, 420)
             Me.StartPosition = FormStartPosition.CenterScreen
 
-            Dim lbl As New Label()
-            lbl.Text = "Name:"
-            lbl.AutoSize = True
-            lbl.Location = New Point(8, 12)
+            Dim lbl As Label = NewNameLabel()
 
             txtName = New TextBox()
             txtName.Name = "txtName"
@@ -33,7 +30,36 @@ Namespace TORTERIO.BLL.Forms
             cmdSearch.Text = "Suchen"
             cmdSearch.Location = New Point(370, 7)
 
-            dgPersons = New DataGridView()
+            dgPersons = NewPersonGrid()
+
+            Me.Controls.AddRange(New Control() {lbl, txtName, cmdSearch, dgPersons})
+            Me.AcceptButton = cmdSearch
+        End Sub
+
+        Private Sub cmdSearch_Click(sender As Object, e As EventArgs) Handles cmdSearch.Click
+            Try
+                Dim sql As String = PersonQuery & "WHERE upper(IDENT) LIKE @name OR upper(FNAM) LIKE @name OR upper(VNAM) LIKE @name " &
+                    "ORDER BY IDENT, PNR"
+                dgPersons.DataSource = m_ds.RunQuery(sql, m_ds.GetNewParameter("@name", "%" & txtName.Text.Trim().ToUpper() & "%"))
+            Catch ex As Exception
+                MessageBox.Show(Me, "Fehler bei der Personensuche." & vbNewLine & ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
+        End Sub
+
+        Friend Const PersonQuery As String = "SELECT PNR, DVERNR, rtrim(IDENT) AS IDENT, rtrim(FNAM) AS FNAM, rtrim(VNAM) AS VNAM, DSTNRK, DSTNRZK " &
+            "FROM T_FMS_PERSON "
+
+        Friend Shared Function NewNameLabel() As Label
+            Dim lbl As New Label()
+            lbl.Text = "Name:"
+            lbl.AutoSize = True
+            lbl.Location = New Point(8, 12)
+            Return lbl
+        End Function
+
+        ''' <summary>The read-only person grid (whole rows) under the name box, here and in PersonSelector.</summary>
+        Friend Shared Function NewPersonGrid() As DataGridView
+            Dim dgPersons As New DataGridView()
             dgPersons.Name = "dgPersons"
             dgPersons.Location = New Point(8, 38)
             dgPersons.Size = New Size(608, 330)
@@ -44,20 +70,7 @@ Namespace TORTERIO.BLL.Forms
             dgPersons.RowHeadersVisible = False
             dgPersons.SelectionMode = DataGridViewSelectionMode.FullRowSelect
             dgPersons.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
-
-            Me.Controls.AddRange(New Control() {lbl, txtName, cmdSearch, dgPersons})
-            Me.AcceptButton = cmdSearch
-        End Sub
-
-        Private Sub cmdSearch_Click(sender As Object, e As EventArgs) Handles cmdSearch.Click
-            Try
-                Dim sql As String = "SELECT PNR, DVERNR, rtrim(IDENT) AS IDENT, rtrim(FNAM) AS FNAM, rtrim(VNAM) AS VNAM, DSTNRK, DSTNRZK " &
-                    "FROM T_FMS_PERSON WHERE upper(IDENT) LIKE @name OR upper(FNAM) LIKE @name OR upper(VNAM) LIKE @name " &
-                    "ORDER BY IDENT, PNR"
-                dgPersons.DataSource = m_ds.RunQuery(sql, m_ds.GetNewParameter("@name", "%" & txtName.Text.Trim().ToUpper() & "%"))
-            Catch ex As Exception
-                MessageBox.Show(Me, "Fehler bei der Personensuche." & vbNewLine & ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            End Try
-        End Sub
+            Return dgPersons
+        End Function
     End Class
 End Namespace

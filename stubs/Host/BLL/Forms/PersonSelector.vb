@@ -51,8 +51,7 @@ Namespace TORTERIO.BLL.Persons
         End Property
 
         Public Function ShowSelector(owner As IWin32Window) As DialogResult
-            Dim dt As DataTable = m_ds.RunQuery("SELECT PNR, DVERNR, rtrim(IDENT) AS IDENT, rtrim(FNAM) AS FNAM, rtrim(VNAM) AS VNAM, DSTNRK, DSTNRZK " &
-                                                "FROM T_FMS_PERSON ORDER BY IDENT, PNR")
+            Dim dt As DataTable = m_ds.RunQuery(Forms.FIPAFindPers.PersonQuery & "ORDER BY IDENT, PNR")
             m_View = dt.DefaultView
 
             m_Form = New Form()
@@ -60,28 +59,15 @@ Namespace TORTERIO.BLL.Persons
             m_Form.Size = New Size(640, 460)
             m_Form.StartPosition = FormStartPosition.CenterParent
 
-            Dim lbl As New Label()
-            lbl.Text = "Name:"
-            lbl.AutoSize = True
-            lbl.Location = New Point(8, 12)
+            Dim lbl As Label = Forms.FIPAFindPers.NewNameLabel()
 
             txtFilter = New TextBox()
             txtFilter.Name = "txtFilter"
             txtFilter.Location = New Point(60, 8)
             txtFilter.Width = 300
 
-            dgPersons = New DataGridView()
-            dgPersons.Name = "dgPersons"
-            dgPersons.Location = New Point(8, 38)
-            dgPersons.Size = New Size(608, 330)
-            dgPersons.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Bottom
-            dgPersons.ReadOnly = True
-            dgPersons.AllowUserToAddRows = False
-            dgPersons.AllowUserToDeleteRows = False
-            dgPersons.RowHeadersVisible = False
-            dgPersons.SelectionMode = DataGridViewSelectionMode.FullRowSelect
+            dgPersons = Forms.FIPAFindPers.NewPersonGrid()
             dgPersons.MultiSelect = m_MaxSelection > 1
-            dgPersons.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
             dgPersons.DataSource = m_View
 
             Dim cmdOK As New Button()
