@@ -11,7 +11,12 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.conso
 out=tests/results
 mkdir -p "$out"
 rm -f "$out/results.xml" "$out/results.xml.ok"
-timeout 2400 xvfb-run -a mono "$runner" tests/bin/Debug/net48/GarlaRen.Tests.dll -parallel none -noshadow -noappdomain -xml "$out/results.xml" "$@" | tee "$out/console.txt"
+run_tests() {
+  timeout 1200 xvfb-run -a mono "$runner" tests/bin/Debug/net48/GarlaRen.Tests.dll -parallel none -noshadow -noappdomain -xml "$out/results.xml" "$@" | tee "$out/console.txt"
+}
+run_tests "$@"
+# Mono's native side (libgdiplus) now and then aborts the whole run; then it runs once more.
+[ -f "$out/results.xml" ] || { echo "The test run ended without results; running it again."; run_tests "$@"; }
 python3 - "$out/results.xml" <<'PY'
 import sys, xml.etree.ElementTree as ET
 try:
