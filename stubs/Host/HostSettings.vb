@@ -47,13 +47,6 @@ Namespace TORTERIO
             Return Nothing
         End Function
 
-        ''' <summary>Attribute value of the first element matching the XPath, or Nothing.</summary>
-        Public Shared Function Value(xpath As String, attribute As String) As String
-            Dim node As XmlElement = TryCast(Document.SelectSingleNode(xpath), XmlElement)
-            If node Is Nothing OrElse Not node.HasAttribute(attribute) Then Return Nothing
-            Return node.GetAttribute(attribute).Replace("{PGPORT}", PgPort)
-        End Function
-
         Public Shared Function Nodes(xpath As String) As XmlNodeList
             Return Document.SelectNodes(xpath)
         End Function

@@ -24,6 +24,8 @@ Namespace TORTERIO.XMLStructure
             "^\s*UPDATE\s+(?<t>[\w.]+)\s+SET\s+(?<set>.+?)\s+FROM\s+(?<from>[\w.]+)(?:\s+(?:AS\s+)?(?!INNER\b|JOIN\b)(?<alias>\w+))?" &
             "\s+(?:INNER\s+)?JOIN\s+(?<join>.+?)\s+ON\s+(?<on>.+?)(?:\s+WHERE\s+(?<where>.+?))?\s*(?<end>;?\s*)$",
             RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        Private Shared s_BooleanColumns As ICollection(Of String)
+        Private Shared s_BooleanAssignment As Regex
 
         Public Shared Function Rewrite(ByVal sql As String, ByVal booleanColumns As ICollection(Of String)) As String
             If String.IsNullOrEmpty(sql) Then Return sql
@@ -37,14 +39,22 @@ Namespace TORTERIO.XMLStructure
             text = s_Bracket.Replace(text, "$1")
             text = RewriteConvert(text)
             If booleanColumns IsNot Nothing AndAlso booleanColumns.Count > 0 Then
-                Dim names As String = String.Join("|", booleanColumns.Select(Function(c) Regex.Escape(c)))
-                text = Regex.Replace(text, "(?<![@\w])(" & names & ")(\s*=\s*)([-+]?\d+)\b",
-                                     Function(m) m.Groups(1).Value & m.Groups(2).Value & If(CLng(m.Groups(3).Value) <> 0, "true", "false"),
-                                     RegexOptions.IgnoreCase)
+                text = BooleanAssignment(booleanColumns).Replace(text, Function(m) m.Groups(1).Value & m.Groups(2).Value &
+                                                                                 If(CLng(m.Groups(3).Value) <> 0, "true", "false"))
             End If
             text = RewriteUpdateJoin(text)
 
             Return s_Masked.Replace(text, Function(m) literals(CInt(m.Groups(1).Value)))
+        End Function
+
+        ''' <summary>"column = integer" for the boolean columns; built once per column set (the data source keeps one).</summary>
+        Private Shared Function BooleanAssignment(ByVal booleanColumns As ICollection(Of String)) As Regex
+            If booleanColumns IsNot s_BooleanColumns Then
+                Dim names As String = String.Join("|", booleanColumns.Select(Function(c) Regex.Escape(c)))
+                s_BooleanAssignment = New Regex("(?<![@\w])(" & names & ")(\s*=\s*)([-+]?\d+)\b", RegexOptions.IgnoreCase)
+                s_BooleanColumns = booleanColumns
+            End If
+            Return s_BooleanAssignment
         End Function
 
         ''' <summary>CONVERT(type, x[, style]) -> CAST(x AS type); to a date with dbo.convert_datetime (NULL for blank text).</summary>

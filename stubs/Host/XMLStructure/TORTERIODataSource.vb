@@ -45,23 +45,13 @@ Namespace TORTERIO.XMLStructure
         End Sub
 
         Public Function RunQuery(ByVal sql As String, ByVal ParamArray params() As DbParameter) As DataTable
-            Dim table As New DataTable
-            OpenConnection()
-            Try
-                Using cmd As DbCommand = CreateCommand(sql, params)
-                    Try
-                        Dim da As New CompatDataAdapter
-                        da.SelectCommand = cmd
-                        da.Fill(table)
-                    Finally
-                        ' The caller's parameters may be used again in another command.
-                        cmd.Parameters.Clear()
-                    End Try
-                End Using
-            Finally
-                CloseConnection()
-            End Try
-            Return table
+            Return Execute(sql, params, Function(cmd)
+                                            Dim table As New DataTable
+                                            Dim da As New CompatDataAdapter
+                                            da.SelectCommand = cmd
+                                            da.Fill(table)
+                                            Return table
+                                        End Function)
         End Function
 
         ''' <summary>
@@ -87,18 +77,7 @@ Namespace TORTERIO.XMLStructure
         End Function
 
         Public Function ExcecuteNonQuery(ByVal sql As String, ByVal ParamArray params() As DbParameter) As Integer
-            OpenConnection()
-            Try
-                Using cmd As DbCommand = CreateCommand(sql, params)
-                    Try
-                        Return cmd.ExecuteNonQuery()
-                    Finally
-                        cmd.Parameters.Clear()
-                    End Try
-                End Using
-            Finally
-                CloseConnection()
-            End Try
+            Return Execute(sql, params, Function(cmd) cmd.ExecuteNonQuery())
         End Function
 
         ''' <summary>
@@ -121,15 +100,27 @@ Namespace TORTERIO.XMLStructure
             Return New CompatDataAdapter()
         End Function
 
-        Private Function CreateCommand(ByVal sql As String, ByVal params() As DbParameter) As DbCommand
-            Dim cmd As DbCommand = m_Connection.CreateCommand()
-            cmd.CommandText = sql
-            If params IsNot Nothing Then
-                For Each p As DbParameter In params
-                    If p IsNot Nothing Then cmd.Parameters.Add(p)
-                Next
-            End If
-            Return cmd
+        ''' <summary>Runs one command of sql with params on the opened connection.</summary>
+        Private Function Execute(Of T)(ByVal sql As String, ByVal params() As DbParameter, ByVal run As Func(Of DbCommand, T)) As T
+            OpenConnection()
+            Try
+                Using cmd As DbCommand = m_Connection.CreateCommand()
+                    cmd.CommandText = sql
+                    If params IsNot Nothing Then
+                        For Each p As DbParameter In params
+                            If p IsNot Nothing Then cmd.Parameters.Add(p)
+                        Next
+                    End If
+                    Try
+                        Return run(cmd)
+                    Finally
+                        ' The caller's parameters may be used again in another command.
+                        cmd.Parameters.Clear()
+                    End Try
+                End Using
+            Finally
+                CloseConnection()
+            End Try
         End Function
 
         ''' <summary>Names (lower case) of the boolean columns of the database, read once; used by the rewrite.</summary>

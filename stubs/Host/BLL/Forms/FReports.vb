@@ -68,8 +68,8 @@ Namespace TORTERIO.BLL.DRARALIO
     Public Class FReports
         Inherits Form
 
-        ' Report names of the stand-in: a name with "gruppiert" runs the "getraumlistegrouped" user object (by direction
-        ' when it names "Direktion"), one with "sortiert" runs "getraumlistesortet", all start from "getraumliste".
+        ' Report names of the stand-in; the handler of UpdateReportDataSetEvent reads them ("gruppiert", "Direktion",
+        ' "sortiert") to choose the plug-in's user objects.
         Private Shared ReadOnly ReportNames As String() = {
             "Raumliste Detail",
             "Raumliste gruppiert nach Abteilung",
@@ -77,11 +77,6 @@ Namespace TORTERIO.BLL.DRARALIO
             "Raumliste sortiert"}
 
         Private ReadOnly m_ID As Guid = Guid.NewGuid()
-        Private m_ReportsPath As String
-        Private m_Category As String
-        Private m_Connection As IDbConnection
-        Private m_UserName As String
-        Private m_Style As ReportWindowStyle
         Private m_ObjectList As String()
         Private m_SelectedObjects As String
         Private m_Shown As Boolean
@@ -99,7 +94,7 @@ Namespace TORTERIO.BLL.DRARALIO
         Public Event RestoreReportWindows As EventHandler
         ''' <summary>Raised after a report was chosen, before its data is loaded (the caller sets ReportParameters).</summary>
         Public Event ReportNameChangedEvent As EventHandler
-        ''' <summary>Raised after the report's data was loaded through the user objects; a handler may refresh it.</summary>
+        ''' <summary>Raised to load the chosen report's data: the handler fills ReportData (the plug-in through its user objects).</summary>
         Public Event UpdateReportDataSetEvent As UpdateReportDataSetEventHandler
 
         ''' <param name="category">Report group shown ("BELEG").</param>
@@ -107,13 +102,8 @@ Namespace TORTERIO.BLL.DRARALIO
         ''' <param name="selectedObjects">The selected room ids (quoted).</param>
         Public Sub New(reportsPath As String, category As String, objectList As String(), connection As IDbConnection,
                        selectedObjects As String(), userName As String, style As ReportWindowStyle)
-            m_ReportsPath = reportsPath
-            m_Category = category
             m_ObjectList = objectList
-            m_Connection = connection
             m_SelectedObjects = If(selectedObjects Is Nothing, "", String.Join(",", selectedObjects))
-            m_UserName = userName
-            m_Style = style
 
             Me.Text = "Berichte - " & category
             Me.Size = New Size(900, 560)
