@@ -394,11 +394,8 @@ Partial Public Class BelegMan
     Private Sub cmbDBelegVersion_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbDBelegVersion.SelectedValueChanged
         If m_EnableEvents Then
             My.Settings.DBelegVersion = Me.cmbDBelegVersion.SelectedValue
-            ' UpdateVersionData runs after UpdateFormContent. Anything in UpdateFormContent
-            ' that reads SessionDVersList or SessionDVersSQL therefore still sees the previous
-            ' version's values.
-            UpdateFormContent(UpdateEventSourceEnum.DVers)
             UpdateVersionData()
+            UpdateFormContent(UpdateEventSourceEnum.DVers)
             BelMan_Service.Beleg_AP_ScriptHandler?.OnXmlDocChanged(XMLDoc.CurrentXMLDoc, m_dssql, Me.AllowWriteD, DVersIDs)
             BELDataProvider.Instance.PublishAllIntDetail(DVersIDs, Me.AllowReadD, Me.m_SecPolicy.GroupLevel, True, "")
             M_InfoPanel.UpdateInfoPanel(Me.AbtIDObjectDependend, Me.PlugInManager, Me.m_dssql)

@@ -318,17 +318,6 @@ Partial Public Class BelegMan
     End Sub
 
     Private Sub cmbGBelegVersion_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbGBelegVersion.SelectedValueChanged
-        If Me.m_EnableEvents Then
-            My.Settings.GBelegVersion = CInt(Me.cmbGBelegVersion.SelectedValue)
-            My.Settings.Save()
-            BELDataProvider.Instance.PublishAllIntGrob(CInt(Me.cmbGBelegVersion.SelectedValue), AllowReadD, True, "")
-            M_InfoPanel.UpdateInfoPanel(AbtIDObjectDependend, PlugInManager, m_dssql)
-            FillAbtCombo(True)
-            If Not m_ucGBeleg Is Nothing Then
-                m_ucGBeleg.Bestand = GVersBestand
-                m_ucGBeleg.GBelegVersion = CInt(Me.cmbGBelegVersion.SelectedValue)
-            End If
-        End If
         Try
             ' Nothing and the -1 placeholder both clear the session values. Errors here are
             ' ignored.
@@ -342,6 +331,17 @@ Partial Public Class BelegMan
 
         Catch ex As Exception
         End Try
+        If Me.m_EnableEvents Then
+            My.Settings.GBelegVersion = CInt(Me.cmbGBelegVersion.SelectedValue)
+            My.Settings.Save()
+            BELDataProvider.Instance.PublishAllIntGrob(CInt(Me.cmbGBelegVersion.SelectedValue), AllowReadD, True, "")
+            M_InfoPanel.UpdateInfoPanel(AbtIDObjectDependend, PlugInManager, m_dssql)
+            FillAbtCombo(True)
+            If Not m_ucGBeleg Is Nothing Then
+                m_ucGBeleg.Bestand = GVersBestand
+                m_ucGBeleg.GBelegVersion = CInt(Me.cmbGBelegVersion.SelectedValue)
+            End If
+        End If
     End Sub
 
     Private Sub GBelegVersionInEditControlChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)

@@ -108,7 +108,6 @@ Public Class MainScreenTests
         Assert.Equal(4, GarlaRen.My.Settings.GBelegVersion)
         plugIn.cmbDBelegVersion.SelectedValue = "3"
         Assert.Equal("3", GarlaRen.My.Settings.DBelegVersion)
-        plugIn.cmdRefreshAbtList.PerformClick()
         Assert.Equal({"Bitte wählen... (1)", "Einkauf und Lager (EK)"}, ComboTexts(plugIn.cmbAbteilung))
 
         ' Without "only used" every department of the object; "Aktualisieren" reads them again.
@@ -116,6 +115,11 @@ Public Class MainScreenTests
         plugIn.cmbDBelegVersion.SelectedValue = "2"
         plugIn.chkAbt.Checked = False
         Assert.Equal({"Bitte wählen... (3)", "Archiv (AR)", "Controlling (CO)", "Einkauf und Lager (EK)"}, ComboTexts(plugIn.cmbAbteilung))
+        ' The grid of the chosen department follows the detailed version at once.
+        plugIn.cmbAbteilung.SelectedValue = 2
+        Assert.Empty(GridRows(plugIn))
+        plugIn.cmbDBelegVersion.SelectedValue = "3"
+        Assert.Equal({"Neu, Nina||||"}, GridRows(plugIn))
 
         ' The remembered detail version is chosen again when the drawing is loaded anew.
         plugIn.cmbDBelegVersion.SelectedValue = "3"
@@ -236,6 +240,7 @@ Public Class MainScreenTests
         TestHost.Insert(ds, "T_FM_BELEGFLAECHE", "BELEG_ID", 1, "BER_ID", 3, "VERS_ID", 5, "RKV_ID", "900001-001-E00")
         TestHost.Insert(ds, "T_FM_BELEGFLAECHE", "BELEG_ID", 1, "BER_ID", 1, "VERS_ID", 1, "RKV_ID", TestHost.Room1)
         TestHost.Insert(ds, "T_FM_BELEGFLAECHE", "BELEG_ID", 1, "BER_ID", 1, "VERS_ID", 1, "RKV_ID", upper)
+        TestHost.Insert(ds, "T_FM_VERSION", "ID", 4, "NAME", "Grob Plan", "VERSION", 4, "BER_ID", 1, "RKV_ID", TestHost.LiegId, "BESTAND", False)
         Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
         plugIn.cmbAbteilung.SelectedValue = 1
         DemoHost.SelectRooms(XMLDoc.CurrentXMLDoc, plugIn, {TestHost.Room1, room3})
@@ -248,6 +253,11 @@ Public Class MainScreenTests
         Assert.Equal({"Controlling", Format(75, "N2"), Format(60, "N2"), Format(15, "N2"), Format(45, "N2")},
                      {"ABT", "MAXAREA", "USEDAREA", "LEFTAREA", "SELECTEDAREA"}.Select(Function(c) CStr(row(c))).ToArray())
         Assert.Equal(Color.Blue, info.dgInfo.Rows(0).Cells(info.colLeftArea.Name).Style.ForeColor)
+
+        ' Another rough version without Controlling's rough rooms: the figures follow at once.
+        plugIn.cmbGBelegVersion.SelectedValue = 4
+        row = CType(info.dgInfo.DataSource, DataTable).Rows.Cast(Of DataRow)().Single()
+        Assert.Equal({Format(50, "N2"), Format(25, "N2")}, {"USEDAREA", "LEFTAREA"}.Select(Function(c) CStr(row(c))).ToArray())
 
         ' The placeholder department removes the panel.
         plugIn.cmbAbteilung.SelectedValue = -1
