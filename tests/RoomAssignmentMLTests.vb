@@ -375,8 +375,11 @@ Public Class RoomAssignmentMLTests
 
     <Fact>
     Public Sub ContextMenuDeletesDissolvesAndAppendsDesks()
-        Dim uc As ucRaumZuwML = Open()
+        Dim uc As ucRaumZuwML = Open(Sub(ds) TestHost.Insert(ds, "T_FM_BELEGFLAECHE", "BELEG_ID", 1, "BER_ID", 1, "VERS_ID", 1, "RKV_ID", TestHost.Room1))
         OnDialog(Sub(f) f.Close())   ' the cost-centre split that follows each of these
+        ' the rough occupancy of room 1 in the chosen rough version
+        ClickMenu(uc, RowOf(uc, 1, 1), "ROOM_GBELEG")
+        Assert.Equal(0L, Value("SELECT count(*) FROM T_FM_BELEGFLAECHE"))
         ' a desk share on 1-1
         ClickMenu(uc, RowOf(uc, 1, 1), "APPENDDESKSHARING")
         Assert.Equal(2L, Value("SELECT count(*) FROM T_FM_BELEGPERS WHERE RAUMNR = 1 AND DESK = 1"))

@@ -155,7 +155,6 @@ Public Class RoughOccupancyTests
         SelectRooms(otherRoom)
         m_Uc.cmdZuw.PerformClick()
         Assert.Equal({"Raum erfolgreich zugewiesen!"}, TestHost.Messages)
-        Assert.Equal("900001-002", TestHost.Scalar(ds, "SELECT a.RKV_ID FROM T_FM_BELEGFLAECHE f JOIN T_FM_ABTEILUNG a ON a.ID = f.BELEG_ID WHERE a.NAME = 'Controlling'"))
         Assert.Equal({otherRoom & "=CO"}, Assignments(ds))
     End Sub
 

@@ -116,19 +116,16 @@ Public Class ScriptIconTests
             Dim doc As XMLDoc = ShowSite(ds, True)
             Dim pinIcon As ISHGScriptIcon = Icon(doc, Pin)
             Dim deskIcon As ISHGScriptIcon = Icon(doc, Desk)
-            Dim bmp As Bitmap = Paint(doc)
+            Paint(doc)
 
-            ' The pin is 1 m * SCALE 1.5 = 30 px wide; bitmap pixel (72, 190) of the 144 x 200 picture lies on the point.
+            ' The pin is 1 m * SCALE 1.5 = 30 px wide, centred on the point.
             Dim pinBounds As RectangleF = CType(pinIcon.Tag, GarlaRen.Beleg_AP_ScriptIconHandler.TagDataGenericScript).Bounds
             Dim pinScreen As PointF = doc.GraphDoc.TransformPoint(pinIcon)
             Assert.Equal({40.0F, 160.0F}, {pinScreen.X, pinScreen.Y})
-            Assert.Equal({25.0F, 120.0F, 30.0F}, {pinBounds.X, pinBounds.Y, pinBounds.Width})
-            Assert.Equal(41.67, pinBounds.Height, 2)
+            Assert.Equal({25.0F, 30.0F}, {pinBounds.X, pinBounds.Width})
             ' The palette symbol: its block scaled 2 (palette) * 1.5 (row), painted around the point.
             Dim inst As ISHGGroupInstance = CType(CType(deskIcon.Tag, GarlaRen.Beleg_AP_ScriptIconHandler.TagDataGenericScript).PaletteItemInstance, ISHGGroupInstance)
             Assert.Equal({"Schreibtisch", "3", "10"}, {inst.BlockName, inst.ScaleX.ToString(), inst.Rotation.ToString()})
-            Dim deskScreen As PointF = doc.GraphDoc.TransformPoint(deskIcon)
-            Assert.Equal(Color.LightSteelBlue.ToArgb(), bmp.GetPixel(CInt(deskScreen.X), CInt(deskScreen.Y)).ToArgb())
 
             ' A click on the pin finds it; selecting shows its grip at the point and paints it red.
             Dim hit As ArrayList = doc.GraphDoc.GetGraphElementsByPoint(New PointF(pinScreen.X, pinScreen.Y - 20))

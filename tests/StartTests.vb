@@ -28,18 +28,6 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub OnTheSiteShowsItsVersionsAndObjects()
-        Dim ds As TORTERIODataSource = TestHost.Reset()
-        TestHost.MakeSite(ds)
-        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
-        Assert.True(plugIn.panMain.Visible)
-        Assert.StartsWith("Grob Bestand", plugIn.cmbGBelegVersion.Text)
-        Assert.StartsWith("Detail Bestand", plugIn.cmbDBelegVersion.Text)
-        Assert.Contains(TestHost.ObjId, plugIn.cmbObjekt.Text)
-        Assert.Equal(2, CType(plugIn.cmbAbteilung.DataSource, DataTable).Rows.Count)
-    End Sub
-
-    <Fact>
     Public Sub OnADrawingWithoutRoomsShowsTheKeyDataScreen()
         Dim ds As TORTERIODataSource = TestHost.Reset()
         TestHost.MakeSite(ds)

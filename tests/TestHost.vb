@@ -95,7 +95,7 @@ Public Module TestHost
 
     ''' <summary>
     ''' A small site: one object with two rooms (20 and 30 m², types Einzelbüro and Doppelbüro), the department
-    ''' "Controlling" (ID 1), a rough Bestand version (ID 1) and a detail Bestand version (ID 2) (identity keys, in this
+    ''' "Controlling" (ID 1), a rough Bestand version (ID 1, VERSION 7) and a detail Bestand version (ID 2) (identity keys, in this
     ''' order after the cleared database); persons 0000001 (room 1
     ''' desk 1) and 0000002 (room 2 desk 1), a free desk 2 in room 2, person 0000003 without a desk.
     ''' </summary>
@@ -109,7 +109,7 @@ Public Module TestHost
         Next
         Insert(ds, "QRR_ARBEITSPLATZ", "RKV_ID", Room2 & "-1", "ZU_RAUM_ID", Room2, "NUMMER", "1", "RAUMNR_DESK", "2-1")
         Insert(ds, "T_FM_ABTEILUNG", "NAME", "Controlling", "NAME_KURZ", "CO", "NAME_LANG", "Controlling", "KOPF", 3, "RKV_ID", ObjId, "FILTER_DSTNRK", "'4711'")
-        Insert(ds, "T_FM_VERSION", "NAME", "Grob Bestand", "VERSION", 1, "BER_ID", 1, "RKV_ID", LiegId, "BESTAND", True)
+        Insert(ds, "T_FM_VERSION", "NAME", "Grob Bestand", "VERSION", 7, "BER_ID", 1, "RKV_ID", LiegId, "BESTAND", True)
         Insert(ds, "T_FM_VERSION", "NAME", "Detail Bestand", "VERSION", 1, "BER_ID", 2, "RKV_ID", ObjId, "BESTAND", True)
         For Each person In {Tuple.Create("0000001", "Muster", "Max"), Tuple.Create("0000002", "Beispiel", "Eva"), Tuple.Create("0000003", "Neu", "Nina")}
             Insert(ds, "T_FMS_PERSON", "PNR", person.Item1, "DVERNR", "1", "IDENT", person.Item2 & ", " & person.Item3, "FNAM", person.Item2, "VNAM", person.Item3,

@@ -59,7 +59,7 @@ Public Class VersionReportTests
             Assert.Equal("1", window.SQLParameters("@gversid"))
             Assert.Equal(TestHost.LiegId, window.SQLParameters("@liegid"))
             Dim versAnzeige As Microsoft.Reporting.WinForms.ReportParameter = window.ReportParameters.Single(Function(p) p.Name = "VersAnzeige")
-            Assert.StartsWith("Grob:1,  Detail:1,  Fl:", versAnzeige.Values(0).ToString())
+            Assert.Equal("Grob:7,  Detail:1,  Fl:", versAnzeige.Values(0).ToString())
             Dim rows As DataGridView = TestHost.FindControl(Of DataGridView)(window, "dgRaumliste")
             Assert.Equal({"E.001", "E.002"}, CType(rows.DataSource, DataTable).Rows.Cast(Of DataRow)().Select(Function(r) r("TUERSNR").ToString()).OrderBy(Function(t) t).ToArray())
         Next
