@@ -69,21 +69,8 @@ Public Class FRoomType
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOK.Click
-        SaveGridRows(Me, dgRaumTyp, m_dtRaumTyp, "Fehler beim Speichern der Raumtypen!", AddressOf SaveRow, AddressOf RowsValid)
+        SaveGridRows(Me, dgRaumTyp, m_dtRaumTyp, "Fehler beim Speichern der Raumtypen!", AddressOf SaveRow)
     End Sub
-
-    Private Function RowsValid() As Boolean
-        ' The desks of a new room are created from KOPF, so a room type needs a name and KOPF.
-        For Each dr As DataRow In m_dtRaumTyp.Rows
-            If dr.RowState <> DataRowState.Deleted AndAlso dr.RowState <> DataRowState.Unchanged Then
-                If IsDBNull(dr("NAME")) OrElse CStr(dr("NAME")).Trim = String.Empty OrElse IsDBNull(dr("KOPF")) Then
-                    MsgBox("Name und Anzahl der Arbeitsplätze müssen ausgefüllt werden!", MsgBoxStyle.Exclamation, "Raumtypen...")
-                    Return False
-                End If
-            End If
-        Next
-        Return True
-    End Function
 
     Private Sub SaveRow(ByVal dr As DataRow)
         Select Case dr.RowState

@@ -45,15 +45,13 @@ Friend Module M_GridDialog
     End Sub
 
     ''' <summary>
-    ''' OK of a grid dialog: ends the edit, stops if RowsValid (when given) says no, writes each row of
-    ''' the table through SaveRow, then accepts the changes and closes the form with OK. An error is
-    ''' shown with ErrorText and leaves the dialog open.
+    ''' OK of a grid dialog: ends the edit, writes each row of the table through SaveRow, then accepts
+    ''' the changes and closes the form with OK. An error is shown with ErrorText and leaves the dialog open.
     ''' </summary>
     Friend Sub SaveGridRows(ByVal frm As Form, ByVal grid As DataGridView, ByVal dt As DataTable, ByVal ErrorText As String,
-                            ByVal SaveRow As Action(Of DataRow), Optional ByVal RowsValid As Func(Of Boolean) = Nothing)
+                            ByVal SaveRow As Action(Of DataRow))
         grid.EndEdit()
         frm.BindingContext(dt).EndCurrentEdit()
-        If RowsValid IsNot Nothing AndAlso Not RowsValid() Then Exit Sub
 
         Try
             For Each dr As DataRow In dt.Rows

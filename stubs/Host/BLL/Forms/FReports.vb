@@ -1,6 +1,6 @@
 ' Stand-in for the host's report window (TORTERIO.BLL.DRARALIO.FReports, ReportWindowStyle and its report control):
-' the report viewer is not served here; the window runs the room-list reports through the data delegates the plug-in
-' registers as user objects and shows the resulting rows in grids.
+' the report viewer is not served here; the window shows in grids the rows that the plug-in's UpdateReportDataSetEvent
+' handler loads through the data delegates it registers as user objects.
 Imports System.Data.Common
 Imports TORTERIO.XMLStructure
 
