@@ -6,6 +6,8 @@ Public Module Program
 
     <STAThread>
     Public Sub Main(ByVal args As String())
+        ' The host's machine runs in German: dates such as a leaving date "31.03.2026" are read with it.
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Application.EnableVisualStyles()
         Dim liegId As String = If(args.Length > 0, args(0), "100001")
         Dim ds As TORTERIODataSource = DemoHost.OpenDataSource()

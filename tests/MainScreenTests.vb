@@ -133,9 +133,9 @@ Public Class MainScreenTests
             Dim ds As TORTERIODataSource = MakeMainSite()
             ' Eva left a month ago: in the grid as "Ausgetreten", no longer in the person list.
             ds.ExcecuteNonQuery("UPDATE T_FMS_PERSON SET AUSDAT = @d WHERE PNR = '0000002'", ds.GetNewParameter("@d", Today.AddDays(-30).ToString("dd.MM.yyyy")))
-            TestHost.Insert(ds, "T_FMS_PERSON", "PNR", "0000004", "DVERNR", "1", "IDENT", "Ohne, Raum", "FNAM", "Ohne", "VNAM", "Raum", "DSTNRK", "4711", "DSTNRZK", "4711", "PersType", 10)
+            TestHost.Insert(ds, "T_FMS_PERSON", "PNR", "0000004", "DVERNR", "1", "IDENT", "Ohne, Raum", "FNAM", "Ohne", "VNAM", "Raum", "DSTNRK", "4741", "DSTNRZK", "4741", "PersType", 10)
             TestHost.Insert(ds, "T_FM_BELEGPERS", "VERSION_ID", 2, "ABT_ID", 1, "PNR", "0000004", "DVERNR", "1", "IDENT", "Ohne, Raum", "APFREI", False,
-                            "RAUMNR", 0, "DESK", 0, "IPA_PNR", "0000004", "IPA_DSTNRK", "4711", "UABTEILUNG", "Haushalt", "RKV_ID", TestHost.ObjId, "RKV_LEN", 10)
+                            "RAUMNR", 0, "DESK", 0, "IPA_PNR", "0000004", "IPA_DSTNRK", "4741", "UABTEILUNG", "Haushalt", "RKV_ID", TestHost.ObjId, "RKV_LEN", 10)
             Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
             plugIn.cmbAbteilung.SelectedValue = 1
             Application.DoEvents()
@@ -143,8 +143,9 @@ Public Class MainScreenTests
             Assert.True(plugIn.dgPersList.Visible)
             Assert.False(plugIn.lblNoAbt.Visible)
             Assert.Equal({"Anz. Mitarbeiter: 3", "Zusätzlicher Ausbildungsplatz...", "Zusätzlicher Mitarbeiter...", "Neu, Nina", "Ohne, Raum", "Muster, Max"}, PersRows(plugIn))
-            ' Persons of the department carry their place in the tooltip (Mono shares one row style between the grid's
-            ' rows, so the row colours cannot be told apart here).
+            ' Persons of the department carry their place in the tooltip; room 0 is PeachPuff, a desk the theme's colour.
+            Assert.Equal(Color.PeachPuff, PersRow(plugIn, "Ohne, Raum").DefaultCellStyle.BackColor)
+            Assert.Equal(TORTERIO.TORTERIO_Theming.Theming.CurrentTheme.PersNormalColor, PersRow(plugIn, "Muster, Max").DefaultCellStyle.BackColor)
             Assert.Equal("", PersRow(plugIn, "Neu, Nina").Cells(0).ToolTipText)
             Assert.EndsWith("Arbeitsplatz: 0-0", PersRow(plugIn, "Ohne, Raum").Cells(0).ToolTipText)
             Assert.StartsWith("Abteilung: Controlling" & vbNewLine & "Unterabteilung: Haushalt", PersRow(plugIn, "Muster, Max").Cells(0).ToolTipText)
@@ -152,6 +153,9 @@ Public Class MainScreenTests
 
             Assert.True(plugIn.panBeleg.Visible)
             Assert.Equal({"Beispiel, Eva|Haushalt|||Ausgetreten", "Muster, Max|Haushalt|||", "Ohne, Raum|Haushalt|||"}, GridRows(plugIn))
+            ' Ohne's office code 4741 differs from the department's filter '4711': both office-code cells are filled.
+            Dim ohne As DataGridViewRow = plugIn.dgBeleg.Rows(2)
+            Assert.Equal({"'4711' / ", "4741 / 4741"}, {CStr(ohne.Cells(plugIn.colDSTNRZK.Index).Value), CStr(ohne.Cells(plugIn.colDSTNRZK_IPA.Index).Value)})
         Finally
             Thread.CurrentThread.CurrentCulture = culture
         End Try

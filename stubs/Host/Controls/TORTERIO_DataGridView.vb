@@ -6,6 +6,40 @@ Namespace TORTERIO
         Public Sub New()
             MyBase.New()
             Me.DoubleBuffered = True
+            Me.RowTemplate = New OwnStyleRow()
+        End Sub
+
+        ''' <summary>
+        ''' Mono makes every new row as a copy of the RowTemplate that shares the template's DefaultCellStyle, so all rows
+        ''' would take one colour; a row copied from this template gets a style of its own, as in .NET.
+        ''' </summary>
+        Private Class OwnStyleRow
+            Inherits DataGridViewRow
+
+            Public Overrides Function Clone() As Object
+                Dim row As DataGridViewRow = CType(MyBase.Clone(), DataGridViewRow)
+                row.DefaultCellStyle = New DataGridViewCellStyle(Me.DefaultCellStyle)
+                Return row
+            End Function
+        End Class
+
+        ''' <summary>
+        ''' Under Mono the grid does not take up columns added to its bound table later (e.g. the columns of the
+        ''' occupancy grid's office codes); the stand-in binds the table again, as the host's grid takes them up.
+        ''' </summary>
+        Protected Overrides Sub OnDataSourceChanged(ByVal e As EventArgs)
+            MyBase.OnDataSourceChanged(e)
+            Dim table As DataTable = TryCast(DataSource, DataTable)
+            If table Is Nothing Then Return
+            RemoveHandler table.Columns.CollectionChanged, AddressOf BoundColumnsChanged
+            AddHandler table.Columns.CollectionChanged, AddressOf BoundColumnsChanged
+        End Sub
+
+        Private Sub BoundColumnsChanged(ByVal sender As Object, ByVal e As System.ComponentModel.CollectionChangeEventArgs)
+            Dim table As DataTable = TryCast(DataSource, DataTable)
+            If e.Action <> System.ComponentModel.CollectionChangeAction.Add OrElse table Is Nothing OrElse sender IsNot table.Columns Then Return
+            DataSource = Nothing
+            DataSource = table
         End Sub
 
         ''' <summary>
