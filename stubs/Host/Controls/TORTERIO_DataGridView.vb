@@ -1,4 +1,6 @@
-' Stand-in for the host's themed data grid (TORTERIO.TORTERIO_DataGridView): a plain DataGridView, double buffered.
+' Stand-in for the host's themed data grid (TORTERIO.TORTERIO_DataGridView): a double-buffered DataGridView with
+' workarounds that make Mono's grid behave as .NET's (row styles, late columns, fonts, replaced cells, combo
+' cell texts, right-click menus).
 Namespace TORTERIO
     Public Class TORTERIO_DataGridView
         Inherits DataGridView
