@@ -9,9 +9,12 @@ Public Class DemoHost
     Public Const DataSourceName As String = "DRARALIO_SQLServer"
     Public Const PlanFile As String = "Plan.dwf.ish.xml"
 
-    ''' <summary>The data source the plug-in looks for in the active project.</summary>
+    ''' <summary>
+    ''' The active project's default data source, which the drawing is built from. The plug-in itself looks for the
+    ''' one named DataSourceName and shows "Datenquellen nicht vorhanden!" without it.
+    ''' </summary>
     Public Shared Function OpenDataSource() As TORTERIODataSource
-        Return XMLProject.ActiveProject.GetDataSource(DataSourceName)
+        Return XMLProject.ActiveProject.DefaultDataSource
     End Function
 
     ''' <summary>Builds the drawing of a site: rooms (GewerkID 49) with their RKV id and area, desks (GewerkID 196).</summary>

@@ -1,15 +1,18 @@
 ''' <summary>
-''' The host's window: the plug-in on the left; on the right the drawing's rooms (checked rooms become the drawing's
-''' selection), the host's info panel and the data the plug-in published to the host.
+''' The host's window: the plug-in on the left; on the right the site field with "Zeichnung laden", the drawing's
+''' rooms (checked rooms become the drawing's selection), the host's info panel and the data the plug-in published to
+''' the host. The status line shows the help topic and the person the plug-in asks the host to show.
 ''' </summary>
 Public Class MainForm
     Inherits Form
 
-    Private ReadOnly m_Doc As XMLDoc
+    Private m_Doc As XMLDoc
     Private ReadOnly m_PlugIn As GarlaRen.BelegMan
     Private ReadOnly m_Rooms As New CheckedListBox With {.Dock = DockStyle.Fill, .CheckOnClick = True}
     Private ReadOnly m_Published As New TreeView With {.Dock = DockStyle.Fill}
     Private ReadOnly m_RefreshPublished As New Timer With {.Interval = 500}
+    Private ReadOnly m_Site As New TextBox With {.Width = 80}
+    Private ReadOnly m_Status As New ToolStripStatusLabel()
 
     Public Sub New(ByVal doc As XMLDoc, ByVal title As String)
         m_Doc = doc
@@ -36,14 +39,46 @@ Public Class MainForm
         Dim right As New Panel With {.Dock = DockStyle.Right, .Width = 520}
         right.Controls.Add(tabs)
         right.Controls.Add(info)
+        ' The title ends with the site id (Program).
+        m_Site.Text = title.Substring(title.LastIndexOf(" "c) + 1)
+        Dim load As New Button With {.Text = "Zeichnung laden", .AutoSize = True}
+        AddHandler load.Click, AddressOf LoadDrawing
+        Dim siteBar As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
+        siteBar.Controls.AddRange({New Label With {.Text = "Liegenschaft:", .AutoSize = True, .Anchor = AnchorStyles.Left}, m_Site, load})
+        right.Controls.Add(siteBar)
         Controls.Add(right)
+        Dim status As New StatusStrip()
+        status.Items.Add(m_Status)
+        Controls.Add(status)
 
-        For Each obj As ISHGBase In doc.GraphDoc.GraphObjects
-            If obj.GewerkID = 49 Then m_Rooms.Items.Add(obj.RKVId)
-        Next
+        FillRooms()
         AddHandler m_Rooms.ItemCheck, AddressOf RoomChecked
+        AddHandler PlugInManager.Instance.ZoomRequested, AddressOf SelectElement
+        AddHandler PlugInManager.Instance.HelpRequested, Sub(topic) m_Status.Text = "Hilfe: " & topic
+        AddHandler PlugInManager.PluginSwitch.PersonRequested, Sub(pnr, dvernr, ausgetreten) m_Status.Text = "Personaldatenverwaltung: PNR " & pnr & ", DVERNR " & dvernr
         AddHandler PlugInManager.Instance.InformationPublished, Sub() m_RefreshPublished.Start()
         AddHandler m_RefreshPublished.Tick, AddressOf ShowPublished
+    End Sub
+
+    Private Sub FillRooms()
+        m_Rooms.Items.Clear()
+        For Each obj As ISHGBase In m_Doc.GraphDoc.GraphObjects
+            If obj.GewerkID = 49 Then m_Rooms.Items.Add(obj.RKVId)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' "Zeichnung laden": the host opens the drawing of the site in the field, asks the registered element data
+    ''' providers to publish for it and tells the plug-in that the drawing changed.
+    ''' </summary>
+    Private Sub LoadDrawing(ByVal sender As Object, ByVal e As EventArgs)
+        m_Doc = DemoHost.BuildDrawing(DemoHost.OpenDataSource(), m_Site.Text.Trim())
+        FillRooms()
+        For Each provider As IElementsDataProvider In PlugInManager.Instance.ElementsDataProviders.Values
+            If provider.SupportsPulishAll Then provider.PublishAll(m_Doc)
+        Next
+        m_PlugIn.XMLDocChanged(m_Doc)
+        Text = Text.Substring(0, Text.LastIndexOf(" "c) + 1) & m_Site.Text.Trim()
     End Sub
 
     Private Sub RoomChecked(ByVal sender As Object, ByVal e As ItemCheckEventArgs)
@@ -53,8 +88,12 @@ Public Class MainForm
         DemoHost.SelectRooms(m_Doc, m_PlugIn, rooms)
     End Sub
 
-    ''' <summary>A search link selects the room (or the desk's room) in the drawing, as the host navigates to it.</summary>
+    ''' <summary>
+    ''' A search link or the plug-in's "Gehe zu Raum" selects the room (or the desk's room) in the drawing, as the host
+    ''' navigates to it. A key that is no room of the drawing (a desk position's id) changes nothing.
+    ''' </summary>
     Private Sub SelectElement(ByVal rkvId As String)
+        If Not m_Rooms.Items.Cast(Of String)().Any(Function(room) rkvId.StartsWith(room)) Then Return
         For i As Integer = 0 To m_Rooms.Items.Count - 1
             m_Rooms.SetItemChecked(i, rkvId.StartsWith(CStr(m_Rooms.Items(i))))
         Next

@@ -2,7 +2,7 @@
 ' through it - security provider, registered search and element data providers, the information exchange between
 ' plug-ins (PublishInformation), the info panel, reports path, help, the switch to other plug-ins and zooming in the
 ' drawing. Published information is kept per receiver, publisher and key, so the host (the example) or a test can
-' read it back with Published(receiver).
+' read it back with Published(receiver); help, zoom and the person switch raise events the example shows.
 Imports TORTERIO.Search
 Imports TORTERIO.XMLStructure
 
@@ -25,6 +25,8 @@ Namespace TORTERIO.PlugInLib
         Public Event InformationPublished(ByVal Receiver As String, ByVal Publisher As String, ByVal Key As String, ByVal Data As Object)
         ''' <summary>Raised when a plug-in asks the host to zoom to an element of the drawing.</summary>
         Public Event ZoomRequested(ByVal ElementKey As String)
+        ''' <summary>Raised when a plug-in asks the host to show a help topic.</summary>
+        Public Event HelpRequested(ByVal Topic As String)
 
         ''' <summary>The host's plug-in manager; set by the host.</summary>
         Public Shared Property Instance As PlugInManager
@@ -142,9 +144,10 @@ Namespace TORTERIO.PlugInLib
             Return count
         End Function
 
-        ''' <summary>Shows a help topic. The stand-in has no help viewer; it keeps the topic.</summary>
+        ''' <summary>Shows a help topic. The stand-in has no help viewer; it keeps the topic and raises HelpRequested.</summary>
         Public Sub ShowHelp(ByVal Parent As Control, ByVal Topic As String)
             _LastHelpTopic = Topic
+            RaiseEvent HelpRequested(Topic)
         End Sub
 
         ''' <summary>
@@ -158,8 +161,11 @@ Namespace TORTERIO.PlugInLib
 
     End Class
 
-    ''' <summary>Stand-in for the host's switch to other plug-ins; it records the last request.</summary>
+    ''' <summary>Stand-in for the host's switch to other plug-ins; it records the last request and raises PersonRequested.</summary>
     Public Class PluginSwitch
+
+        ''' <summary>Raised when a plug-in asks to show a person in the Personaldatenverwaltung.</summary>
+        Public Event PersonRequested(ByVal pnr As String, ByVal dvernr As String, ByVal ausgetreten As String)
 
         Public ReadOnly Property LastPnr As String
         Public ReadOnly Property LastDvernr As String
@@ -170,6 +176,7 @@ Namespace TORTERIO.PlugInLib
             _LastPnr = pnr
             _LastDvernr = dvernr
             _LastAusgetreten = ausgetreten
+            RaiseEvent PersonRequested(pnr, dvernr, ausgetreten)
         End Sub
     End Class
 End Namespace
