@@ -132,11 +132,9 @@ Namespace TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects
 
     ''' <summary>A block definition: its outline relative to the insertion point, in model units.</summary>
     Public Class ISHGGroupDefinition
-        Public ReadOnly Property Name As String
         Public Property Bounds As RectangleF
 
         Public Sub New(ByVal name As String, ByVal bounds As RectangleF)
-            Me.Name = name
             Me.Bounds = bounds
         End Sub
     End Class
@@ -158,13 +156,11 @@ Namespace TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects
         Inherits ISHGBase
 
         Public Property BlockName As String
-        Public ReadOnly Property Parent As ISHGBase
         Public ReadOnly Property Attributes As New List(Of ISHGAttribute)
 
         Public Sub New(ByVal name As String, ByVal blockName As String, ByVal parent As ISHGBase)
             Me.Name = name
             Me.BlockName = blockName
-            Me.Parent = parent
             ' An instance made for an object starts at that object's position.
             If parent IsNot Nothing Then
                 X = parent.X
@@ -237,7 +233,6 @@ Namespace TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects
         Inherits ISHGBase
 
         Public ReadOnly Property Owner As ISHGBase
-        Public ReadOnly Property Index As Integer
         Public ReadOnly Property Invisible As Boolean
         Public Property FixedScreen As Boolean
         Public Property MoveBasePoint As TORTERIOPoint
@@ -247,7 +242,6 @@ Namespace TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects
             Y = point.Y
             Z = point.Z
             Document = doc
-            Me.Index = index
             Me.Owner = owner
             Me.Invisible = invisible
             MoveBasePoint = New TORTERIOPoint(point.X, point.Y, point.Z)

@@ -32,10 +32,7 @@ Namespace TORTERIO.TORTERIO2DEngine.TORTERIODocuments
     Public Class RequestRedrawEventArgs
         Inherits EventArgs
 
-        Public ReadOnly Property Reason As String
-
         Public Sub New(ByVal reason As String)
-            Me.Reason = reason
         End Sub
     End Class
 

@@ -3,7 +3,6 @@
 Namespace TORTERIO.TORTERIO2DEngine.TORTERIOLayers
     Public Class ISHLayer
         Public ReadOnly Property Name As String
-        Public ReadOnly Property ParentName As String
         Public Property InheritFromParent As Boolean = True
         Public Property PrintAble As Boolean = True
         Public Property DrawOrder As Integer
@@ -11,18 +10,11 @@ Namespace TORTERIO.TORTERIO2DEngine.TORTERIOLayers
 
         Public Sub New(ByVal name As String, ByVal parentName As String)
             Me.Name = name
-            Me.ParentName = parentName
         End Sub
     End Class
 
     Public Class ISHLayerManager
         Private ReadOnly m_Layers As New List(Of ISHLayer)
-
-        Public ReadOnly Property Layers As IList(Of ISHLayer)
-            Get
-                Return m_Layers
-            End Get
-        End Property
 
         ''' <summary>The layer of that name (case-insensitive), or Nothing.</summary>
         Public Function GetLayer(ByVal name As String) As ISHLayer

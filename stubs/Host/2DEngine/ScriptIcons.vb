@@ -97,11 +97,9 @@ Namespace TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects
         End Class
 
         Public ReadOnly Property Name As String
-        Public ReadOnly Property DisplayName As String
 
         Public Sub New(ByVal name As String, ByVal displayName As String)
             Me.Name = name
-            Me.DisplayName = displayName
         End Sub
 
         Public Overridable Sub Draw(ByVal g As Graphics, ByVal icon As ISHGScriptIcon)

@@ -31,12 +31,6 @@ Namespace TORTERIO.TORTERIOCollections
             End Get
         End Property
 
-        Public ReadOnly Property Keys As ICollection(Of String)
-            Get
-                Return m_Keys.Keys
-            End Get
-        End Property
-
         ''' <summary>Removes the entry held under the key; an unknown key does nothing.</summary>
         Public Overloads Sub Remove(ByVal key As String)
             Dim value As Object = Nothing

@@ -9,11 +9,9 @@ Namespace TORTERIO.Search
         Public Sub New(ByVal text As String, ByVal rkvId As String, ByVal elementType As RKVElementType)
             _Text = text
             _RKVId = rkvId
-            _ElementType = elementType
         End Sub
 
         Public ReadOnly Property Text As String
         Public ReadOnly Property RKVId As String
-        Public ReadOnly Property ElementType As RKVElementType
     End Class
 End Namespace

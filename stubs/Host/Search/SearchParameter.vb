@@ -4,9 +4,7 @@ Namespace TORTERIO.Search
     Public Interface ISearchParameter
         ReadOnly Property Name As String
         ReadOnly Property DisplayName As String
-        ReadOnly Property ParameterType As Type
         ReadOnly Property Description As String
-        ReadOnly Property Visible As Boolean
         ReadOnly Property Column As String
         ''' <summary>The text the user entered; empty or Nothing = no filter.</summary>
         Property Value As String
@@ -16,22 +14,17 @@ Namespace TORTERIO.Search
         Implements ISearchParameter
 
         ''' <param name="description">Hint shown with the field (e.g. "Ja / Nein - Standard ist Nein").</param>
-        ''' <param name="visible">Fifth argument; every caller passes True (taken as: the field is shown).</param>
         ''' <param name="column">Database column (as the provider's SQL names it) the value filters.</param>
         Public Sub New(ByVal name As String, ByVal displayName As String, ByVal parameterType As Type, ByVal description As String, ByVal visible As Boolean, ByVal column As String)
             _Name = name
             _DisplayName = displayName
-            _ParameterType = parameterType
             _Description = description
-            _Visible = visible
             _Column = column
         End Sub
 
         Public ReadOnly Property Name As String Implements ISearchParameter.Name
         Public ReadOnly Property DisplayName As String Implements ISearchParameter.DisplayName
-        Public ReadOnly Property ParameterType As Type Implements ISearchParameter.ParameterType
         Public ReadOnly Property Description As String Implements ISearchParameter.Description
-        Public ReadOnly Property Visible As Boolean Implements ISearchParameter.Visible
         Public ReadOnly Property Column As String Implements ISearchParameter.Column
         Public Property Value As String Implements ISearchParameter.Value
     End Class

@@ -24,24 +24,6 @@ Namespace TORTERIO.Search
             End Get
         End Property
 
-        Public ReadOnly Property Name As String
-            Get
-                Return m_Name
-            End Get
-        End Property
-
-        Public ReadOnly Property DisplayName As String
-            Get
-                Return m_DisplayName
-            End Get
-        End Property
-
-        Public ReadOnly Property Description As String
-            Get
-                Return m_Description
-            End Get
-        End Property
-
         Public ReadOnly Property Parameters As List(Of ISearchParameter)
             Get
                 Return m_Parameters

@@ -5,7 +5,6 @@ Namespace TORTERIO.Search
     Public Interface ISearchResultList
         ReadOnly Property Columns As List(Of SearchResultColumn)
         ReadOnly Property Entries As IList(Of SearchResultEntry)
-        Sub InsertResultEntry(ByVal entry As SearchResultEntry, ByVal index As Integer)
     End Interface
 
     Public Class SearchResult
@@ -27,7 +26,7 @@ Namespace TORTERIO.Search
         End Property
 
         ''' <summary>Inserts the entry at the given position (0 = first).</summary>
-        Public Sub InsertResultEntry(ByVal entry As SearchResultEntry, ByVal index As Integer) Implements ISearchResultList.InsertResultEntry
+        Public Sub InsertResultEntry(ByVal entry As SearchResultEntry, ByVal index As Integer)
             m_Entries.Insert(index, entry)
         End Sub
     End Class
@@ -36,12 +35,10 @@ Namespace TORTERIO.Search
         Public Sub New(ByVal name As String, ByVal displayName As String, ByVal dataType As Type)
             _Name = name
             _DisplayName = displayName
-            _DataType = dataType
         End Sub
 
         Public ReadOnly Property Name As String
         Public ReadOnly Property DisplayName As String
-        Public ReadOnly Property DataType As Type
     End Class
 
     ''' <summary>One result row: its values by column name and its links.</summary>

@@ -110,7 +110,7 @@ Namespace Secure.DRARALIOSecurity
         End Sub
 
         Public ReadOnly Property ID As Integer Implements ISecurityUser.ID
-        Public ReadOnly Property Name As String Implements ISecurityUser.Name
-        Public ReadOnly Property MandantId As Integer Implements ISecurityUser.MandantId
+        Public ReadOnly Property Name As String
+        Public ReadOnly Property MandantId As Integer
     End Class
 End Namespace

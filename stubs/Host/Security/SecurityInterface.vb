@@ -10,8 +10,6 @@ Namespace Secure.Interface
 
     Public Interface ISecurityUser
         ReadOnly Property ID As Integer
-        ReadOnly Property Name As String
-        ReadOnly Property MandantId As Integer
     End Interface
 
     Public Interface ISecurityProvider

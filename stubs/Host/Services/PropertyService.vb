@@ -18,13 +18,6 @@ Namespace TORTERIO
         End Function
 
         ''' <summary>The property's value converted to the default's type, or the default.</summary>
-        Public Shared Function [Get](ByVal key As String, ByVal defaultValue As Object) As Object
-            Dim text As String = Lookup(key)
-            If text Is Nothing Then Return defaultValue
-            If defaultValue Is Nothing OrElse TypeOf defaultValue Is String Then Return text
-            Return Convert.ChangeType(text, defaultValue.GetType(), CultureInfo.InvariantCulture)
-        End Function
-
         Public Shared Function [Get](Of T)(ByVal key As String, ByVal defaultValue As T) As T
             Dim text As String = Lookup(key)
             If text Is Nothing Then Return defaultValue
