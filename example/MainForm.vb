@@ -12,11 +12,14 @@ Public Class MainForm
     Private ReadOnly m_Published As New TreeView With {.Dock = DockStyle.Fill}
     Private ReadOnly m_RefreshPublished As New Timer With {.Interval = 500}
     Private ReadOnly m_Site As New TextBox With {.Width = 80}
+    Private ReadOnly m_Title As String
     Private ReadOnly m_Status As New ToolStripStatusLabel()
 
-    Public Sub New(ByVal doc As XMLDoc, ByVal title As String)
+    Public Sub New(ByVal doc As XMLDoc, ByVal title As String, ByVal liegId As String)
         m_Doc = doc
-        Text = "GarlaRen Beispiel-Host - " & title
+        m_Title = title
+        m_Site.Text = liegId
+        ShowTitle()
         Size = New Size(1550, 950)
         m_PlugIn = DemoHost.StartPlugIn(Me, doc)
         Controls.Add(m_PlugIn)
@@ -39,8 +42,6 @@ Public Class MainForm
         Dim right As New Panel With {.Dock = DockStyle.Right, .Width = 520}
         right.Controls.Add(tabs)
         right.Controls.Add(info)
-        ' The title ends with the site id (Program).
-        m_Site.Text = title.Substring(title.LastIndexOf(" "c) + 1)
         Dim load As New Button With {.Text = "Zeichnung laden", .AutoSize = True}
         AddHandler load.Click, AddressOf LoadDrawing
         Dim siteBar As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
@@ -78,7 +79,11 @@ Public Class MainForm
             If provider.SupportsPulishAll Then provider.PublishAll(m_Doc)
         Next
         m_PlugIn.XMLDocChanged(m_Doc)
-        Text = Text.Substring(0, Text.LastIndexOf(" "c) + 1) & m_Site.Text.Trim()
+        ShowTitle()
+    End Sub
+
+    Private Sub ShowTitle()
+        Text = "GarlaRen Beispiel-Host - " & m_Title & " - Liegenschaft " & m_Site.Text.Trim()
     End Sub
 
     Private Sub RoomChecked(ByVal sender As Object, ByVal e As ItemCheckEventArgs)

@@ -13,7 +13,7 @@ Public Module Program
         Dim ds As TORTERIODataSource = DemoHost.OpenDataSource()
         Dim user = Secure.DRARALIOSecurity.DRARALIOSecurityProvider.CurrentUser
         Dim doc As XMLDoc = DemoHost.BuildDrawing(ds, liegId)
-        Application.Run(New MainForm(doc, "Angemeldet: " & user.Name & " - Liegenschaft " & liegId))
+        Application.Run(New MainForm(doc, "Angemeldet: " & user.Name, liegId))
     End Sub
 
 End Module
