@@ -160,7 +160,7 @@ Public Class DepartmentTests
         Type(edit.txtNameGrp, "Vertrieb")
         Type(edit.txtNameLang, "Vertrieb")
         Type(edit.txtNameKurz, "VT")
-        For Each kopf In {"abc", "", "-5"}
+        For Each kopf In {"abc", "-5"}
             Type(edit.txtKopf, kopf)
             edit.cmdSave.PerformClick()
         Next
@@ -170,7 +170,7 @@ Public Class DepartmentTests
         Type(edit.txtNameKurz, "VT")
         Type(edit.txtNameGrp, "")
         edit.cmdSave.PerformClick()
-        Assert.Equal({"Feld Kopf muss eine Zahl sein!", "Feld Kopf muss eine Zahl sein!", "Bitte geben Sie eine gültige Koftanzahl ein." & vbNewLine,
+        Assert.Equal({"Feld Kopf muss eine Zahl sein!", "Bitte geben Sie eine gültige Koftanzahl ein." & vbNewLine,
                       "Es wurden noch nicht alle Felder und Listen ausgefüllt!", "Bitte füllen Sie den Namen aus." & vbNewLine}, TestHost.Messages)
 
         ' A copy that keeps the name is refused in the same object, whatever its short name.

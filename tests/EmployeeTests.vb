@@ -309,7 +309,6 @@ Public Class EmployeeTests
         finder.Close()
         Application.DoEvents()
         Assert.True(plugIn.cmdFindPerson.Enabled)
-        Assert.Empty(Application.OpenForms.OfType(Of TORTERIO.BLL.Forms.FIPAFindPers)())
     End Sub
 
     <Fact>

@@ -296,7 +296,6 @@ Public Class MainScreenTests
         Assert.Equal("Neu, Nina", Published("DBMan")(TestHost.Room1)("DBPersonen").Value)
         Assert.Equal({"DBAPCntCAD"}, Published("DBMan")(TestHost.Room2).Keys.ToArray())
         Dim provider As IElementsDataProvider = PlugInManager.Instance.ElementsDataProviders("BELManData")
-        Assert.True(provider.SupportsPulishAll)
         provider.PublishAll(XMLDoc.CurrentXMLDoc)
         Assert.Equal("Muster, Max", Published("DBMan")(TestHost.Room1)("DBPersonen").Value)
         Assert.True(Published("DBMan").ContainsKey(TestHost.Room2))

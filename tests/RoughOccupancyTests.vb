@@ -155,7 +155,9 @@ Public Class RoughOccupancyTests
         SelectRooms(otherRoom)
         m_Uc.cmdZuw.PerformClick()
         Assert.Equal({"Raum erfolgreich zugewiesen!"}, TestHost.Messages)
-        Assert.Equal({otherRoom & "=CO"}, Assignments(ds))
+        ' The room goes to the department's copy in the other object, not to the chosen department.
+        Dim copyId As Object = TestHost.Scalar(ds, "SELECT ID FROM T_FM_ABTEILUNG WHERE NAME_KURZ = 'CO' AND RKV_ID = @obj", "@obj", "900001-002")
+        Assert.Equal(copyId, TestHost.Scalar(ds, "SELECT BELEG_ID FROM T_FM_BELEGFLAECHE WHERE RKV_ID = @rkv", "@rkv", otherRoom))
     End Sub
 
     <Fact>

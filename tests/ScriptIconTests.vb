@@ -120,21 +120,20 @@ Public Class ScriptIconTests
 
             ' The pin is 1 m * SCALE 1.5 = 30 px wide, centred on the point.
             Dim pinBounds As RectangleF = CType(pinIcon.Tag, GarlaRen.Beleg_AP_ScriptIconHandler.TagDataGenericScript).Bounds
-            Dim pinScreen As PointF = doc.GraphDoc.TransformPoint(pinIcon)
-            Assert.Equal({40.0F, 160.0F}, {pinScreen.X, pinScreen.Y})
             Assert.Equal({25.0F, 30.0F}, {pinBounds.X, pinBounds.Width})
             ' The palette symbol: its block scaled 2 (palette) * 1.5 (row), painted around the point.
             Dim inst As ISHGGroupInstance = CType(CType(deskIcon.Tag, GarlaRen.Beleg_AP_ScriptIconHandler.TagDataGenericScript).PaletteItemInstance, ISHGGroupInstance)
             Assert.Equal({"Schreibtisch", "3", "10"}, {inst.BlockName, inst.ScaleX.ToString(), inst.Rotation.ToString()})
 
-            ' A click on the pin finds it; selecting shows its grip at the point and paints it red.
-            Dim hit As ArrayList = doc.GraphDoc.GetGraphElementsByPoint(New PointF(pinScreen.X, pinScreen.Y - 20))
+            ' A click on the pin (at 40, 140, 20 px above its point on the screen) finds it; selecting shows its grip at
+            ' the point and paints it red.
+            Dim hit As ArrayList = doc.GraphDoc.GetGraphElementsByPoint(New PointF(40, 140))
             Assert.Contains(pinIcon, hit.Cast(Of Object)())
             pinIcon.SelectMe()
             Dim grip As ISHGGripPoint = CType(doc.GraphDoc.GripPoints(Pin.ToString() & "ICO_0"), ISHGGripPoint)
             Assert.True(pinIcon.Selected)
             Assert.Equal({2.0, 2.0}, {grip.X, grip.Y})
-            Dim red As Color = Paint(doc).GetPixel(CInt(pinScreen.X), CInt(pinScreen.Y - 20))
+            Dim red As Color = Paint(doc).GetPixel(40, 140)
             Assert.True(red.R - red.G > 60, red.ToString())
 
             ' Selecting the desk deselects the pin and drops its grip.

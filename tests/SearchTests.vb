@@ -62,7 +62,10 @@ Public Class SearchTests
         Assert.Equal("PNR", p.SearchStringMatchesSearchPattern("0000002").Key)
         Assert.Equal("FNAM", p.SearchStringMatchesSearchPattern("Beispiel").Key)
         Assert.Equal("Eva", p.Search("Beispiel").Entries.Single().GetValue("VNAM"))
-        Assert.Equal("Muster", p.Search("Max Muster").Entries.Single().GetValue("FNAM"))
+        ' The longer word is tried as first name first: "Nina Neu" hits so, "Muster, Max" only the other way round.
+        TestHost.Insert(ds, "T_FM_BELEGPERS", "VERSION_ID", 2, "ABT_ID", 1, "PNR", "0000003", "DVERNR", "1", "IDENT", "Neu, Nina", "FNAM", "Neu", "VNAM", "Nina",
+                        "APFREI", False, "RAUMNR", 1, "DESK", 2, "RKV_ID", TestHost.ObjId, "RKV_LEN", 10)
+        Assert.Equal("Neu", p.Search("Nina Neu").Entries.Single().GetValue("FNAM"))
         Assert.Equal("Muster", p.Search("Muster, Max").Entries.Single().GetValue("FNAM"))
         Assert.Null(p.SearchStringMatchesSearchPattern("Niemand Unbekannt").Key)
     End Sub

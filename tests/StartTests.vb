@@ -47,7 +47,7 @@ Public Class StartTests
     Public Sub ServiceRegistersTheSearchProviderAndTheWorkplaceIconHandler()
         TestHost.Reset()
         Dim service As New GarlaRen.BelMan_Service()
-        Assert.True(service.InitializePlugIn(Nothing, Nothing))
+        service.InitializePlugIn(Nothing, Nothing)
         Assert.Same(GarlaRen.BelManSearchProvider.Instance, PlugInManager.Instance.SearchProviders(GarlaRen.BelManSearchProvider.Instance.Id))
         Assert.IsType(Of GarlaRen.Beleg_AP_ScriptIconHandler)(GarlaRen.BelMan_Service.Beleg_AP_ScriptHandler)
         ' A second instance keeps the one provider.

@@ -64,6 +64,19 @@ Public Class VersionReportTests
             Assert.Equal({"E.001", "E.002"}, CType(rows.DataSource, DataTable).Rows.Cast(Of DataRow)().Select(Function(r) r("TUERSNR").ToString()).OrderBy(Function(t) t).ToArray())
         Next
 
+        ' The grouped and sorted reports, with room 1 given to "Personal" (ID 2) in the same Direktion as "Controlling".
+        TestHost.Insert(ds, "T_FM_ABTEILUNG", "NAME", "Personal", "NAME_KURZ", "PE", "NAME_LANG", "Personal", "Direktion", "Zentrale", "RKV_ID", TestHost.ObjId)
+        ds.ExcecuteNonQuery("UPDATE T_FM_ABTEILUNG SET Direktion = 'Zentrale' WHERE ID = 1")
+        ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET ABT_ID = 2 WHERE RAUMNR = 1")
+        Dim report As ComboBox = TestHost.FindControl(Of ComboBox)(windows(0), "cmbReport")
+        Dim column = Function(name As String) CType(TestHost.FindControl(Of DataGridView)(windows(0), "dgRaumliste").DataSource, DataTable).Rows.Cast(Of DataRow)().Select(Function(r) r(name).ToString()).ToArray()
+        report.SelectedItem = "Raumliste gruppiert nach Abteilung"
+        Assert.Equal({"Controlling", "Personal"}, column("GRUPPE"))
+        report.SelectedItem = "Raumliste gruppiert nach Direktion"
+        Assert.Equal({"Zentrale"}, column("GRUPPE"))
+        report.SelectedItem = "Raumliste sortiert"
+        Assert.Equal({"E.002", "E.001"}, column("TUERSNR"))
+
         ' "Nebeneinander" gives each report window half the screen (minimising needs a window manager, which Xvfb lacks).
         TestHost.FindControl(Of Button)(windows(0), "cmdArrange").PerformClick()
         Dim half As Integer = CInt(Screen.FromHandle(windows(0).Handle).WorkingArea.Width / 2)
