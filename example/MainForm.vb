@@ -70,11 +70,14 @@ Public Class MainForm
 
     ''' <summary>
     ''' "Zeichnung laden": the host opens the drawing of the site in the field, asks the registered element data
-    ''' providers to publish for it and tells the plug-in that the drawing changed.
+    ''' providers to publish for it and tells the plug-in that the drawing changed. What was published for the previous
+    ''' drawing is dropped first.
     ''' </summary>
     Private Sub LoadDrawing(ByVal sender As Object, ByVal e As EventArgs)
         m_Doc = DemoHost.BuildDrawing(DemoHost.OpenDataSource(), m_Site.Text.Trim())
         FillRooms()
+        PlugInManager.Instance.Published("GarlaRen.LROOEDataCollector").Clear()
+        ShowPublished(Nothing, EventArgs.Empty)
         For Each provider As IElementsDataProvider In PlugInManager.Instance.ElementsDataProviders.Values
             If provider.SupportsPulishAll Then provider.PublishAll(m_Doc)
         Next
