@@ -77,7 +77,7 @@ Public Class MainForm
         m_Doc = DemoHost.BuildDrawing(DemoHost.OpenDataSource(), m_Site.Text.Trim())
         FillRooms()
         PlugInManager.Instance.Published("GarlaRen.LROOEDataCollector").Clear()
-        ShowPublished(Nothing, EventArgs.Empty)
+        m_RefreshPublished.Start()
         For Each provider As IElementsDataProvider In PlugInManager.Instance.ElementsDataProviders.Values
             If provider.SupportsPulishAll Then provider.PublishAll(m_Doc)
         Next

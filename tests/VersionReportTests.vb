@@ -55,13 +55,14 @@ Public Class VersionReportTests
         Application.DoEvents()
         Dim windows As List(Of TORTERIO.BLL.DRARALIO.FReports) = ReportWindows()
         Assert.Equal(2, windows.Count)
+        ' One column of the report's rows, as the window's grid shows them.
+        Dim column = Function(window As Form, name As String) CType(TestHost.FindControl(Of DataGridView)(window, "dgRaumliste").DataSource, DataTable).Rows.Cast(Of DataRow)().Select(Function(r) r(name).ToString()).ToArray()
         For Each window As TORTERIO.BLL.DRARALIO.FReports In windows
             Assert.Equal("1", window.SQLParameters("@gversid"))
             Assert.Equal(TestHost.LiegId, window.SQLParameters("@liegid"))
             Dim versAnzeige As Microsoft.Reporting.WinForms.ReportParameter = window.ReportParameters.Single(Function(p) p.Name = "VersAnzeige")
             Assert.Equal("Grob:7,  Detail:1,  Fl:", versAnzeige.Values(0).ToString())
-            Dim rows As DataGridView = TestHost.FindControl(Of DataGridView)(window, "dgRaumliste")
-            Assert.Equal({"E.001", "E.002"}, CType(rows.DataSource, DataTable).Rows.Cast(Of DataRow)().Select(Function(r) r("TUERSNR").ToString()).OrderBy(Function(t) t).ToArray())
+            Assert.Equal({"E.001", "E.002"}, column(window, "TUERSNR").OrderBy(Function(t) t).ToArray())
         Next
 
         ' The grouped and sorted reports, with room 1 given to "Personal" (ID 2) in the same Direktion as "Controlling".
@@ -69,13 +70,12 @@ Public Class VersionReportTests
         ds.ExcecuteNonQuery("UPDATE T_FM_ABTEILUNG SET Direktion = 'Zentrale' WHERE ID = 1")
         ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET ABT_ID = 2 WHERE RAUMNR = 1")
         Dim report As ComboBox = TestHost.FindControl(Of ComboBox)(windows(0), "cmbReport")
-        Dim column = Function(name As String) CType(TestHost.FindControl(Of DataGridView)(windows(0), "dgRaumliste").DataSource, DataTable).Rows.Cast(Of DataRow)().Select(Function(r) r(name).ToString()).ToArray()
         report.SelectedItem = "Raumliste gruppiert nach Abteilung"
-        Assert.Equal({"Controlling", "Personal"}, column("GRUPPE"))
+        Assert.Equal({"Controlling", "Personal"}, column(windows(0), "GRUPPE"))
         report.SelectedItem = "Raumliste gruppiert nach Direktion"
-        Assert.Equal({"Zentrale"}, column("GRUPPE"))
+        Assert.Equal({"Zentrale"}, column(windows(0), "GRUPPE"))
         report.SelectedItem = "Raumliste sortiert"
-        Assert.Equal({"E.002", "E.001"}, column("TUERSNR"))
+        Assert.Equal({"E.002", "E.001"}, column(windows(0), "TUERSNR"))
 
         ' "Nebeneinander" gives each report window half the screen (minimising needs a window manager, which Xvfb lacks).
         TestHost.FindControl(Of Button)(windows(0), "cmdArrange").PerformClick()
