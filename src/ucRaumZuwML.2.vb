@@ -289,6 +289,7 @@ Partial Public Class ucRaumZuwML
                 dataRow("Mit") = dataRow("IDENT").ToString & If(dataRow("Funktion").ToString = String.Empty, "", " (" & dataRow("Funktion") & ")")
                 If dataRow("RAUMNR") <> intOldRaumNr Then
                     RaumLfNr = RaumLfNr + 1
+                    intOldRaumNr = dataRow("RAUMNR")
                 End If
                 dataRow("RaumLFNR") = RaumLfNr
 

@@ -162,6 +162,8 @@ Public Class RoomAssignmentMLTests
         Assert.Equal({"3-1", "1-1", "2-1", "2-2"}, Rows(uc).Select(Function(r) r("ApNr").ToString()).ToArray())
         Assert.Equal({"Neu, Nina", "Muster, Max"}, Rows(uc).Take(2).Select(Function(r) r("IDENT").ToString()).ToArray())
         Assert.Equal("freier Arbeitsplatz", Rows(uc)(3)("ZUST_INFO").ToString())
+        ' the running room number (counted in the query's order E.001, E.002, E.9) goes up once per room
+        Assert.Equal({3, 1, 2, 2}, Rows(uc).Select(Function(r) CInt(r("RaumLFNR"))).ToArray())
 
         ' a room selected in the drawing brings its first desk into view
         Assert.False(uc.dgRaum.Rows(RowOf(uc, 2, 1)).Selected)
