@@ -119,8 +119,8 @@ Partial Public Class ucRaumZuwML
                     If mRow("RKVIDRAUM").ToString <> String.Empty Then
                         If Me.tscbSymbol.ComboBox.SelectedItem IsNot Nothing Then
                             ' The matching ResumeAE calls are in the Finally block of
-                            ' HandlePointCommand. That runs only when a point command is
-                            ' committed.
+                            ' HandlePointCommand when a point is committed, else in
+                            ' OnCommandCommitAbort.
                             XMLDocument.XMLDoc.CurrentXMLDoc.SuspendAE()
                             XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SuspendAE()
 
@@ -202,12 +202,17 @@ Partial Public Class ucRaumZuwML
 
     Private Sub OnCommandCommitAbort(ByVal sender As Object, ByVal e As TORTERIO.TORTERIO2DEngine.TORTERIODocuments.CommandCommitAbortEventArgs)
         If m_AddingNew Then
-            If e.CommandText = ISHGDocument.DrawCommands.PointId AndAlso TypeOf e.CommandObj Is TORTERIOPoint Then
-                ' Only a committed point is placed. Aborted commands are ignored.
-                If e.RealCommandText = ISHGDocument.DrawCommands.Commit Then
+            If e.CommandText = ISHGDocument.DrawCommands.PointId Then
+                ' Only a committed point is placed. An aborted command ends the positioning.
+                If e.RealCommandText = ISHGDocument.DrawCommands.Commit AndAlso TypeOf e.CommandObj Is TORTERIOPoint Then
                     Dim pt As TORTERIOPoint = e.CommandObj
                     Dim doc As TORTERIO.XMLStructure.XMLDocument.XMLDoc = XMLDocument.XMLDoc.CurrentXMLDoc
                     HandlePointCommand(pt, doc)
+                Else
+                    SessionService.Set("ucRaumZuwML", "DOX_ElementPositioning_IsPositioning", False)
+                    m_AddingNew = False
+                    XMLDocument.XMLDoc.CurrentXMLDoc.ResumeAE()
+                    XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.ResumeAE()
                 End If
             End If
         End If

@@ -315,6 +315,11 @@ Public Class RoomAssignmentMLTests
             Dim row As Integer = RowOf(uc, 1, 1)
             SelectRow(uc, row)
 
+            ' an aborted point command releases the drawing
+            uc.tsbPosAP.PerformClick()
+            doc.GraphDoc.ExcecuteCmd(TORTERIO2DEngine.TORTERIODocuments.ISHGDocument.DrawCommands.Abort)
+            Assert.False(doc.GraphDoc.IsAESuspended)
+
             ' a point outside the desk's room is refused
             uc.tsbPosAP.PerformClick()
             Assert.True(doc.GraphDoc.CMDActive)
