@@ -143,9 +143,10 @@ Partial Public Class ucRaumZuwML
                             If Not IsDBNull(datarow("raum_id")) Then BELDataProvider.Instance.RemoveInfo(m_PlugInManager, CStr(datarow("Raum_Id")), BELDataProvider.InfoPublisherEnum.Detailbelegung)
 
 
-                            ' The old row's link is cleared before this room's rows take the
+                            ' The old rows' links are cleared before this room's rows take the
                             ' RKV_ID, so the element ends up linked to one room only.
-                            sqlcmdx.CommandText = "UPDATE T_FM_BELEGPERS_RAUM Set RKV_ID=Null WHERE ROW_ID=" & RowId
+                            sqlcmdx.CommandText = "UPDATE T_FM_BELEGPERS_RAUM Set RKV_ID=Null WHERE RKV_ID=@rkvid AND VERSION_ID=@versid"
+                            sqlcmdx.Parameters.Add(m_dsixfms.GetNewParameter("@versid", RoomData.VersionId))
                             sqlcmdx.ExecuteNonQuery()
                             sqlcmdx.CommandText = "UPDATE T_FM_BELEGPERS_RAUM Set RKV_ID=@rkvid WHERE RAUMNR=" & RoomData.RaumNr & " AND VERSION_ID=" & RoomData.VersionId
                             sqlcmdx.ExecuteNonQuery()

@@ -409,11 +409,18 @@ Public Class RoomAssignmentMLTests
 
     <Fact>
     Public Sub ContextMenuLinksAndUnlinksDrawingRoomsAndDesks()
-        Dim uc As ucRaumZuwML = Open(AddressOf AddDrawingRoom)
-        ' room 1 moves to the drawing room 3
+        Dim uc As ucRaumZuwML = Open(Sub(ds)
+                                         AddDrawingRoom(ds)
+                                         ' rooms 3 and 4 both linked to it (as a desk link leaves them)
+                                         For Each raumnr In {3, 4}
+                                             TestHost.Insert(ds, "T_FM_BELEGPERS_RAUM", "VERSION_ID", 2, "RAUMNR", raumnr, "RAUMTYP", 1, "RKV_ID", Room3)
+                                         Next
+                                     End Sub)
+        ' room 1 moves to the drawing room 3, which rooms 3 and 4 lose
         SelectInDrawing(Room3)
         ClickMenu(uc, RowOf(uc, 1, 1), "ROOM_ADD")
         Assert.Equal(Room3, Value("SELECT RKV_ID FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR = 1"))
+        Assert.Equal(1L, Value("SELECT count(*) FROM T_FM_BELEGPERS_RAUM WHERE RKV_ID = @r", "@r", Room3))
         Assert.Equal(Room3, Rows(uc)(RowOf(uc, 1, 1))("RKVIDRAUM"))
         ClickMenu(uc, RowOf(uc, 1, 1), "ROOM_DELETE")
         Assert.Equal(DBNull.Value, Value("SELECT RKV_ID FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR = 1"))
