@@ -161,6 +161,7 @@ Partial Public Class ucRaumZuwML
                                    "Die Änderungen wurden verworfen!", MsgBoxStyle.Exclamation, "Raumtyp ändern...")
                         End If
                     Catch ex As Exception
+                        m_EnableEvents = True
                         MsgBox("Fehler beim Ändern des Raumtyps!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Raumtyp ändern...")
                         e.Row.RejectChanges()
                     End Try
@@ -170,6 +171,8 @@ Partial Public Class ucRaumZuwML
                 If e.Row.Item("BEMERKUNG", DataRowVersion.Current).ToString <> e.Row.Item("BEMERKUNG", DataRowVersion.Original).ToString Then
                     strSQL = "UPDATE T_FM_BELEGPERS SET BEMERKUNG=@bem WHERE ROW_ID=@rowid"
                     m_dsixfms.ExcecuteNonQuery(strSQL, m_dsixfms.GetNewParameter("@bem", oldBem), m_dsixfms.GetNewParameter("@rowid", rwid))
+                    ' The saved remark becomes the original, so a later edit back to the loaded text is saved too.
+                    e.Row.AcceptChanges()
                 End If
             End If
         End If

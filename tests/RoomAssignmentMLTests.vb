@@ -377,6 +377,10 @@ Public Class RoomAssignmentMLTests
         drv("BEMERKUNG") = "Fensterplatz"
         drv.EndEdit()
         Assert.Equal("Fensterplatz", Value("SELECT BEMERKUNG FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 1"))
+        ' and cleared again (as the grid clears a cell)
+        drv("BEMERKUNG") = DBNull.Value
+        drv.EndEdit()
+        Assert.Equal(DBNull.Value, Value("SELECT BEMERKUNG FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 1"))
         Done()
     End Sub
 
