@@ -49,7 +49,7 @@ Partial Public Class ucRaumZuwML
                         ' The bound is inclusive, so columns DSHI0 through DSHI<m_DSHColCount> are
                         ' checked. Missing columns and empty cells are skipped.
                         For intoffset = 0 To m_DSHColCount
-                            If datarow.Table.Columns.Contains("DSHI" & intoffset) AndAlso datarow("DSHI" & intoffset) <> String.Empty Then
+                            If datarow.Table.Columns.Contains("DSHI" & intoffset) AndAlso datarow("DSHI" & intoffset).ToString <> String.Empty Then
                                 M_Shared.APMove2Room(m_dsixfms, CInt(datarow("DSHI" & intoffset)), 0, 0)
                             End If
                         Next
