@@ -50,9 +50,9 @@ Partial Public Class ucRaumZuwML
     Private Sub SearchTextBoxEnter(sender As Object, e As KeyPressEventArgs)
         If CStr(e.KeyChar) = vbCr Then
             Dim txtBox = DirectCast(sender, ToolStripTextBox)
-            ' The text is wrapped in * so Like matches it anywhere in the cell. Any ?, # or [ the
-            ' user types still acts as a Like wildcard.
-            Me.SearchInColumn(m_SearchCol, "*" & txtBox.Text & "*")
+            ' The text is wrapped in * so Like matches it anywhere in the cell. Any ? or # the
+            ' user types still acts as a Like wildcard; a [ is matched as typed.
+            Me.SearchInColumn(m_SearchCol, "*" & txtBox.Text.Replace("[", "[[]") & "*")
             ' The search box and its owner are single-use and are discarded after Enter.
             txtBox.Owner.Hide()
             txtBox.Owner.Dispose()
@@ -178,6 +178,7 @@ Partial Public Class ucRaumZuwML
                     MsgBox("Zu dieser Abteilung konnte kein Name gefunden werden!", MsgBoxStyle.Exclamation)
                 End If
             End If
+            fAbt.Dispose()
         End If
     End Sub
 
@@ -476,6 +477,7 @@ Partial Public Class ucRaumZuwML
         If fRoomType.ShowDialog = DialogResult.OK Then
             FillRoomTypes()
         End If
+        fRoomType.Dispose()
     End Sub
 
     Private Sub tsbCreateRoomFromTemplate_Click(sender As Object, e As EventArgs) Handles tsbCreateRoomFromTemplate.Click

@@ -357,7 +357,7 @@ Partial Public Class ucRaumZuwML
                 ' The field is cleared only after DoDragDrop returns, since the call blocks until
                 ' the drag is finished.
                 dgRaumContainer.DoDragDrop(m_doDragDrop, DragDropEffects.Move)
-                m_doDragDropContainer = Nothing
+                m_doDragDrop = Nothing
             End If
         End If
     End Sub
