@@ -162,6 +162,8 @@ Public Class RoomAssignmentMLTests
         Assert.Equal({"3-1", "1-1", "2-1", "2-2"}, Rows(uc).Select(Function(r) r("ApNr").ToString()).ToArray())
         Assert.Equal({"Neu, Nina", "Muster, Max"}, Rows(uc).Take(2).Select(Function(r) r("IDENT").ToString()).ToArray())
         Assert.Equal("freier Arbeitsplatz", Rows(uc)(3)("ZUST_INFO").ToString())
+        ' the running room number (counted in the query's order E.001, E.002, E.9) goes up once per room
+        Assert.Equal({3, 1, 2, 2}, Rows(uc).Select(Function(r) CInt(r("RaumLFNR"))).ToArray())
 
         ' a room selected in the drawing brings its first desk into view
         Assert.False(uc.dgRaum.Rows(RowOf(uc, 2, 1)).Selected)
@@ -313,6 +315,11 @@ Public Class RoomAssignmentMLTests
             Dim row As Integer = RowOf(uc, 1, 1)
             SelectRow(uc, row)
 
+            ' an aborted point command releases the drawing
+            uc.tsbPosAP.PerformClick()
+            doc.GraphDoc.ExcecuteCmd(TORTERIO2DEngine.TORTERIODocuments.ISHGDocument.DrawCommands.Abort)
+            Assert.False(doc.GraphDoc.IsAESuspended)
+
             ' a point outside the desk's room is refused
             uc.tsbPosAP.PerformClick()
             Assert.True(doc.GraphDoc.CMDActive)
@@ -370,6 +377,10 @@ Public Class RoomAssignmentMLTests
         drv("BEMERKUNG") = "Fensterplatz"
         drv.EndEdit()
         Assert.Equal("Fensterplatz", Value("SELECT BEMERKUNG FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 1"))
+        ' and cleared again (as the grid clears a cell)
+        drv("BEMERKUNG") = DBNull.Value
+        drv.EndEdit()
+        Assert.Equal(DBNull.Value, Value("SELECT BEMERKUNG FROM T_FM_BELEGPERS WHERE RAUMNR = 2 AND DESK = 1"))
         Done()
     End Sub
 
@@ -402,11 +413,18 @@ Public Class RoomAssignmentMLTests
 
     <Fact>
     Public Sub ContextMenuLinksAndUnlinksDrawingRoomsAndDesks()
-        Dim uc As ucRaumZuwML = Open(AddressOf AddDrawingRoom)
-        ' room 1 moves to the drawing room 3
+        Dim uc As ucRaumZuwML = Open(Sub(ds)
+                                         AddDrawingRoom(ds)
+                                         ' rooms 3 and 4 both linked to it (as a desk link leaves them)
+                                         For Each raumnr In {3, 4}
+                                             TestHost.Insert(ds, "T_FM_BELEGPERS_RAUM", "VERSION_ID", 2, "RAUMNR", raumnr, "RAUMTYP", 1, "RKV_ID", Room3)
+                                         Next
+                                     End Sub)
+        ' room 1 moves to the drawing room 3, which rooms 3 and 4 lose
         SelectInDrawing(Room3)
         ClickMenu(uc, RowOf(uc, 1, 1), "ROOM_ADD")
         Assert.Equal(Room3, Value("SELECT RKV_ID FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR = 1"))
+        Assert.Equal(1L, Value("SELECT count(*) FROM T_FM_BELEGPERS_RAUM WHERE RKV_ID = @r", "@r", Room3))
         Assert.Equal(Room3, Rows(uc)(RowOf(uc, 1, 1))("RKVIDRAUM"))
         ClickMenu(uc, RowOf(uc, 1, 1), "ROOM_DELETE")
         Assert.Equal(DBNull.Value, Value("SELECT RKV_ID FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR = 1"))
