@@ -105,6 +105,16 @@ Public Class SharedDbTests
         Assert.Equal("", M_Shared.APIsPNRUsedOtherRkvIds(ds, "0000001", "1", "900001-002"))
     End Sub
 
+    <Fact>
+    Public Sub NewRoomNumbersFollowRoomsWithoutDesks()
+        Dim ds As TORTERIODataSource = NewSite()
+        Assert.Equal(3, M_Shared.APGetNextRaumNr(ds))
+        ' A new room has no desks yet; the next one still gets a number of its own.
+        Assert.Equal(3, M_Shared.APCreateNewRoom(ds, 2))
+        Assert.Equal(4, M_Shared.APGetNextRaumNr(ds))
+        Assert.Equal(4, M_Shared.APCreateNewRoom(ds, 2))
+    End Sub
+
     ' ---------- helpers ----------
 
     Private Shared Function NewSite() As TORTERIODataSource

@@ -212,9 +212,9 @@ Module M_Shared
 			If conState <> ConnectionState.Open Then dsixfms.OpenConnection()
 
 			Dim cmd As System.Data.Common.DbCommand = dsixfms.Connection.CreateCommand
-			cmd.CommandText = "SELECT Max(RAUMID)+1 FROM T_FM_BELEGPERS"
+			cmd.CommandText = "SELECT Max(RAUMNR)+1 FROM (SELECT RAUMNR FROM T_FM_BELEGPERS UNION ALL SELECT RAUMNR FROM T_FM_BELEGPERS_RAUM) AS r"
 
-			' On an empty table MAX yields NULL, and converting it to Integer throws, so the
+			' On empty tables MAX yields NULL, and converting it to Integer throws, so the
 			' result is -1.
 			Dim result As Integer = CType(cmd.ExecuteScalar, Integer)
 
@@ -417,9 +417,9 @@ Module M_Shared
 			Dim currUID As Integer = 0
 			If Not DRARALIOSecurityProvider.CurrentUser Is Nothing Then currUID = DRARALIOSecurityProvider.CurrentUser.ID
 
-			' The new number is the highest RAUMNR in T_FM_BELEGPERS plus 1, or 1 when no rows
-			' exist. For example, a maximum of 41 gives 42.
-			cmd.CommandText = "SELECT isnull(Max(RAUMNR)+1,1) FROM T_FM_BELEGPERS"
+			' The new number is the highest RAUMNR in T_FM_BELEGPERS and T_FM_BELEGPERS_RAUM plus 1,
+			' or 1 when no rows exist. For example, a maximum of 41 gives 42.
+			cmd.CommandText = "SELECT isnull(Max(RAUMNR)+1,1) FROM (SELECT RAUMNR FROM T_FM_BELEGPERS UNION ALL SELECT RAUMNR FROM T_FM_BELEGPERS_RAUM) AS r"
 			Dim rn As Integer = cmd.ExecuteScalar
 
 			cmd.CommandText = "INSERT INTO T_FM_BELEGPERS_RAUM (VERSION_ID,RAUMNR,RAUMTYP,RKV_ID,CRUID,CRDAT,CHUID,CHDAT) " +
