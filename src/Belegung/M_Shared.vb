@@ -355,7 +355,7 @@ Module M_Shared
 			End If
 		Else
 			'kein Deskshare; Leerzeile entstehen lassen; Person in Abteilung verschieben
-			If PhysDelete = False Then APCopy2Room(dsixfms, RowId, 0, 0)
+			If PhysDelete = False AndAlso Not APCopy2Room(dsixfms, RowId, 0, 0) Then Return False
 			' The copy must run before APMakeFree, because APMakeFree clears FUNKTION and
 			' BEMERKUNG and the copy would otherwise lose them. On an unshared desk the original
 			' row stays behind as an empty desk, and the person moves to room 0, desk 0, meaning
