@@ -60,12 +60,12 @@ Public Class SharedDbTests
         Dim pos As Guid = Guid.NewGuid()
         TestHost.Insert(ds, "T_FM_BELEGPERS_AP_POSITION", "POS_UID", pos, "versionid", 2, "RAUMNUMMER", "2", "TISCHNUMMER", "2")
         ' "Arbeitsplatz auflösen": the free desk 2 of room 2 with its symbol; room 2 keeps desk 1.
-        M_Shared.APDeleteComplete(ds, BelegRow(ds, 3, pos))
+        Assert.True(M_Shared.APDeleteComplete(ds, BelegRow(ds, 3, pos)))
         Assert.Empty(Pers(ds, "RAUMNR=2 AND DESK=2"))
         Assert.Equal(0L, TestHost.Scalar(ds, "SELECT count(*) FROM T_FM_BELEGPERS_AP_POSITION"))
         Assert.Equal(2L, TestHost.Scalar(ds, "SELECT count(*) FROM T_FM_BELEGPERS_RAUM"))
         ' The last desk of room 1 takes the room with it.
-        M_Shared.APDeleteComplete(ds, BelegRow(ds, 1))
+        Assert.True(M_Shared.APDeleteComplete(ds, BelegRow(ds, 1)))
         Assert.Equal("2", TestHost.Scalar(ds, "SELECT string_agg(RAUMNR::text, ',') FROM T_FM_BELEGPERS_RAUM").ToString())
     End Sub
 

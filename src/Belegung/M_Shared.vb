@@ -382,8 +382,9 @@ Module M_Shared
 			If CInt(ds.GetValue("SELECT Count(RaumNr) FROM T_FM_BELEGPERS WHERE RAUMNR=" & Row.RaumNr &
 						   " AND VERSION_ID=" & Row.VersionId)) = 0 Then
 				'Letzte Person im Raum wurde gelöscht
-				RoomDeleteComplete(ds, Row)
+				Return RoomDeleteComplete(ds, Row)
 			End If
+			Return True
 
 		Catch ex As Exception
 			Return False
@@ -396,6 +397,7 @@ Module M_Shared
 			ds.ExcecuteNonQuery("DELETE FROM T_FM_BELEGPERS WHERE RAUMNR=" & Row.RaumNr & " AND VERSION_ID=" & Row.VersionId)
 			ds.ExcecuteNonQuery("DELETE FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR=" & Row.RaumNr & " AND VERSION_ID=" & Row.VersionId)
 			TORTERIO.BLL.FMBelegungLayer.DeleteAPPosition(ds, Row.PosUid)
+			Return True
 		Catch ex As Exception
 			Return False
 		End Try
