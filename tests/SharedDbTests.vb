@@ -106,6 +106,17 @@ Public Class SharedDbTests
     End Sub
 
     <Fact>
+    Public Sub RowOverloadsReportSuccess()
+        Dim ds As TORTERIODataSource = NewSite()
+        Assert.True(M_Shared.APMakeFree(ds, BelegRow(ds, 2)))
+        Assert.True(M_Shared.APDelete(ds, BelegRow(ds, 3)))
+        ' The short overload appends desk 2 to room 2 again.
+        Assert.True(M_Shared.APAppendEmptyDesks(ds, 2, 1, TestHost.ObjId, 2, 1))
+        Assert.Single(Pers(ds, "RAUMNR=2 AND DESK=2"))
+        Assert.True(M_Shared.RoomDeleteComplete(ds, BelegRow(ds, 2)))
+    End Sub
+
+    <Fact>
     Public Sub NewRoomNumbersFollowRoomsWithoutDesks()
         Dim ds As TORTERIODataSource = NewSite()
         Assert.Equal(3, M_Shared.APGetNextRaumNr(ds))

@@ -197,7 +197,7 @@ Module M_Shared
 
 	Public Function APMakeFree(ByVal dsixfms As TORTERIODataSource, ByVal Row As FM_BelegRow) As Boolean
 		'Eine Zeile freigeben
-		APMakeFree(dsixfms, Row.RowId)
+		Return APMakeFree(dsixfms, Row.RowId)
 	End Function
 
 	''' <summary>
@@ -257,7 +257,7 @@ Module M_Shared
 
 	Public Function APDelete(ByVal dsixfms As TORTERIODataSource, ByVal Row As FM_BelegRow) As Boolean
 		'Eine Zeile löschen
-		APDelete(dsixfms, Row.RowId)
+		Return APDelete(dsixfms, Row.RowId)
 	End Function
 
 	''' <summary>
@@ -579,7 +579,7 @@ Module M_Shared
 		' desks 1, 2 and 5 give desk 6.
 		Dim Desk As Integer = CInt(ds.GetValue("SELECT MAx(Desk) FROM T_FM_BELEGPERS WHERE RAUMNR=" & RaumNr & " AND VERSION_ID=" & VersId))
 		Desk = Desk + 1
-		APAppendEmptyDesks(ds, RaumNr, Desk, AbtId, RKVId, VersId, UID)
+		Return APAppendEmptyDesks(ds, RaumNr, Desk, AbtId, RKVId, VersId, UID)
 	End Function
 
 	''' <summary>
