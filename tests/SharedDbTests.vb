@@ -60,12 +60,12 @@ Public Class SharedDbTests
         Dim pos As Guid = Guid.NewGuid()
         TestHost.Insert(ds, "T_FM_BELEGPERS_AP_POSITION", "POS_UID", pos, "versionid", 2, "RAUMNUMMER", "2", "TISCHNUMMER", "2")
         ' "Arbeitsplatz auflösen": the free desk 2 of room 2 with its symbol; room 2 keeps desk 1.
-        M_Shared.APDeleteComplete(ds, BelegRow(ds, 3, pos))
+        Assert.True(M_Shared.APDeleteComplete(ds, BelegRow(ds, 3, pos)))
         Assert.Empty(Pers(ds, "RAUMNR=2 AND DESK=2"))
         Assert.Equal(0L, TestHost.Scalar(ds, "SELECT count(*) FROM T_FM_BELEGPERS_AP_POSITION"))
         Assert.Equal(2L, TestHost.Scalar(ds, "SELECT count(*) FROM T_FM_BELEGPERS_RAUM"))
         ' The last desk of room 1 takes the room with it.
-        M_Shared.APDeleteComplete(ds, BelegRow(ds, 1))
+        Assert.True(M_Shared.APDeleteComplete(ds, BelegRow(ds, 1)))
         Assert.Equal("2", TestHost.Scalar(ds, "SELECT string_agg(RAUMNR::text, ',') FROM T_FM_BELEGPERS_RAUM").ToString())
     End Sub
 
@@ -103,6 +103,27 @@ Public Class SharedDbTests
         M_Shared.APMove2Room(ds, 1, 1, 1)
         ds.ExcecuteNonQuery("UPDATE T_FM_VERSION SET BESTAND=false WHERE ID=2")
         Assert.Equal("", M_Shared.APIsPNRUsedOtherRkvIds(ds, "0000001", "1", "900001-002"))
+    End Sub
+
+    <Fact>
+    Public Sub RowOverloadsReportSuccess()
+        Dim ds As TORTERIODataSource = NewSite()
+        Assert.True(M_Shared.APMakeFree(ds, BelegRow(ds, 2)))
+        Assert.True(M_Shared.APDelete(ds, BelegRow(ds, 3)))
+        ' The short overload appends desk 2 to room 2 again.
+        Assert.True(M_Shared.APAppendEmptyDesks(ds, 2, 1, TestHost.ObjId, 2, 1))
+        Assert.Single(Pers(ds, "RAUMNR=2 AND DESK=2"))
+        Assert.True(M_Shared.RoomDeleteComplete(ds, BelegRow(ds, 2)))
+    End Sub
+
+    <Fact>
+    Public Sub NewRoomNumbersFollowRoomsWithoutDesks()
+        Dim ds As TORTERIODataSource = NewSite()
+        Assert.Equal(3, M_Shared.APGetNextRaumNr(ds))
+        ' A new room has no desks yet; the next one still gets a number of its own.
+        Assert.Equal(3, M_Shared.APCreateNewRoom(ds, 2))
+        Assert.Equal(4, M_Shared.APGetNextRaumNr(ds))
+        Assert.Equal(4, M_Shared.APCreateNewRoom(ds, 2))
     End Sub
 
     ' ---------- helpers ----------

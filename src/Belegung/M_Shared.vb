@@ -197,7 +197,7 @@ Module M_Shared
 
 	Public Function APMakeFree(ByVal dsixfms As TORTERIODataSource, ByVal Row As FM_BelegRow) As Boolean
 		'Eine Zeile freigeben
-		APMakeFree(dsixfms, Row.RowId)
+		Return APMakeFree(dsixfms, Row.RowId)
 	End Function
 
 	''' <summary>
@@ -212,9 +212,9 @@ Module M_Shared
 			If conState <> ConnectionState.Open Then dsixfms.OpenConnection()
 
 			Dim cmd As System.Data.Common.DbCommand = dsixfms.Connection.CreateCommand
-			cmd.CommandText = "SELECT Max(RAUMID)+1 FROM T_FM_BELEGPERS"
+			cmd.CommandText = "SELECT Max(RAUMNR)+1 FROM (SELECT RAUMNR FROM T_FM_BELEGPERS UNION ALL SELECT RAUMNR FROM T_FM_BELEGPERS_RAUM) AS r"
 
-			' On an empty table MAX yields NULL, and converting it to Integer throws, so the
+			' On empty tables MAX yields NULL, and converting it to Integer throws, so the
 			' result is -1.
 			Dim result As Integer = CType(cmd.ExecuteScalar, Integer)
 
@@ -257,7 +257,7 @@ Module M_Shared
 
 	Public Function APDelete(ByVal dsixfms As TORTERIODataSource, ByVal Row As FM_BelegRow) As Boolean
 		'Eine Zeile löschen
-		APDelete(dsixfms, Row.RowId)
+		Return APDelete(dsixfms, Row.RowId)
 	End Function
 
 	''' <summary>
@@ -355,7 +355,7 @@ Module M_Shared
 			End If
 		Else
 			'kein Deskshare; Leerzeile entstehen lassen; Person in Abteilung verschieben
-			If PhysDelete = False Then APCopy2Room(dsixfms, RowId, 0, 0)
+			If PhysDelete = False AndAlso Not APCopy2Room(dsixfms, RowId, 0, 0) Then Return False
 			' The copy must run before APMakeFree, because APMakeFree clears FUNKTION and
 			' BEMERKUNG and the copy would otherwise lose them. On an unshared desk the original
 			' row stays behind as an empty desk, and the person moves to room 0, desk 0, meaning
@@ -382,8 +382,9 @@ Module M_Shared
 			If CInt(ds.GetValue("SELECT Count(RaumNr) FROM T_FM_BELEGPERS WHERE RAUMNR=" & Row.RaumNr &
 						   " AND VERSION_ID=" & Row.VersionId)) = 0 Then
 				'Letzte Person im Raum wurde gelöscht
-				RoomDeleteComplete(ds, Row)
+				Return RoomDeleteComplete(ds, Row)
 			End If
+			Return True
 
 		Catch ex As Exception
 			Return False
@@ -396,6 +397,7 @@ Module M_Shared
 			ds.ExcecuteNonQuery("DELETE FROM T_FM_BELEGPERS WHERE RAUMNR=" & Row.RaumNr & " AND VERSION_ID=" & Row.VersionId)
 			ds.ExcecuteNonQuery("DELETE FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR=" & Row.RaumNr & " AND VERSION_ID=" & Row.VersionId)
 			TORTERIO.BLL.FMBelegungLayer.DeleteAPPosition(ds, Row.PosUid)
+			Return True
 		Catch ex As Exception
 			Return False
 		End Try
@@ -417,9 +419,9 @@ Module M_Shared
 			Dim currUID As Integer = 0
 			If Not DRARALIOSecurityProvider.CurrentUser Is Nothing Then currUID = DRARALIOSecurityProvider.CurrentUser.ID
 
-			' The new number is the highest RAUMNR in T_FM_BELEGPERS plus 1, or 1 when no rows
-			' exist. For example, a maximum of 41 gives 42.
-			cmd.CommandText = "SELECT isnull(Max(RAUMNR)+1,1) FROM T_FM_BELEGPERS"
+			' The new number is the highest RAUMNR in T_FM_BELEGPERS and T_FM_BELEGPERS_RAUM plus 1,
+			' or 1 when no rows exist. For example, a maximum of 41 gives 42.
+			cmd.CommandText = "SELECT isnull(Max(RAUMNR)+1,1) FROM (SELECT RAUMNR FROM T_FM_BELEGPERS UNION ALL SELECT RAUMNR FROM T_FM_BELEGPERS_RAUM) AS r"
 			Dim rn As Integer = cmd.ExecuteScalar
 
 			cmd.CommandText = "INSERT INTO T_FM_BELEGPERS_RAUM (VERSION_ID,RAUMNR,RAUMTYP,RKV_ID,CRUID,CRDAT,CHUID,CHDAT) " +
@@ -577,7 +579,7 @@ Module M_Shared
 		' desks 1, 2 and 5 give desk 6.
 		Dim Desk As Integer = CInt(ds.GetValue("SELECT MAx(Desk) FROM T_FM_BELEGPERS WHERE RAUMNR=" & RaumNr & " AND VERSION_ID=" & VersId))
 		Desk = Desk + 1
-		APAppendEmptyDesks(ds, RaumNr, Desk, AbtId, RKVId, VersId, UID)
+		Return APAppendEmptyDesks(ds, RaumNr, Desk, AbtId, RKVId, VersId, UID)
 	End Function
 
 	''' <summary>
