@@ -462,12 +462,12 @@ Public Class ucGBeleg
     End Sub
 
     ''' <summary>
-    ''' Deletes every assignment of the selected list rows, not only those of the current
-    ''' department.
+    ''' Deletes every assignment of the rooms chosen in the selection list, not only those of the
+    ''' current department.
     ''' </summary>
     Private Sub cmdClearSelectedMultiple_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClearSelectedMultiple.Click
         Try
-            ClearAttachedRooms(True, dgBeleg)
+            ClearAttachedRooms(True, dgSelected)
         Catch ex As Exception
             MsgBox("Fehler beim Löschen der Zuweisungen!", MsgBoxStyle.Critical, "")
         End Try

@@ -193,6 +193,19 @@ Public Class RoughOccupancyTests
     End Sub
 
     <Fact>
+    Public Sub ClearAllOfTheSelectionDeletesEveryAssignmentOfTheChosenRoom()
+        Dim ds As TORTERIODataSource = MakeRoughSite(RoomA, 1, RoomA, 2, RoomB, 1)
+        OpenGBeleg(ds, 1)
+        SelectRooms(RoomA)
+        SelectGridRows(m_Uc.dgBeleg, RoomB & "=CO")
+        SelectGridRows(m_Uc.dgSelected, RoomA & "=EK")
+        ' "Alle vorhandene Zuweisungen löschen" is hidden in the designer.
+        m_Uc.cmdClearSelectedMultiple.Visible = True
+        m_Uc.cmdClearSelectedMultiple.PerformClick()
+        Assert.Equal({RoomB & "=CO"}, Assignments(ds))
+    End Sub
+
+    <Fact>
     Public Sub ContextMenuWithoutChosenRowsDeletesNothing()
         Dim ds As TORTERIODataSource = MakeRoughSite(RoomA, 1, RoomA, 2)
         OpenGBeleg(ds, 1)
