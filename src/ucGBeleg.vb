@@ -557,8 +557,8 @@ Public Class ucGBeleg
 
     ''' <summary>
     ''' Moves every row of dgBeleg, not only the selected ones, from the combo department to the
-    ''' department chosen in the dialog. This happens only if that name resolves to an id above 0
-    ''' for the current object. Errors are swallowed.
+    ''' current object's department with the name chosen in the dialog. This happens only if that
+    ''' name resolves to an id above 0 for the current object. Errors are swallowed.
     ''' </summary>
     Private Sub cmdChangeAbt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdChangeAbt.Click
         Try
@@ -572,7 +572,7 @@ Public Class ucGBeleg
                         'Abteilung in Datenbank wechseln
                         For Each row As DataGridViewRow In dgBeleg.Rows
                             Dim RKVID As String = CStr(row.Cells(colMit.Name).Value)
-                            TORTERIO.BLL.FMBelegungLayer.ChangeAbtGBeleg(m_ds, CInt(cmbAbteilung.SelectedValue), frmAbt.SelectedAbt, GBelegVersion, RKVID)
+                            TORTERIO.BLL.FMBelegungLayer.ChangeAbtGBeleg(m_ds, CInt(cmbAbteilung.SelectedValue), AbtId, GBelegVersion, RKVID)
                         Next
                         'Informationen aktualisieren'
                         FillBelegListGrid()

@@ -220,10 +220,17 @@ Public Class RoughOccupancyTests
     Public Sub ChangesTheDepartmentOfTheListedRooms()
         ' Room1 (floor E00) and RoomC (floor 002) are not in the list; "Einkauf" is offered as it is in use
         Dim ds As TORTERIODataSource = MakeRoughSite(RoomA, 1, RoomB, 1, TestHost.Room1, 1, RoomC, 2)
-        OpenGBeleg(ds, 1)
+        ' With every department listed, the main screen offers the "Einkauf" of the second object (EN, ID 3).
+        TestHost.Insert(ds, "T_FM_VERSION", "NAME", "Detail Bestand", "VERSION", 1, "BER_ID", 2, "RKV_ID", "900001-002", "BESTAND", True)
+        TestHost.Insert(ds, "T_FM_ABTEILUNG", "ID", 3, "NAME", "Einkauf", "NAME_KURZ", "EN", "NAME_LANG", "Einkauf", "KOPF", 1, "RKV_ID", "900001-002")
+        m_PlugIn = TestHost.ShowPlugIn(ds)
+        m_PlugIn.chkAbt.Checked = False
+        m_PlugIn.cmdGrobBelegung.PerformClick()
+        m_Uc = TestHost.FindControl(Of GarlaRen.ucGBeleg)(m_PlugIn, "ucGBeleg")
+        m_Uc.cmbAbteilung.SelectedValue = 1
         TestHost.OnDialog = Sub(f)
                                 Dim dlg As GarlaRen.FChangeAbt = CType(f, GarlaRen.FChangeAbt)
-                                dlg.cmbAbteilung.SelectedValue = 2
+                                dlg.cmbAbteilung.SelectedValue = 3
                                 dlg.cmdOK.PerformClick()
                             End Sub
         Assert.True(m_Uc.cmdChangeAbt.Enabled)
