@@ -520,9 +520,10 @@ Public Class ucGBeleg
     End Function
 
     Private Sub dgBeleg_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgBeleg.CellContentClick
-        ' Only clicks on the rentable-area checkbox count, and only with write rights.
+        ' Only clicks on the rentable-area checkbox count, and only with write rights. The click's
+        ' new state is not committed to Value yet, so it is read from the edited value.
         If e.ColumnIndex >= 0 AndAlso e.RowIndex >= 0 AndAlso dgBeleg.Columns(e.ColumnIndex).Name = colVermietet.Name AndAlso AllowWrite Then
-            ZuwMietflaeche(CBool(dgBeleg.Rows(e.RowIndex).Cells(e.ColumnIndex).Value))
+            ZuwMietflaeche(CBool(dgBeleg.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue))
         End If
     End Sub
 

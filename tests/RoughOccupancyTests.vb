@@ -252,6 +252,14 @@ Public Class RoughOccupancyTests
         m_Uc.mnuLoeMietfl.PerformClick()
         Assert.Equal(RoomA, TestHost.Scalar(ds, "SELECT RKV_ID FROM T_FM_BELEGFLAECHE WHERE vermietet"))
         Assert.False(CBool(m_Uc.dgBeleg.Rows(1).Cells("colVermietet").Value))
+        ' A click on RoomB's check box marks it, as the column would if it were shown.
+        Dim cell As DataGridViewCell = m_Uc.dgBeleg.Rows(1).Cells("colVermietet")
+        m_Uc.colVermietet.Visible = True
+        m_Uc.dgBeleg.CurrentCell = cell
+        m_Uc.dgBeleg.BeginEdit(False)
+        GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(
+            m_Uc.dgBeleg, {New DataGridViewCellEventArgs(cell.ColumnIndex, 1)})
+        Assert.Equal(2L, TestHost.Scalar(ds, "SELECT count(*) FROM T_FM_BELEGFLAECHE WHERE vermietet"))
         Assert.Empty(TestHost.Messages)
     End Sub
 
