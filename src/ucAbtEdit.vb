@@ -249,18 +249,17 @@ Public Class ucAbtEdit
     End Sub
 
     ''' <summary>
-    ''' Every key press removes the selected entry; the handler does not check which key was
-    ''' pressed.
+    ''' The Delete key removes the selected entry; other keys, such as the arrow keys, keep it.
     ''' </summary>
     Private Sub lstNRK_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lstNRK.KeyDown
-        If lstNRK.SelectedIndex >= 0 Then
+        If e.KeyCode = Keys.Delete AndAlso lstNRK.SelectedIndex >= 0 Then
             cmdSave.Enabled = True
             lstNRK.Items.RemoveAt(lstNRK.SelectedIndex)
         End If
     End Sub
 
     Private Sub lstNRZK_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lstNRZK.KeyDown
-        If lstNRZK.SelectedIndex >= 0 Then
+        If e.KeyCode = Keys.Delete AndAlso lstNRZK.SelectedIndex >= 0 Then
             cmdSave.Enabled = True
             lstNRZK.Items.RemoveAt(lstNRZK.SelectedIndex)
         End If

@@ -195,8 +195,11 @@ Public Class DepartmentTests
         edit.cmdNRK.PerformClick()
         edit.cmbNRZK.SelectedValue = "4799"
         edit.cmdAddNRZK.PerformClick()
-        edit.lstNRZK.SelectedIndex = 0
-        Raise(edit.lstNRZK, "OnKeyDown", New KeyEventArgs(Keys.Delete))
+        ' An arrow key keeps the first entry, Delete removes it.
+        For Each key In {Keys.Down, Keys.Delete}
+            edit.lstNRZK.SelectedIndex = 0
+            Raise(edit.lstNRZK, "OnKeyDown", New KeyEventArgs(key))
+        Next
         Assert.Equal({"4799"}, edit.lstNRZK.Items.Cast(Of String))
         edit.cmdSave.PerformClick()
         Assert.Equal({"'4711','4712'", "'4799'"}, {Abt(ds, "FILTER_DSTNRK", "CO"), Abt(ds, "FILTER_DSTNRZK", "CO")})
