@@ -229,7 +229,8 @@ Public Class ucGBeleg
             cmdClearSelectedSingle.Enabled = False
             cmdChangeAbt.Enabled = False
         Else
-            If XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SelectedObjects.Count > 0 Then
+            If XMLDocument.XMLDoc.CurrentXMLDoc IsNot Nothing AndAlso XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc IsNot Nothing AndAlso
+               XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SelectedObjects.Count > 0 Then
                 cmdZuw.Enabled = AllowWrite
                 cmdClearSelectedSingle.Enabled = AllowWrite
             Else

@@ -101,6 +101,10 @@ Public Class RoughOccupancyTests
         Assert.Equal({RoomA & "=CO", RoomC & "=CO"}, Rows(m_Uc.dgBeleg))
         m_Uc.cmbAbteilung.SelectedValue = -1
         Assert.Equal({RoomA & "=CO", RoomB & "=EK", RoomC & "=CO"}, Rows(m_Uc.dgBeleg))
+        ' The host has closed the drawing: a department is still listed.
+        XMLDoc.CurrentXMLDoc = Nothing
+        m_Uc.cmbAbteilung.SelectedValue = 2
+        Assert.Equal({RoomB & "=EK"}, Rows(m_Uc.dgBeleg))
     End Sub
 
     <Fact>
