@@ -135,6 +135,11 @@ Public Class FUpdateIPA
                             i.BackColor = Color.Gainsboro
                             i.SubItems.Add("Nein")
                         End If
+                    Else
+                        ' A version that is no longer among the detail versions gets an empty name
+                        ' and is not marked, so every item has the columns the other handlers read.
+                        i.SubItems.Add("")
+                        i.SubItems.Add("Nein")
                     End If
                 End If
             Next

@@ -252,7 +252,10 @@ Public Class EmployeeTests
         ' Max changed his name; Eva has left.
         ds.ExcecuteNonQuery("UPDATE T_FMS_PERSON SET FNAM = 'Mustermann', IDENT = 'Mustermann, Max' WHERE PNR = '0000001'")
         ds.ExcecuteNonQuery("UPDATE T_FMS_PERSON SET AUSDAT = '01.01.2020' WHERE PNR = '0000002'")
+        ' The detail version also covers a second object; that part is deleted while the plug-in is open.
+        TestHost.Insert(ds, "T_FM_VERSION", "NAME", "Detail Bestand", "VERSION", 1, "BER_ID", 2, "RKV_ID", "900001-002", "BESTAND", True)
         Dim plugIn As GarlaRen.BelegMan = OpenDepartment(ds)
+        ds.ExcecuteNonQuery("DELETE FROM T_FM_VERSION WHERE ID = 3")
 
         Dim listed As String() = Nothing
         Dim started As Boolean = False
@@ -268,7 +271,7 @@ Public Class EmployeeTests
                             End Sub
         TestHost.FindControl(Of Button)(plugIn, "cmdReserve").PerformClick()
 
-        Assert.Equal({TestHost.ObjId & "|Detail Bestand (Bestand)|Ja"}, listed)
+        Assert.Equal({TestHost.ObjId & "|Detail Bestand (Bestand)|Ja", "900001-002||Nein"}, listed)
         Assert.Contains("Update erfolgreich durchgeführt!" & vbCrLf & "Es wurden 2 Einträge aktualisiert!", TestHost.Messages)
         Dim max As DataRow = Rows(ds, "PNR = '0000001'").Rows(0)
         Assert.Equal({"Mustermann", "Mustermann; Max", "0000001"}, {max("FNAM").ToString(), max("IDENT").ToString(), max("IPA_PNR").ToString()})
