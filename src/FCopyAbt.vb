@@ -71,10 +71,10 @@ Public Class FCopyAbt
         End If
     End Sub
 
-    Private Sub cmbDestVersions_SelectedValueChanged(sender As Object, e As EventArgs) Handles cmbDestVersions.SelectedValueChanged
+    Private Sub cmbDestVersions_SelectedValueChanged(sender As Object, e As EventArgs) Handles cmbDestVersions.SelectedValueChanged, cmbSrcVersions.SelectedValueChanged
         If Me.cmbDestVersions.SelectedItem IsNot Nothing Then
             ' Setting the DataSource in LoadDestVersions also raises this event, so the check runs
-            ' on the first version too.
+            ' on the first version too. A source version chosen later is checked the same way.
             Dim dtAbtPers = FMBelegungLayer.GetPersIntersections(m_ds, cmbSrcVersions.SelectedValue, m_drSourceAbt("ID"), cmbDestVersions.SelectedValue)
             If Not dtAbtPers Is Nothing AndAlso dtAbtPers.Rows.Count > 0 Then
                 ' Idents are sorted and comma-joined, e.g. "B7", "A1" gives "A1, B7".

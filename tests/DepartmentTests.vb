@@ -307,6 +307,17 @@ Public Class DepartmentTests
         Assert.Equal({"Es wurde festgestellt das die unten angegebenen Personen bereits im Ziel vorhanden sind." & vbCrLf & "Beispiel, Eva, Muster, Max"}, TestHost.Messages)
         Assert.False(okEnabled)
         Assert.Equal(2L, Count(ds, "T_FM_BELEGPERS WHERE VERSION_ID = 3"))
+
+        ' The source version is checked too when it is chosen after the target: "Alt" (first, without persons), then "Detail Bestand".
+        TestHost.Insert(ds, "T_FM_VERSION", "ID", 4, "NAME", "Alt", "VERSION", 2, "BER_ID", 2, "RKV_ID", TestHost.ObjId, "BESTAND", False)
+        TestHost.Messages.Clear()
+        okEnabled = True
+        CopyToObject(edit, Obj2, Sub(fc) fc.BeginInvoke(New Action(Sub()
+                                                                        fc.cmbSrcVersions.SelectedValue = 2
+                                                                        closeIt(fc)
+                                                                    End Sub)))
+        Assert.StartsWith("Es wurde festgestellt das die unten angegebenen Personen bereits im Ziel vorhanden sind.", TestHost.Messages.Single())
+        Assert.False(okEnabled)
     End Sub
 
     ''' <summary>Closes the test's forms, so no editor is left to the finalizer (its Dispose touches the parent splitter).</summary>
