@@ -104,8 +104,9 @@ Public Class FAddChangeMit
 
                 If Not Abteilung = String.Empty Then
 
-                    ' This is the DataTable bound in FillAbtCombo.
+                    ' This is the DataTable bound in FillAbtCombo; Nothing when loading failed there.
                     Dim dtCombo As DataTable = cmbAbteilung.DataSource
+                    If dtCombo Is Nothing Then Return
 
                     For Each dr As DataRow In dtCombo.Rows
                         If dr("FILTER_DSTNRZK").ToString.Contains(Abteilung) Then

@@ -57,7 +57,7 @@ Public Class ucGBeleg
         Dim strliegId As String = ""
         ' If the id is shorter, the warning is shown but construction goes on, and all three
         ' policies are resolved with an empty project id.
-        If RKVIds.Length >= 5 Then
+        If RKVIds.Length >= 7 Then
             strliegId = RKVIds.Substring(1, 6)
         Else
             MessageBox.Show("Es besteht keine Detailbelegung. Zum anlegen/bearbeiten einer Grobbelegung bitte zuerst eine Detailbelegung anlegen.", "Fehler",
