@@ -162,6 +162,7 @@ Partial Class ucAbtEdit
         Me.dgAbt.AllowUserToOrderColumns = True
         Me.dgAbt.AllowUserToResizeRows = False
         DataGridViewCellStyle1.BackColor = System.Drawing.Color.FromArgb(CType(CType(253, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(223, Byte), Integer))
+        Me.dgAbt.AlternatingRowsDefaultCellStyle = DataGridViewCellStyle1
         Me.dgAbt.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
@@ -173,6 +174,7 @@ Partial Class ucAbtEdit
         DataGridViewCellStyle2.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle2.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle2.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgAbt.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle2
         Me.dgAbt.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.dgAbt.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colAbtID, Me.colStockwerk, Me.colID, Me.colName, Me.colKopf, Me.colDirektion, Me.colDSTNRK, Me.colDSTNRZK, Me.colFill})
         Me.dgAbt.ContextMenuStrip = Me.cmnuGrid
@@ -183,6 +185,7 @@ Partial Class ucAbtEdit
         DataGridViewCellStyle3.SelectionBackColor = System.Drawing.Color.Khaki
         DataGridViewCellStyle3.SelectionForeColor = System.Drawing.SystemColors.ControlText
         DataGridViewCellStyle3.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.dgAbt.DefaultCellStyle = DataGridViewCellStyle3
         Me.dgAbt.EnableHeadersVisualStyles = False
         Me.hlp.SetHelpKeyword(Me.dgAbt, "ms-its:hilfesystem.chm::/Belegungsmanagement.chm::/Belegungsmanagement.htm#Bele" & _
         "gAbtEdit")
@@ -197,6 +200,7 @@ Partial Class ucAbtEdit
         DataGridViewCellStyle4.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle4.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle4.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgAbt.RowHeadersDefaultCellStyle = DataGridViewCellStyle4
         Me.dgAbt.RowHeadersVisible = False
         Me.dgAbt.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.hlp.SetShowHelp(Me.dgAbt, True)

@@ -204,9 +204,9 @@ Public Class ucAbtEdit
                 m_ObjektAlt = rw("rkv_id").ToString
                 txtDirektion.Text = rw("Direktion").ToString
                 ' The filters are stored as a quoted, comma-separated list. "'A','B'" becomes the
-                ' list entries A and B. An empty column gives one empty entry.
-                Dim arrnrk() As String = rw("FILTER_DSTNRK").ToString.Replace("'", "").Split(",")
-                Dim arrnrzk() As String = rw("FILTER_DSTNRZK").ToString.Replace("'", "").Split(",")
+                ' list entries A and B. An empty column gives no entry.
+                Dim arrnrk() As String = rw("FILTER_DSTNRK").ToString.Replace("'", "").Split({","c}, StringSplitOptions.RemoveEmptyEntries)
+                Dim arrnrzk() As String = rw("FILTER_DSTNRZK").ToString.Replace("'", "").Split({","c}, StringSplitOptions.RemoveEmptyEntries)
                 lstNRK.Items.Clear()
                 lstNRZK.Items.Clear()
                 For Each nrk As String In arrnrk
@@ -294,6 +294,8 @@ Public Class ucAbtEdit
                 End If
                 If ErrString <> String.Empty Then
                     MsgBox(ErrString, MsgBoxStyle.Exclamation, "Abteilung " & IIf(m_New, "anlegen", "speichern") & "...")
+                    cmd.Dispose()
+                    m_dsixfms.CloseConnection()
                     Exit Sub
                 End If
 

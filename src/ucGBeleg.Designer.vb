@@ -89,6 +89,7 @@ Partial Class ucGBeleg
         Me.dgBeleg.AllowUserToOrderColumns = True
         Me.dgBeleg.AllowUserToResizeRows = False
         DataGridViewCellStyle1.BackColor = System.Drawing.Color.FromArgb(CType(CType(253, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(223, Byte), Integer))
+        Me.dgBeleg.AlternatingRowsDefaultCellStyle = DataGridViewCellStyle1
         Me.dgBeleg.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
@@ -100,6 +101,7 @@ Partial Class ucGBeleg
         DataGridViewCellStyle2.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle2.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle2.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgBeleg.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle2
         Me.dgBeleg.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.dgBeleg.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colMit, Me.colName, Me.colRKVID, Me.colVermietet, Me.colFill})
         Me.dgBeleg.ContextMenuStrip = Me.cmnuBelegList
@@ -110,6 +112,7 @@ Partial Class ucGBeleg
         DataGridViewCellStyle3.SelectionBackColor = System.Drawing.Color.Khaki
         DataGridViewCellStyle3.SelectionForeColor = System.Drawing.SystemColors.ControlText
         DataGridViewCellStyle3.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.dgBeleg.DefaultCellStyle = DataGridViewCellStyle3
         Me.dgBeleg.EnableHeadersVisualStyles = False
         Me.dgBeleg.Location = New System.Drawing.Point(0, 28)
         Me.dgBeleg.Name = "dgBeleg"
@@ -120,6 +123,7 @@ Partial Class ucGBeleg
         DataGridViewCellStyle4.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle4.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle4.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgBeleg.RowHeadersDefaultCellStyle = DataGridViewCellStyle4
         Me.dgBeleg.RowHeadersVisible = False
         Me.dgBeleg.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.dgBeleg.Size = New System.Drawing.Size(748, 186)
@@ -352,6 +356,7 @@ Partial Class ucGBeleg
         Me.dgSelected.AllowUserToOrderColumns = True
         Me.dgSelected.AllowUserToResizeRows = False
         DataGridViewCellStyle5.BackColor = System.Drawing.Color.FromArgb(CType(CType(253, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(223, Byte), Integer))
+        Me.dgSelected.AlternatingRowsDefaultCellStyle = DataGridViewCellStyle5
         Me.dgSelected.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
@@ -363,6 +368,7 @@ Partial Class ucGBeleg
         DataGridViewCellStyle6.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle6.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle6.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgSelected.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle6
         Me.dgSelected.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.dgSelected.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colSelected_RKV_ID, Me.colSelected_Abteilung, Me.DataGridViewTextBoxColumn4})
         DataGridViewCellStyle7.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
@@ -372,6 +378,7 @@ Partial Class ucGBeleg
         DataGridViewCellStyle7.SelectionBackColor = System.Drawing.Color.Khaki
         DataGridViewCellStyle7.SelectionForeColor = System.Drawing.SystemColors.ControlText
         DataGridViewCellStyle7.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.dgSelected.DefaultCellStyle = DataGridViewCellStyle7
         Me.dgSelected.EnableHeadersVisualStyles = False
         Me.dgSelected.Location = New System.Drawing.Point(6, 18)
         Me.dgSelected.Name = "dgSelected"
@@ -382,6 +389,7 @@ Partial Class ucGBeleg
         DataGridViewCellStyle8.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle8.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle8.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgSelected.RowHeadersDefaultCellStyle = DataGridViewCellStyle8
         Me.dgSelected.RowHeadersVisible = False
         Me.dgSelected.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.dgSelected.Size = New System.Drawing.Size(735, 117)
