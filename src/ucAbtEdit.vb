@@ -204,9 +204,9 @@ Public Class ucAbtEdit
                 m_ObjektAlt = rw("rkv_id").ToString
                 txtDirektion.Text = rw("Direktion").ToString
                 ' The filters are stored as a quoted, comma-separated list. "'A','B'" becomes the
-                ' list entries A and B. An empty column gives one empty entry.
-                Dim arrnrk() As String = rw("FILTER_DSTNRK").ToString.Replace("'", "").Split(",")
-                Dim arrnrzk() As String = rw("FILTER_DSTNRZK").ToString.Replace("'", "").Split(",")
+                ' list entries A and B. An empty column gives no entry.
+                Dim arrnrk() As String = rw("FILTER_DSTNRK").ToString.Replace("'", "").Split({","c}, StringSplitOptions.RemoveEmptyEntries)
+                Dim arrnrzk() As String = rw("FILTER_DSTNRZK").ToString.Replace("'", "").Split({","c}, StringSplitOptions.RemoveEmptyEntries)
                 lstNRK.Items.Clear()
                 lstNRZK.Items.Clear()
                 For Each nrk As String In arrnrk
@@ -249,18 +249,17 @@ Public Class ucAbtEdit
     End Sub
 
     ''' <summary>
-    ''' Every key press removes the selected entry; the handler does not check which key was
-    ''' pressed.
+    ''' The Delete key removes the selected entry; other keys, such as the arrow keys, keep it.
     ''' </summary>
     Private Sub lstNRK_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lstNRK.KeyDown
-        If lstNRK.SelectedIndex >= 0 Then
+        If e.KeyCode = Keys.Delete AndAlso lstNRK.SelectedIndex >= 0 Then
             cmdSave.Enabled = True
             lstNRK.Items.RemoveAt(lstNRK.SelectedIndex)
         End If
     End Sub
 
     Private Sub lstNRZK_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lstNRZK.KeyDown
-        If lstNRZK.SelectedIndex >= 0 Then
+        If e.KeyCode = Keys.Delete AndAlso lstNRZK.SelectedIndex >= 0 Then
             cmdSave.Enabled = True
             lstNRZK.Items.RemoveAt(lstNRZK.SelectedIndex)
         End If
@@ -295,6 +294,8 @@ Public Class ucAbtEdit
                 End If
                 If ErrString <> String.Empty Then
                     MsgBox(ErrString, MsgBoxStyle.Exclamation, "Abteilung " & IIf(m_New, "anlegen", "speichern") & "...")
+                    cmd.Dispose()
+                    m_dsixfms.CloseConnection()
                     Exit Sub
                 End If
 

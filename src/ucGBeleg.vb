@@ -57,7 +57,7 @@ Public Class ucGBeleg
         Dim strliegId As String = ""
         ' If the id is shorter, the warning is shown but construction goes on, and all three
         ' policies are resolved with an empty project id.
-        If RKVIds.Length >= 5 Then
+        If RKVIds.Length >= 7 Then
             strliegId = RKVIds.Substring(1, 6)
         Else
             MessageBox.Show("Es besteht keine Detailbelegung. Zum anlegen/bearbeiten einer Grobbelegung bitte zuerst eine Detailbelegung anlegen.", "Fehler",
@@ -229,7 +229,8 @@ Public Class ucGBeleg
             cmdClearSelectedSingle.Enabled = False
             cmdChangeAbt.Enabled = False
         Else
-            If XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SelectedObjects.Count > 0 Then
+            If XMLDocument.XMLDoc.CurrentXMLDoc IsNot Nothing AndAlso XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc IsNot Nothing AndAlso
+               XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SelectedObjects.Count > 0 Then
                 cmdZuw.Enabled = AllowWrite
                 cmdClearSelectedSingle.Enabled = AllowWrite
             Else
@@ -462,12 +463,12 @@ Public Class ucGBeleg
     End Sub
 
     ''' <summary>
-    ''' Deletes every assignment of the selected list rows, not only those of the current
-    ''' department.
+    ''' Deletes every assignment of the rooms chosen in the selection list, not only those of the
+    ''' current department.
     ''' </summary>
     Private Sub cmdClearSelectedMultiple_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClearSelectedMultiple.Click
         Try
-            ClearAttachedRooms(True, dgBeleg)
+            ClearAttachedRooms(True, dgSelected)
         Catch ex As Exception
             MsgBox("Fehler beim Löschen der Zuweisungen!", MsgBoxStyle.Critical, "")
         End Try
@@ -520,9 +521,10 @@ Public Class ucGBeleg
     End Function
 
     Private Sub dgBeleg_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgBeleg.CellContentClick
-        ' Only clicks on the rentable-area checkbox count, and only with write rights.
+        ' Only clicks on the rentable-area checkbox count, and only with write rights. The click's
+        ' new state is not committed to Value yet, so it is read from the edited value.
         If e.ColumnIndex >= 0 AndAlso e.RowIndex >= 0 AndAlso dgBeleg.Columns(e.ColumnIndex).Name = colVermietet.Name AndAlso AllowWrite Then
-            ZuwMietflaeche(CBool(dgBeleg.Rows(e.RowIndex).Cells(e.ColumnIndex).Value))
+            ZuwMietflaeche(CBool(dgBeleg.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue))
         End If
     End Sub
 
@@ -557,8 +559,8 @@ Public Class ucGBeleg
 
     ''' <summary>
     ''' Moves every row of dgBeleg, not only the selected ones, from the combo department to the
-    ''' department chosen in the dialog. This happens only if that name resolves to an id above 0
-    ''' for the current object. Errors are swallowed.
+    ''' current object's department with the name chosen in the dialog. This happens only if that
+    ''' name resolves to an id above 0 for the current object. Errors are swallowed.
     ''' </summary>
     Private Sub cmdChangeAbt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdChangeAbt.Click
         Try
@@ -572,7 +574,7 @@ Public Class ucGBeleg
                         'Abteilung in Datenbank wechseln
                         For Each row As DataGridViewRow In dgBeleg.Rows
                             Dim RKVID As String = CStr(row.Cells(colMit.Name).Value)
-                            TORTERIO.BLL.FMBelegungLayer.ChangeAbtGBeleg(m_ds, CInt(cmbAbteilung.SelectedValue), frmAbt.SelectedAbt, GBelegVersion, RKVID)
+                            TORTERIO.BLL.FMBelegungLayer.ChangeAbtGBeleg(m_ds, CInt(cmbAbteilung.SelectedValue), AbtId, GBelegVersion, RKVID)
                         Next
                         'Informationen aktualisieren'
                         FillBelegListGrid()

@@ -101,6 +101,10 @@ Public Class RoughOccupancyTests
         Assert.Equal({RoomA & "=CO", RoomC & "=CO"}, Rows(m_Uc.dgBeleg))
         m_Uc.cmbAbteilung.SelectedValue = -1
         Assert.Equal({RoomA & "=CO", RoomB & "=EK", RoomC & "=CO"}, Rows(m_Uc.dgBeleg))
+        ' The host has closed the drawing: a department is still listed.
+        XMLDoc.CurrentXMLDoc = Nothing
+        m_Uc.cmbAbteilung.SelectedValue = 2
+        Assert.Equal({RoomB & "=EK"}, Rows(m_Uc.dgBeleg))
     End Sub
 
     <Fact>
@@ -193,6 +197,19 @@ Public Class RoughOccupancyTests
     End Sub
 
     <Fact>
+    Public Sub ClearAllOfTheSelectionDeletesEveryAssignmentOfTheChosenRoom()
+        Dim ds As TORTERIODataSource = MakeRoughSite(RoomA, 1, RoomA, 2, RoomB, 1)
+        OpenGBeleg(ds, 1)
+        SelectRooms(RoomA)
+        SelectGridRows(m_Uc.dgBeleg, RoomB & "=CO")
+        SelectGridRows(m_Uc.dgSelected, RoomA & "=EK")
+        ' "Alle vorhandene Zuweisungen löschen" is hidden in the designer.
+        m_Uc.cmdClearSelectedMultiple.Visible = True
+        m_Uc.cmdClearSelectedMultiple.PerformClick()
+        Assert.Equal({RoomB & "=CO"}, Assignments(ds))
+    End Sub
+
+    <Fact>
     Public Sub ContextMenuWithoutChosenRowsDeletesNothing()
         Dim ds As TORTERIODataSource = MakeRoughSite(RoomA, 1, RoomA, 2)
         OpenGBeleg(ds, 1)
@@ -207,10 +224,17 @@ Public Class RoughOccupancyTests
     Public Sub ChangesTheDepartmentOfTheListedRooms()
         ' Room1 (floor E00) and RoomC (floor 002) are not in the list; "Einkauf" is offered as it is in use
         Dim ds As TORTERIODataSource = MakeRoughSite(RoomA, 1, RoomB, 1, TestHost.Room1, 1, RoomC, 2)
-        OpenGBeleg(ds, 1)
+        ' With every department listed, the main screen offers the "Einkauf" of the second object (EN, ID 3).
+        TestHost.Insert(ds, "T_FM_VERSION", "NAME", "Detail Bestand", "VERSION", 1, "BER_ID", 2, "RKV_ID", "900001-002", "BESTAND", True)
+        TestHost.Insert(ds, "T_FM_ABTEILUNG", "ID", 3, "NAME", "Einkauf", "NAME_KURZ", "EN", "NAME_LANG", "Einkauf", "KOPF", 1, "RKV_ID", "900001-002")
+        m_PlugIn = TestHost.ShowPlugIn(ds)
+        m_PlugIn.chkAbt.Checked = False
+        m_PlugIn.cmdGrobBelegung.PerformClick()
+        m_Uc = TestHost.FindControl(Of GarlaRen.ucGBeleg)(m_PlugIn, "ucGBeleg")
+        m_Uc.cmbAbteilung.SelectedValue = 1
         TestHost.OnDialog = Sub(f)
                                 Dim dlg As GarlaRen.FChangeAbt = CType(f, GarlaRen.FChangeAbt)
-                                dlg.cmbAbteilung.SelectedValue = 2
+                                dlg.cmbAbteilung.SelectedValue = 3
                                 dlg.cmdOK.PerformClick()
                             End Sub
         Assert.True(m_Uc.cmdChangeAbt.Enabled)
@@ -232,6 +256,14 @@ Public Class RoughOccupancyTests
         m_Uc.mnuLoeMietfl.PerformClick()
         Assert.Equal(RoomA, TestHost.Scalar(ds, "SELECT RKV_ID FROM T_FM_BELEGFLAECHE WHERE vermietet"))
         Assert.False(CBool(m_Uc.dgBeleg.Rows(1).Cells("colVermietet").Value))
+        ' A click on RoomB's check box marks it, as the column would if it were shown.
+        Dim cell As DataGridViewCell = m_Uc.dgBeleg.Rows(1).Cells("colVermietet")
+        m_Uc.colVermietet.Visible = True
+        m_Uc.dgBeleg.CurrentCell = cell
+        m_Uc.dgBeleg.BeginEdit(False)
+        GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(
+            m_Uc.dgBeleg, {New DataGridViewCellEventArgs(cell.ColumnIndex, 1)})
+        Assert.Equal(2L, TestHost.Scalar(ds, "SELECT count(*) FROM T_FM_BELEGFLAECHE WHERE vermietet"))
         Assert.Empty(TestHost.Messages)
     End Sub
 
