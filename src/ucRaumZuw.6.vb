@@ -42,7 +42,7 @@ Partial Public Class ucRaumZuw
                If MsgBox("Sind sie sicher das Sie alle Mitarbeiter löschen wollen?", MsgBoxStyle.YesNo Or MsgBoxStyle.Information, "Löschen...") = MsgBoxResult.Yes Then
                   For asdf As Integer = 0 To m_DSHColCount
                      If dr.Table.Columns.Contains("DSHI" & asdf) Then
-                        If dr.Item("DSHI" & asdf) <> String.Empty Then
+                        If dr.Item("DSHI" & asdf).ToString <> String.Empty Then
                            Belegung.M_Shared.APMove2Room(m_ds, CInt(dr.Item("DSHI" & asdf)), 0, 0)
                         End If
                      End If

@@ -291,6 +291,19 @@ Public Class RoomAssignmentTests
     End Sub
 
     <Fact>
+    Public Sub ContextMenuDeletesAllOnADeskWithFewerSharersThanAnother()
+        Dim uc As ucRaumZuw = Open(Sub(ds)
+                                       AddDesk(ds, 1, 1, "0000004", "Fremd, Fritz")
+                                       AddDesk(ds, 2, 1, "0000005", "Alt, Anna")
+                                       AddDesk(ds, 2, 1, "0000006", "Weg, Otto")
+                                   End Sub)
+        ' 2-1 has two sharers, so desk 1-1 (one sharer) has an empty second sharer column
+        ClickMenu(uc, RowOf(uc, "1-1 "), "CLEAR_ALL")
+        Assert.Equal({"0-0", "0-0"}, {DesksOf("0000001"), DesksOf("0000004")})
+        Assert.Single(TestHost.Messages)
+    End Sub
+
+    <Fact>
     Public Sub ContextMenuWithoutWriteRightsOffersNoDeletion()
         Dim uc As ucRaumZuw = Open(settingsXml:="<settings><user id=""1"" name=""test"" mandantId=""1"" />" &
             "<right area=""*"" read=""true"" write=""false"" groupLevel=""100"" />" &
