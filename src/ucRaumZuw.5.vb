@@ -232,8 +232,9 @@ Partial Public Class ucRaumZuw
             End If
             m_ds.CloseConnection()
         Catch ex As Exception
-            ' Any failure ends the drop silently; the connection is still closed.
+            ' Any failure ends the drop with a message; the connection is still closed.
             If Not m_ds Is Nothing Then m_ds.CloseConnection()
+            MsgBox("Fehler beim Zuweisen des Arbeitsplatzes!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Zuweisung...")
         End Try
     End Sub
 

@@ -240,6 +240,11 @@ Public Class RoomAssignmentTests
         Assert.Equal({"Dieser Raum ist bereits völlig belegt!", "Die Maus befand sich über keinen Raum!"}, TestHost.Messages)
         Assert.Equal("0-0", DesksOf("0000003"))
         Assert.Equal("2-1", DesksOf("0000002"))
+
+        ' a list row dropped below the rows with Ctrl held fails, and the user is told
+        Drop(uc, CType(uc.dgRaum.Rows(RowOf(uc, "Muster")).DataBoundItem, DataRowView).Row, -1, Ctrl, DragDropEffects.Move)
+        Assert.StartsWith("Fehler beim Zuweisen des Arbeitsplatzes!", TestHost.Messages.Last())
+        Assert.Equal("1-1", DesksOf("0000001"))
     End Sub
 
     <Fact>
