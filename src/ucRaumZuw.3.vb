@@ -390,7 +390,7 @@ Partial Public Class ucRaumZuw
     Private Sub GroupUngroupGrid()
         Dim lastRaumNR As Integer = -1
         For Each rw_grid As DataGridViewRow In dgRaum.Rows
-            Dim rw As DataRow = m_dtRaumList.Rows(rw_grid.Index)
+            Dim rw As DataRow = CType(rw_grid.DataBoundItem, DataRowView).Row
             If Me.chkHideGroup.Checked Then
                 If rw("RAUMNR") = lastRaumNR Then
                     rw_grid.Cells.Item("colRaumNr") = New DataGridViewTextBoxCell

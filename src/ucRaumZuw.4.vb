@@ -28,9 +28,8 @@ Partial Public Class ucRaumZuw
 
         Dim dr As DataRow
         For Each r As DataGridViewRow In dgRaum.Rows
-            ' The grid row index is used directly as the index into m_dtRaumList. This holds only
-            ' while the grid shows the table rows in table order.
-            dr = m_dtRaumList.Rows(r.Index)
+            ' The row is taken from the grid row itself, so a sorted grid keeps each row's colour.
+            dr = CType(r.DataBoundItem, DataRowView).Row
             If dr.Item("APFREI") Then
                 r.DefaultCellStyle.BackColor = Color.LightSteelBlue
             Else

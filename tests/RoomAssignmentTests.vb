@@ -172,6 +172,14 @@ Public Class RoomAssignmentTests
         Assert.Equal(Drawing.Color.LightSalmon, colour("Weg, Otto"))
         Dim first As DataGridViewRow = uc.dgRaum.Rows(RowOf(uc, "Muster"))
         Assert.Equal({"E.001", "12"}, {CStr(first.Cells(uc.colTSNR.Name).FormattedValue), CDec(first.Cells(uc.colArea.Name).Value).ToString("0")})
+
+        ' sorted by Zusatzinformation, "Gruppierte ausblenden" blanks the room cells of each row below a row of the same room
+        uc.dgRaum.Sort(uc.colInfo, ComponentModel.ListSortDirection.Descending)
+        uc.mnuHideGroup.PerformClick()
+        uc.mnuHideGroup.PerformClick()
+        Dim rooms As String() = Shown(uc).Select(Function(s) s.Split("-"c)(0)).ToArray()
+        Assert.Equal(rooms.Select(Function(r, i) i > 0 AndAlso r = rooms(i - 1)),
+                     uc.dgRaum.Rows.Cast(Of DataGridViewRow)().Select(Function(r) TypeOf r.Cells(uc.colRaumNR.Name) Is DataGridViewTextBoxCell))
     End Sub
 
     <Fact>
