@@ -382,6 +382,7 @@ Partial Public Class ucRaumZuw
             If Not m_ds Is Nothing Then
                 m_ds.CloseConnection()
             End If
+            MsgBox("Fehler beim Laden der Raumliste!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Raumliste laden...")
         End Try
 
         SendMessage(dgRaum.Handle, WM_SETREDRAW, -1, 0)
