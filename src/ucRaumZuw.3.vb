@@ -133,6 +133,7 @@ Partial Public Class ucRaumZuw
             If Not m_ds Is Nothing Then
                 m_ds.CloseConnection()
             End If
+            MsgBox("Fehler beim Laden der Unterabteilungen!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Unterabteilungen laden...")
         End Try
 
     End Sub
