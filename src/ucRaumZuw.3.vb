@@ -123,6 +123,7 @@ Partial Public Class ucRaumZuw
             m_ds.CloseConnection()
 
 
+            tscUAbtFilter.Items.Clear()
             For Each dr As DataRow In dt.Rows
                 tscUAbtFilter.Items.Add(dr(0).ToString())
             Next

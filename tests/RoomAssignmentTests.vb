@@ -185,9 +185,9 @@ Public Class RoomAssignmentTests
     <Fact>
     Public Sub SubDepartmentFilterAndAnotherDepartmentsView()
         Dim uc As ucRaumZuw = Open(Sub(ds)
-                                       ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET UABTEILUNG = CASE PNR WHEN '0000001' THEN 'Kosten' ELSE 'Budget' END")
                                        AddRoom3(ds)
                                        AddDesk(ds, 3, 1, "0000004", "Fremd, Fritz", abt:=2)
+                                       ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET UABTEILUNG = CASE PNR WHEN '0000001' THEN 'Kosten' ELSE 'Budget' END")
                                    End Sub)
         Assert.Equal({"Budget", "Kosten"}, uc.tscUAbtFilter.Items.Cast(Of String)().ToArray())
         uc.tscUAbtFilter.SelectedItem = "Kosten"
@@ -199,6 +199,7 @@ Public Class RoomAssignmentTests
         uc.cmbAbteilungAbw.SelectedValue = 2
         Application.DoEvents()
         Assert.Equal({"3-1 Fremd, Fritz ()"}, Shown(uc))
+        Assert.Equal({"Budget"}, uc.tscUAbtFilter.Items.Cast(Of String)().ToArray())
     End Sub
 
     <Fact>
