@@ -215,6 +215,7 @@ Partial Public Class ucRaumZuw
                 Cmd.Dispose()
                 m_ds.CloseConnection()
             Catch ex As Exception
+                m_EnableEvents = True
                 If m_ds IsNot Nothing Then m_ds.CloseConnection()
                 MsgBox("Fehler beim Ändern des Raumtyps!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Raumtyp ändern...")
                 ' On any failure the row is reverted as well, so grid and database keep the old
