@@ -471,9 +471,9 @@ Partial Public Class ucRaumZuw
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
         Try
             m_ds.OpenConnection()
-            Dim strSQL As String = "UPDATE T_BELEG_DETAIL Set ABTEILUNG='@abt', PNR='@pnr', DVERNR='@dvernr', IDENT='@ident', " & _
-               "UABTEILUNG='@uabt', FUNKTION='@funktion', Bemerkung='@bemerk', Name='@name', ipa_pnr='@ipa_pnr', ipa_dvernr='ipa_dvernr',ipa_dstnrk='@ipa_dstnrk', ipa_dstnrzk='@ipa_dstnrzk'  WHERE ABTEILUNG='@orgabt' AND PNR='@orgpnr' " & _
-               "AND DVERNR='@orgdvernr' AND LIEGOBJ='@liegobj'"
+            Dim strSQL As String = "UPDATE T_BELEG_DETAIL Set ABTEILUNG=@abt, PNR=@pnr, DVERNR=@dvernr, IDENT=@ident, " & _
+               "UABTEILUNG=@uabt, FUNKTION=@funktion, Bemerkung=@bemerk, Name=@name, ipa_pnr=@ipa_pnr, ipa_dvernr=@ipa_dvernr,ipa_dstnrk=@ipa_dstnrk, ipa_dstnrzk=@ipa_dstnrzk  WHERE ABTEILUNG=@orgabt AND PNR=@orgpnr " & _
+               "AND DVERNR=@orgdvernr AND LIEGOBJ=@liegobj"
             'Alle Rows durchgehen
             Dim dbCmd As IDbCommand = m_ds.Connection.CreateCommand
             For Each row As DataRow In m_dtRaumList.Rows
@@ -486,7 +486,24 @@ Partial Public Class ucRaumZuw
 
                         Dim newName As String = row("name").ToString
                         Dim sqlSaveCmd As String = strSQL
-                        sqlSaveCmd = sqlSaveCmd.Replace("@name", newName.Replace("'", "''"))
+                        ' New values from the row, the WHERE from its values as loaded.
+                        dbCmd.Parameters.Clear()
+                        AddParameter(dbCmd, "@abt", row("ABT_ID"))
+                        AddParameter(dbCmd, "@pnr", row("PNR"))
+                        AddParameter(dbCmd, "@dvernr", row("DVERNR"))
+                        AddParameter(dbCmd, "@ident", row("IDENT"))
+                        AddParameter(dbCmd, "@uabt", row("UABTEILUNG"))
+                        AddParameter(dbCmd, "@funktion", row("FUNKTION"))
+                        AddParameter(dbCmd, "@bemerk", row("BEMERKUNG"))
+                        AddParameter(dbCmd, "@name", newName)
+                        AddParameter(dbCmd, "@ipa_pnr", row("IPA_PNR"))
+                        AddParameter(dbCmd, "@ipa_dvernr", row("IPA_DVERNR"))
+                        AddParameter(dbCmd, "@ipa_dstnrk", row("IPA_DSTNRK"))
+                        AddParameter(dbCmd, "@ipa_dstnrzk", row("IPA_DSTNRZK"))
+                        AddParameter(dbCmd, "@orgabt", row("ABT_ID", DataRowVersion.Original))
+                        AddParameter(dbCmd, "@orgpnr", row("PNR", DataRowVersion.Original))
+                        AddParameter(dbCmd, "@orgdvernr", row("DVERNR", DataRowVersion.Original))
+                        AddParameter(dbCmd, "@liegobj", row("RKV_ID", DataRowVersion.Original))
 
                         dbCmd.CommandText = sqlSaveCmd
                         dbCmd.ExecuteNonQuery()
