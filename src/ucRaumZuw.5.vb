@@ -242,7 +242,7 @@ Partial Public Class ucRaumZuw
         Dim hti As DataGridView.HitTestInfo = dgRaum.HitTest(e.X, e.Y)
         ' Clicks on the room number column are left for the combo box and do not select the row or
         ' start a drag.
-        If hti.RowIndex >= 0 AndAlso dgRaum.Columns(hti.ColumnIndex).Name <> colRaumNR.Name Then
+        If hti.RowIndex >= 0 AndAlso hti.ColumnIndex >= 0 AndAlso dgRaum.Columns(hti.ColumnIndex).Name <> colRaumNR.Name Then
             If dgRaum.Rows(hti.RowIndex).Selected = False Then
                 dgRaum.ClearSelection()
                 dgRaum.Select()
