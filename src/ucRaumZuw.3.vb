@@ -49,7 +49,7 @@ Partial Public Class ucRaumZuw
 
             Dim strAUSDAT As String = BelegMan.ParseAusgetretenStatus(dRow("AUSDAT"), dRow("PENSDT"))
 
-            If strAUSDAT <> String.Empty Then
+            If strAUSDAT <> String.Empty AndAlso Not dRow("ZUST_INFO").ToString.EndsWith("Person " & strAUSDAT) Then
                 If Not IsDBNull(dRow("ZUST_INFO")) AndAlso Not dRow("ZUST_INFO") Is Nothing AndAlso dRow("ZUST_INFO") <> String.Empty Then
                     dRow("ZUST_INFO") = dRow("ZUST_INFO") & ", "
                 End If
