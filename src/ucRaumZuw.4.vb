@@ -125,7 +125,7 @@ Partial Public Class ucRaumZuw
 
         'Sortierte Liste (von SmallestElement bis BiggestElement)
         'Holt sich das letzte Element also das BiggestElement
-        Dim BiggestElement As String = If(ls.Count > 0, ls.Last, String.Empty)
+        Dim BiggestElement As String = If(ls.Count > 0, ls.OrderBy(Function(v) v.Length).Last, String.Empty)
 
         'Jede ColumnWidth mindestens 100
         Dim valueWidth As Integer = 100
