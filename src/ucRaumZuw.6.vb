@@ -161,7 +161,7 @@ Partial Public Class ucRaumZuw
 
                If MsgBox("Wollen Sie diese Zuweisung wirklich löschen?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Raumzuweisung...") = MsgBoxResult.Yes Then
                   Command.CommandText = "Select RKV_ID FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR=" & hsp.RaumNr & " And VERSION_ID=" & hsp.VersionId
-                  Dim exRKVNew As String = Command.ExecuteScalar()
+                  Dim exRKVNew As String = Command.ExecuteScalar() & ""
 
                   If exRKVNew <> String.Empty Then
                      Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(m_PlugInManager, exRKVNew, Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Detailbelegung)
@@ -180,11 +180,11 @@ Partial Public Class ucRaumZuw
                   Belegung.M_Shared.APMakeFree(m_ds, hsp)
                End If
             Case "CLEAR_AP"   'Arbeitsplatz auflösen
-               If MsgBox("Wollen Sie den Arbeitsplatz wirklich auflösen? Alle derzeitig erfassten Informationen werden gelöscht!", MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.Critical, "Auflösen...") = MsgBoxResult.Yes Then
+               If MsgBox("Wollen Sie den Arbeitsplatz wirklich auflösen? Alle derzeitig erfassten Informationen werden gelöscht!", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "Auflösen...") = MsgBoxResult.Yes Then
                   Belegung.M_Shared.APDeleteComplete(m_ds, hsp)
                End If
             Case "CLEAR_ROOM"   'Raum auflösen
-               If MsgBox("Wollen Sie den Raum wirklich auflösen? Alle derzeitig erfassten Informationen werden gelöscht!", MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.Critical, "Auflösen...") = MsgBoxResult.Yes Then
+               If MsgBox("Wollen Sie den Raum wirklich auflösen? Alle derzeitig erfassten Informationen werden gelöscht!", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "Auflösen...") = MsgBoxResult.Yes Then
                   Belegung.M_Shared.RoomDeleteComplete(m_ds, hsp)
                End If
             Case "APPENDDESK"

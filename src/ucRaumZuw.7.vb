@@ -349,11 +349,10 @@ Partial Public Class ucRaumZuw
                         ' usage show as text.
                         info = info.Replace("@tsnum", System.Net.WebUtility.HtmlEncode(turschil)).Replace("@rbnum", System.Net.WebUtility.HtmlEncode(raumbuch)).Replace("@rnutz", System.Net.WebUtility.HtmlEncode(raumnutz))
 
-                        TurnOnOff_IENavSound(False)
-
                         ' Assigning only on change avoids reloading the document on every mouse
                         ' move over the same row.
                         If wbInfo.DocumentText <> info Then
+                            TurnOnOff_IENavSound(False)
                             Me.wbInfo.DocumentText = info
                         End If
 
@@ -621,7 +620,7 @@ Partial Public Class ucRaumZuw
                 MsgBox("Ausgewählter Raumtyp ist fehlerhaft! Bitte prüfen Sie diesen Raumtyp.", MsgBoxStyle.Exclamation, "Raumtyp...")
             End If
         Catch ex As Exception
-
+            MsgBox("Fehler beim Anlegen des Raumes!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Raum anlegen...")
         End Try
 
 

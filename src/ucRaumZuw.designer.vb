@@ -100,6 +100,7 @@ Partial Class ucRaumZuw
         Me.dgRaum.AllowUserToOrderColumns = True
         Me.dgRaum.AllowUserToResizeRows = False
         DataGridViewCellStyle1.BackColor = System.Drawing.Color.FromArgb(CType(CType(253, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(223, Byte), Integer))
+        Me.dgRaum.AlternatingRowsDefaultCellStyle = DataGridViewCellStyle1
         Me.dgRaum.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
@@ -112,6 +113,7 @@ Partial Class ucRaumZuw
         DataGridViewCellStyle2.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle2.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle2.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgRaum.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle2
         Me.dgRaum.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.dgRaum.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colSelected, Me.colLFNR, Me.colRaumNR, Me.colTSNR, Me.colArea, Me.colAreaItem, Me.colRKVID, Me.colUAbt, Me.colFMSDSTNRK, Me.colAPlatz, Me.colMit, Me.colAbteilung, Me.colInfo, Me.colFill})
         DataGridViewCellStyle3.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
@@ -121,6 +123,7 @@ Partial Class ucRaumZuw
         DataGridViewCellStyle3.SelectionBackColor = System.Drawing.Color.Gold
         DataGridViewCellStyle3.SelectionForeColor = System.Drawing.SystemColors.ControlText
         DataGridViewCellStyle3.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.dgRaum.DefaultCellStyle = DataGridViewCellStyle3
         Me.dgRaum.EnableHeadersVisualStyles = False
         Me.hlp.SetHelpKeyword(Me.dgRaum, "belegraeumenzuw")
         Me.hlp.SetHelpNavigator(Me.dgRaum, System.Windows.Forms.HelpNavigator.Topic)
