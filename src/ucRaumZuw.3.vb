@@ -49,7 +49,7 @@ Partial Public Class ucRaumZuw
 
             Dim strAUSDAT As String = BelegMan.ParseAusgetretenStatus(dRow("AUSDAT"), dRow("PENSDT"))
 
-            If strAUSDAT <> String.Empty Then
+            If strAUSDAT <> String.Empty AndAlso Not dRow("ZUST_INFO").ToString.EndsWith("Person " & strAUSDAT) Then
                 If Not IsDBNull(dRow("ZUST_INFO")) AndAlso Not dRow("ZUST_INFO") Is Nothing AndAlso dRow("ZUST_INFO") <> String.Empty Then
                     dRow("ZUST_INFO") = dRow("ZUST_INFO") & ", "
                 End If
@@ -123,6 +123,7 @@ Partial Public Class ucRaumZuw
             m_ds.CloseConnection()
 
 
+            tscUAbtFilter.Items.Clear()
             For Each dr As DataRow In dt.Rows
                 tscUAbtFilter.Items.Add(dr(0).ToString())
             Next
@@ -133,6 +134,7 @@ Partial Public Class ucRaumZuw
             If Not m_ds Is Nothing Then
                 m_ds.CloseConnection()
             End If
+            MsgBox("Fehler beim Laden der Unterabteilungen!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Unterabteilungen laden...")
         End Try
 
     End Sub
@@ -382,6 +384,7 @@ Partial Public Class ucRaumZuw
             If Not m_ds Is Nothing Then
                 m_ds.CloseConnection()
             End If
+            MsgBox("Fehler beim Laden der Raumliste!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Raumliste laden...")
         End Try
 
         SendMessage(dgRaum.Handle, WM_SETREDRAW, -1, 0)
@@ -390,7 +393,7 @@ Partial Public Class ucRaumZuw
     Private Sub GroupUngroupGrid()
         Dim lastRaumNR As Integer = -1
         For Each rw_grid As DataGridViewRow In dgRaum.Rows
-            Dim rw As DataRow = m_dtRaumList.Rows(rw_grid.Index)
+            Dim rw As DataRow = CType(rw_grid.DataBoundItem, DataRowView).Row
             If Me.chkHideGroup.Checked Then
                 If rw("RAUMNR") = lastRaumNR Then
                     rw_grid.Cells.Item("colRaumNr") = New DataGridViewTextBoxCell

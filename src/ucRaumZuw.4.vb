@@ -28,9 +28,8 @@ Partial Public Class ucRaumZuw
 
         Dim dr As DataRow
         For Each r As DataGridViewRow In dgRaum.Rows
-            ' The grid row index is used directly as the index into m_dtRaumList. This holds only
-            ' while the grid shows the table rows in table order.
-            dr = m_dtRaumList.Rows(r.Index)
+            ' The row is taken from the grid row itself, so a sorted grid keeps each row's colour.
+            dr = CType(r.DataBoundItem, DataRowView).Row
             If dr.Item("APFREI") Then
                 r.DefaultCellStyle.BackColor = Color.LightSteelBlue
             Else
@@ -126,7 +125,7 @@ Partial Public Class ucRaumZuw
 
         'Sortierte Liste (von SmallestElement bis BiggestElement)
         'Holt sich das letzte Element also das BiggestElement
-        Dim BiggestElement As String = If(ls.Count > 0, ls.Last, String.Empty)
+        Dim BiggestElement As String = If(ls.Count > 0, ls.OrderBy(Function(v) v.Length).Last, String.Empty)
 
         'Jede ColumnWidth mindestens 100
         Dim valueWidth As Integer = 100
@@ -216,6 +215,7 @@ Partial Public Class ucRaumZuw
                 Cmd.Dispose()
                 m_ds.CloseConnection()
             Catch ex As Exception
+                m_EnableEvents = True
                 If m_ds IsNot Nothing Then m_ds.CloseConnection()
                 MsgBox("Fehler beim Ändern des Raumtyps!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Raumtyp ändern...")
                 ' On any failure the row is reverted as well, so grid and database keep the old

@@ -232,8 +232,9 @@ Partial Public Class ucRaumZuw
             End If
             m_ds.CloseConnection()
         Catch ex As Exception
-            ' Any failure ends the drop silently; the connection is still closed.
+            ' Any failure ends the drop with a message; the connection is still closed.
             If Not m_ds Is Nothing Then m_ds.CloseConnection()
+            MsgBox("Fehler beim Zuweisen des Arbeitsplatzes!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Zuweisung...")
         End Try
     End Sub
 
@@ -241,7 +242,7 @@ Partial Public Class ucRaumZuw
         Dim hti As DataGridView.HitTestInfo = dgRaum.HitTest(e.X, e.Y)
         ' Clicks on the room number column are left for the combo box and do not select the row or
         ' start a drag.
-        If hti.RowIndex >= 0 AndAlso dgRaum.Columns(hti.ColumnIndex).Name <> colRaumNR.Name Then
+        If hti.RowIndex >= 0 AndAlso hti.ColumnIndex >= 0 AndAlso dgRaum.Columns(hti.ColumnIndex).Name <> colRaumNR.Name Then
             If dgRaum.Rows(hti.RowIndex).Selected = False Then
                 dgRaum.ClearSelection()
                 dgRaum.Select()

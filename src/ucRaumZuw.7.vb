@@ -349,11 +349,10 @@ Partial Public Class ucRaumZuw
                         ' usage show as text.
                         info = info.Replace("@tsnum", System.Net.WebUtility.HtmlEncode(turschil)).Replace("@rbnum", System.Net.WebUtility.HtmlEncode(raumbuch)).Replace("@rnutz", System.Net.WebUtility.HtmlEncode(raumnutz))
 
-                        TurnOnOff_IENavSound(False)
-
                         ' Assigning only on change avoids reloading the document on every mouse
                         ' move over the same row.
                         If wbInfo.DocumentText <> info Then
+                            TurnOnOff_IENavSound(False)
                             Me.wbInfo.DocumentText = info
                         End If
 
@@ -471,9 +470,9 @@ Partial Public Class ucRaumZuw
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
         Try
             m_ds.OpenConnection()
-            Dim strSQL As String = "UPDATE T_BELEG_DETAIL Set ABTEILUNG='@abt', PNR='@pnr', DVERNR='@dvernr', IDENT='@ident', " & _
-               "UABTEILUNG='@uabt', FUNKTION='@funktion', Bemerkung='@bemerk', Name='@name', ipa_pnr='@ipa_pnr', ipa_dvernr='ipa_dvernr',ipa_dstnrk='@ipa_dstnrk', ipa_dstnrzk='@ipa_dstnrzk'  WHERE ABTEILUNG='@orgabt' AND PNR='@orgpnr' " & _
-               "AND DVERNR='@orgdvernr' AND LIEGOBJ='@liegobj'"
+            Dim strSQL As String = "UPDATE T_BELEG_DETAIL Set ABTEILUNG=@abt, PNR=@pnr, DVERNR=@dvernr, IDENT=@ident, " & _
+               "UABTEILUNG=@uabt, FUNKTION=@funktion, Bemerkung=@bemerk, Name=@name, ipa_pnr=@ipa_pnr, ipa_dvernr=@ipa_dvernr,ipa_dstnrk=@ipa_dstnrk, ipa_dstnrzk=@ipa_dstnrzk  WHERE ABTEILUNG=@orgabt AND PNR=@orgpnr " & _
+               "AND DVERNR=@orgdvernr AND LIEGOBJ=@liegobj"
             'Alle Rows durchgehen
             Dim dbCmd As IDbCommand = m_ds.Connection.CreateCommand
             For Each row As DataRow In m_dtRaumList.Rows
@@ -486,7 +485,24 @@ Partial Public Class ucRaumZuw
 
                         Dim newName As String = row("name").ToString
                         Dim sqlSaveCmd As String = strSQL
-                        sqlSaveCmd = sqlSaveCmd.Replace("@name", newName.Replace("'", "''"))
+                        ' New values from the row, the WHERE from its values as loaded.
+                        dbCmd.Parameters.Clear()
+                        AddParameter(dbCmd, "@abt", row("ABT_ID"))
+                        AddParameter(dbCmd, "@pnr", row("PNR"))
+                        AddParameter(dbCmd, "@dvernr", row("DVERNR"))
+                        AddParameter(dbCmd, "@ident", row("IDENT"))
+                        AddParameter(dbCmd, "@uabt", row("UABTEILUNG"))
+                        AddParameter(dbCmd, "@funktion", row("FUNKTION"))
+                        AddParameter(dbCmd, "@bemerk", row("BEMERKUNG"))
+                        AddParameter(dbCmd, "@name", newName)
+                        AddParameter(dbCmd, "@ipa_pnr", row("IPA_PNR"))
+                        AddParameter(dbCmd, "@ipa_dvernr", row("IPA_DVERNR"))
+                        AddParameter(dbCmd, "@ipa_dstnrk", row("IPA_DSTNRK"))
+                        AddParameter(dbCmd, "@ipa_dstnrzk", row("IPA_DSTNRZK"))
+                        AddParameter(dbCmd, "@orgabt", row("ABT_ID", DataRowVersion.Original))
+                        AddParameter(dbCmd, "@orgpnr", row("PNR", DataRowVersion.Original))
+                        AddParameter(dbCmd, "@orgdvernr", row("DVERNR", DataRowVersion.Original))
+                        AddParameter(dbCmd, "@liegobj", row("RKV_ID", DataRowVersion.Original))
 
                         dbCmd.CommandText = sqlSaveCmd
                         dbCmd.ExecuteNonQuery()
@@ -604,7 +620,7 @@ Partial Public Class ucRaumZuw
                 MsgBox("Ausgewählter Raumtyp ist fehlerhaft! Bitte prüfen Sie diesen Raumtyp.", MsgBoxStyle.Exclamation, "Raumtyp...")
             End If
         Catch ex As Exception
-
+            MsgBox("Fehler beim Anlegen des Raumes!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Raum anlegen...")
         End Try
 
 

@@ -172,14 +172,22 @@ Public Class RoomAssignmentTests
         Assert.Equal(Drawing.Color.LightSalmon, colour("Weg, Otto"))
         Dim first As DataGridViewRow = uc.dgRaum.Rows(RowOf(uc, "Muster"))
         Assert.Equal({"E.001", "12"}, {CStr(first.Cells(uc.colTSNR.Name).FormattedValue), CDec(first.Cells(uc.colArea.Name).Value).ToString("0")})
+
+        ' sorted by Zusatzinformation, "Gruppierte ausblenden" blanks the room cells of each row below a row of the same room
+        uc.dgRaum.Sort(uc.colInfo, ComponentModel.ListSortDirection.Descending)
+        uc.mnuHideGroup.PerformClick()
+        uc.mnuHideGroup.PerformClick()
+        Dim rooms As String() = Shown(uc).Select(Function(s) s.Split("-"c)(0)).ToArray()
+        Assert.Equal(rooms.Select(Function(r, i) i > 0 AndAlso r = rooms(i - 1)),
+                     uc.dgRaum.Rows.Cast(Of DataGridViewRow)().Select(Function(r) TypeOf r.Cells(uc.colRaumNR.Name) Is DataGridViewTextBoxCell))
     End Sub
 
     <Fact>
     Public Sub SubDepartmentFilterAndAnotherDepartmentsView()
         Dim uc As ucRaumZuw = Open(Sub(ds)
-                                       ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET UABTEILUNG = CASE PNR WHEN '0000001' THEN 'Kosten' ELSE 'Budget' END")
                                        AddRoom3(ds)
                                        AddDesk(ds, 3, 1, "0000004", "Fremd, Fritz", abt:=2)
+                                       ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET UABTEILUNG = CASE PNR WHEN '0000001' THEN 'Kosten' ELSE 'Budget' END")
                                    End Sub)
         Assert.Equal({"Budget", "Kosten"}, uc.tscUAbtFilter.Items.Cast(Of String)().ToArray())
         uc.tscUAbtFilter.SelectedItem = "Kosten"
@@ -191,6 +199,7 @@ Public Class RoomAssignmentTests
         uc.cmbAbteilungAbw.SelectedValue = 2
         Application.DoEvents()
         Assert.Equal({"3-1 Fremd, Fritz ()"}, Shown(uc))
+        Assert.Equal({"Budget"}, uc.tscUAbtFilter.Items.Cast(Of String)().ToArray())
     End Sub
 
     <Fact>
@@ -240,6 +249,11 @@ Public Class RoomAssignmentTests
         Assert.Equal({"Dieser Raum ist bereits völlig belegt!", "Die Maus befand sich über keinen Raum!"}, TestHost.Messages)
         Assert.Equal("0-0", DesksOf("0000003"))
         Assert.Equal("2-1", DesksOf("0000002"))
+
+        ' a list row dropped below the rows with Ctrl held fails, and the user is told
+        Drop(uc, CType(uc.dgRaum.Rows(RowOf(uc, "Muster")).DataBoundItem, DataRowView).Row, -1, Ctrl, DragDropEffects.Move)
+        Assert.StartsWith("Fehler beim Zuweisen des Arbeitsplatzes!", TestHost.Messages.Last())
+        Assert.Equal("1-1", DesksOf("0000001"))
     End Sub
 
     <Fact>
@@ -288,6 +302,19 @@ Public Class RoomAssignmentTests
         Assert.Equal({"0-0", "0-0"}, {DesksOf("0000002"), DesksOf("0000004")})
         Assert.StartsWith("2-1 *** FREIER AP (", Shown(uc)(RowOf(uc, "2-1 ")))
         Assert.Equal(2, TestHost.Messages.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuDeletesAllOnADeskWithFewerSharersThanAnother()
+        Dim uc As ucRaumZuw = Open(Sub(ds)
+                                       AddDesk(ds, 1, 1, "0000004", "Fremd, Fritz")
+                                       AddDesk(ds, 2, 1, "0000005", "Alt, Anna")
+                                       AddDesk(ds, 2, 1, "0000006", "Weg, Otto")
+                                   End Sub)
+        ' 2-1 has two sharers, so desk 1-1 (one sharer) has an empty second sharer column
+        ClickMenu(uc, RowOf(uc, "1-1 "), "CLEAR_ALL")
+        Assert.Equal({"0-0", "0-0"}, {DesksOf("0000001"), DesksOf("0000004")})
+        Assert.Single(TestHost.Messages)
     End Sub
 
     <Fact>
