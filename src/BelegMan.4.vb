@@ -301,7 +301,7 @@ Partial Public Class BelegMan
     End Sub
 
     Private Sub dgPersList_MouseClick(sender As Object, e As MouseEventArgs) Handles dgPersList.MouseClick
-        If m_EnableEvents AndAlso m_SecPolicy.GroupLevel <= 600 AndAlso (m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand) Then
+        If m_EnableEvents AndAlso m_SecPolicy.GroupLevel <= 600 AndAlso ((m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand)) Then
             Dim hti As DataGridView.HitTestInfo = dgPersList.HitTest(e.X, e.Y)
             ' Person rows start at index 3. Rows 1 and 2 are the entries for extra staff and
             ' training places, handled below, and row 0 is ignored.

@@ -346,4 +346,23 @@ Public Class MainScreenTests
         Assert.False(plugIn.chkShowAllPers.Visible)
     End Sub
 
+    ''' <summary>Above group level 600 a click on a person opens no editor, in a plan version as in the Bestand.</summary>
+    <Fact>
+    Public Sub HighGroupLevelOpensNoEditorFromThePersonList()
+        Dim ds As TORTERIODataSource = MakeMainSite(SettingsWithRight("<right area=""*"" read=""true"" write=""true"" groupLevel=""700"" />"))
+        TestHost.Insert(ds, "T_FM_VERSION", "ID", 3, "NAME", "Detail Plan", "VERSION", 3, "BER_ID", 2, "RKV_ID", TestHost.ObjId, "BESTAND", False)
+        TestHost.Insert(ds, "T_FM_BELEGPERS", "VERSION_ID", 3, "ABT_ID", 1, "PNR", "0000003", "DVERNR", "1", "IDENT", "Neu, Nina", "APFREI", False,
+                        "RAUMNR", 0, "DESK", 0, "UABTEILUNG", "Haushalt", "RKV_ID", TestHost.ObjId, "RKV_LEN", 10)
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+        plugIn.cmbDBelegVersion.SelectedValue = "3"
+        plugIn.cmbAbteilung.SelectedValue = 1
+        Application.DoEvents()
+
+        Dim cell As Rectangle = plugIn.dgPersList.GetCellDisplayRectangle(plugIn.colName.Index, Array.IndexOf(PersRows(plugIn), "Neu, Nina"), False)
+        GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(plugIn.dgPersList, {New MouseEventArgs(MouseButtons.Left, 1, cell.X + 5, cell.Y + cell.Height \ 2, 0)})
+        Application.DoEvents()
+        Assert.Empty(plugIn.splMain.Panel2.Controls.OfType(Of GarlaRen.ucMit)())
+        Assert.True(plugIn.panBeleg.Visible)
+    End Sub
+
 End Class
