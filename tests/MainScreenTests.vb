@@ -290,6 +290,11 @@ Public Class MainScreenTests
         Assert.Equal({"Beispiel, Eva" & vbCrLf & "*** FREIER AP ***", "2", "1", "1", "Controlling", "Doppelbüro"},
                      {"DBPersonen", "DBAnzahlAP", "AP", "DBAPCntCAD", "DBAbteilung", "DBRaumTyp"}.Select(Function(p) CStr(detail(TestHost.Room2)(p).Value)).ToArray())
         Assert.Contains(Published("APMan").Values, Function(v) v.ContainsKey("DBAPPers1") AndAlso CStr(v("DBAPPers1").Value) = "Muster, Max")
+        ' Max moves to desk 1-3: the drawing loaded again drops his old desk's entry.
+        ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET DESK = 3 WHERE PNR = '0000001' AND VERSION_ID = 2")
+        plugIn.XMLDocChanged(XMLDoc.CurrentXMLDoc)
+        Assert.False(Published("APMan").ContainsKey("1-1"))
+        Assert.Equal("Muster, Max", Published("APMan")("1-3")("DBAPPers1").Value)
 
         ' The plan version publishes its rooms; the host's PublishAll publishes the Bestand again.
         plugIn.cmbDBelegVersion.SelectedValue = "3"

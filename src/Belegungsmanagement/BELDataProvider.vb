@@ -1008,7 +1008,8 @@ Namespace Belegungsmanagement
 
                 If ArbeitsPlatzInfo.ContainsKey(Source) AndAlso Not ArbeitsPlatzInfo.Item(Source) Is Nothing Then
                     For Each dr As DataRow In ArbeitsPlatzInfo.Item(Source).Rows
-                        PublishDetailDelete(dr("RAUM_ID"), PlugInManager)
+                        ' The key each row was published under below: ap_rkv_id, else "RAUMNR-DESK".
+                        PublishAPDelete(If(dr("ap_rkv_id").ToString = String.Empty, dr("RAUMNR").ToString & "-" & dr("DESK").ToString, dr("ap_rkv_id").ToString), PlugInManager)
                     Next
                     ArbeitsPlatzInfo.Remove(Source)
                 End If
