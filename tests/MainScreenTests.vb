@@ -308,10 +308,13 @@ Public Class MainScreenTests
         Dim recolour As Integer = PlugInManager.Instance.PublishCount("Eigenschaftenfärbung")
         GarlaRen.Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(PlugInManager.Instance, TestHost.Room1, GarlaRen.Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Detailbelegung)
         GarlaRen.Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(PlugInManager.Instance, TestHost.Room1, GarlaRen.Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Grobbelegung)
+        GarlaRen.Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(PlugInManager.Instance, "2-1", GarlaRen.Belegungsmanagement.BELDataProvider.InfoPublisherEnum.AP)
         Assert.False(Published("DBMan").ContainsKey(TestHost.Room1))
         Assert.True(Published("DBMan").ContainsKey(TestHost.Room2))
         Assert.Empty(Published("BELEGMan"))
-        Assert.Equal(recolour + 2, PlugInManager.Instance.PublishCount("Eigenschaftenfärbung"))
+        Assert.False(Published("APMan").ContainsKey("2-1"))
+        Assert.True(Published("APMan").ContainsKey("2-2"))
+        Assert.Equal(recolour + 3, PlugInManager.Instance.PublishCount("Eigenschaftenfärbung"))
     End Sub
 
     ''' <summary>The placeholder department shows "Keine Abteilung gewählt!"; without write right the person list has no

@@ -100,7 +100,7 @@ Namespace Belegungsmanagement
 
             Select Case Publisher
                 Case InfoPublisherEnum.AP
-                    PlugInManager.PublishInformation(DataCollectorAdress, PNDetailBeleg, Key, Nothing)
+                    PlugInManager.PublishInformation(DataCollectorAdress, PNAP, Key, Nothing)
 
                 Case InfoPublisherEnum.Detailbelegung
                     PlugInManager.PublishInformation(DataCollectorAdress, PNDetailBeleg, Key, Nothing)
