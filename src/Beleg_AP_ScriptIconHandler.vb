@@ -908,6 +908,8 @@ Public Class Beleg_AP_ScriptIconHandler
 
       Dim SourceExtends As PointF() = tInstance.ExtendsScreen
       Dim SourceExtendsList As List(Of PointF) = If(SourceExtends Is Nothing, Nothing, SourceExtends.ToList)
+      ' Without a screen outline the symbol has no edge to snap with.
+      If SourceExtendsList Is Nothing Then Return Nothing
 
       Dim MinCurrentDist As Integer = 0
 

@@ -194,6 +194,22 @@ Public Class ScriptIconTests
                                                           " Er darf nur im Raum """ & TestHost.Room1 & """ positioniert werden.", m))
     End Sub
 
+    ''' <summary>Snapping a selected palette symbol: a symbol without a screen outline yet finds no target.</summary>
+    <Fact>
+    Public Sub SnappingAPaletteSymbol()
+        Try
+            Dim ds As TORTERIODataSource = Nothing
+            Dim doc As XMLDoc = ShowSite(ds, True)
+            Dim deskIcon As ISHGScriptIcon = Icon(doc, Desk)
+            Paint(doc)
+            deskIcon.SelectMe()
+            Dim handler As GarlaRen.Beleg_AP_ScriptIconHandler = CType(deskIcon.ScriptHandler, GarlaRen.Beleg_AP_ScriptIconHandler)
+            Assert.Null(handler.GetSnapObjects(doc.GraphDoc.Graph, deskIcon, New ISHGGroupInstance("Schreibtisch", "Schreibtisch", Nothing)))
+        Finally
+            Markup.Core.Markup.Instance.Paletts.PalettsItems = Nothing
+        End Try
+    End Sub
+
     <Fact>
     Public Sub RotatingAPaletteSymbolSavesTheRotation()
         Try
