@@ -378,6 +378,7 @@ Public Class Beleg_AP_ScriptIconHandler
     ' Rebuilds this handler's icons from the position table for the loaded plan. Icons owned by
     ' this handler are always removed first, so an empty versions string clears them and adds
     ' none.
+    Dim needAE As Boolean = False
     Try
       m_AllowWrite = allowWrite
 
@@ -422,6 +423,7 @@ Public Class Beleg_AP_ScriptIconHandler
 
         xmlDoc.GraphDoc.SuspendAE()
         xmlDoc.SuspendAE()
+        needAE = True
 
         For Each tRow As DataRow In tmpTable.Rows
 
@@ -530,6 +532,11 @@ Public Class Beleg_AP_ScriptIconHandler
 
     Catch ex As Exception
 
+      ' A row that fails skips the ResumeAE calls after the loop.
+      If needAE Then
+        xmlDoc.GraphDoc.ResumeAE()
+        xmlDoc.ResumeAE()
+      End If
       LogHandler.ShowError(GetType(Beleg_AP_ScriptIconHandler), "Fehler beim Laden der Positionsdaten.", ex)
 
     End Try

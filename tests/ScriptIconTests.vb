@@ -109,6 +109,20 @@ Public Class ScriptIconTests
         Assert.Null(LogHandler.LastError)
     End Sub
 
+    ''' <summary>A stored position without a scale: the error is reported and the drawing takes its updates again.</summary>
+    <Fact>
+    Public Sub ARowThatFailsLeavesTheDrawingResumed()
+        Dim ds As TORTERIODataSource = Nothing
+        Dim doc As XMLDoc = ShowSite(ds)
+        ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS_AP_POSITION SET SCALE = NULL WHERE POS_UID = @uid", ds.GetNewParameter("@uid", Desk))
+
+        GarlaRen.BelMan_Service.Beleg_AP_ScriptHandler.OnXmlDocChanged(doc, ds, True, "2")
+
+        Assert.NotNull(LogHandler.LastError)
+        Assert.False(doc.IsAESuspended)
+        Assert.False(doc.GraphDoc.IsAESuspended)
+    End Sub
+
     <Fact>
     Public Sub DrawsPinAndPaletteSymbolAndSelectsWithGrip()
         Try
