@@ -252,7 +252,7 @@ Partial Public Class BelegMan
     Public ReadOnly Property AllowReadD() As Boolean
         Get
             m_Log.DebugFormat("DVers Bestand: {0}, BestRead: {1}, PlanRead: {2}", Me.DVersBestand, m_SecPolicyBest.AllowRead, m_SecPolicyPlan.AllowRead)
-            Return (Me.DVersBestand AndAlso Me.m_SecPolicy.AllowRead) OrElse (Not Me.DVersBestand AndAlso m_SecPolicyPlan.AllowRead)
+            Return (Me.DVersBestand AndAlso m_SecPolicyBest.AllowRead) OrElse (Not Me.DVersBestand AndAlso m_SecPolicyPlan.AllowRead)
         End Get
     End Property
 

@@ -354,6 +354,15 @@ Public Class MainScreenTests
         Assert.False(plugIn.chkShowAllPers.Visible)
     End Sub
 
+    ''' <summary>The Bestand version follows the Bestand rights, not the general ones.</summary>
+    <Fact>
+    Public Sub BestandVersionFollowsTheBestandRights()
+        Dim ds As TORTERIODataSource = MakeMainSite(SettingsWithRight(DefaultRight & "<right area=""Belegungsmanagement_Bestand"" read=""false"" write=""false"" />"))
+        TestHost.ShowPlugIn(ds)
+        Assert.Empty(Published("DBMan"))
+        Assert.Empty(Published("APMan"))
+    End Sub
+
     ''' <summary>Above group level 600 a click on a person opens no editor, in a plan version as in the Bestand.</summary>
     <Fact>
     Public Sub HighGroupLevelOpensNoEditorFromThePersonList()
