@@ -258,7 +258,7 @@ Partial Public Class BelegMan
 
     Public ReadOnly Property AllowWriteD() As Boolean
         Get
-            Return (Me.DVersBestand AndAlso Me.m_SecPolicy.AllowWrite) OrElse (Not Me.DVersBestand AndAlso m_SecPolicyPlan.AllowWrite)
+            Return (Me.DVersBestand AndAlso m_SecPolicyBest.AllowWrite) OrElse (Not Me.DVersBestand AndAlso m_SecPolicyPlan.AllowWrite)
         End Get
     End Property
 

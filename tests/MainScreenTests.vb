@@ -358,9 +358,17 @@ Public Class MainScreenTests
     <Fact>
     Public Sub BestandVersionFollowsTheBestandRights()
         Dim ds As TORTERIODataSource = MakeMainSite(SettingsWithRight(DefaultRight & "<right area=""Belegungsmanagement_Bestand"" read=""false"" write=""false"" />"))
-        TestHost.ShowPlugIn(ds)
+        TestHost.Insert(ds, "T_FM_BELEGPERS_AP_POSITION", "versionid", 2, "RAUMNUMMER", "1", "TISCHNUMMER", "1", "X", 2.0, "Y", 2.0, "ROTATION", 0.0,
+                        "SCALE", 1.0, "SYMBOL_NAME", "", "RKVIDRAUM", TestHost.Room1, "FILENAME", "Plan.dwf")
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
         Assert.Empty(Published("DBMan"))
         Assert.Empty(Published("APMan"))
+
+        ' The grid and the desk icon are read-only alike: a selected icon gets no grip.
+        Assert.True(plugIn.colFunktion.ReadOnly)
+        Dim icon = XMLDoc.CurrentXMLDoc.GraphDoc.GraphObjects.OfType(Of TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGScriptIcon)().Single()
+        icon.SelectMe()
+        Assert.Null(XMLDoc.CurrentXMLDoc.GraphDoc.GripPoints(icon.Name & "ICO_0"))
     End Sub
 
     ''' <summary>Above group level 600 a click on a person opens no editor, in a plan version as in the Bestand.</summary>
