@@ -265,12 +265,13 @@ Partial Public Class BelegMan
 
     ''' <summary>
     ''' Success depends only on the SQL IN list of object IDs being non-empty. Only the first site
-    ''' ID is used, and if none is found the earlier value of m_DrawingLiegId is kept.
+    ''' ID is used, and if none is found m_DrawingLiegId is empty.
     ''' </summary>
     Private Function CheckDrawingKeys() As Boolean
         Try
             Dim objIdsSQL As String = ObjectKeyProvider.GetObjIds_FromROOMs_SQLIn()
             Dim liegIds() As String = ObjectKeyProvider.GetLiegIds_FromROOMs_Arr()
+            m_DrawingLiegId = String.Empty
             If liegIds IsNot Nothing AndAlso liegIds.Length > 0 Then
                 m_DrawingLiegId = liegIds(0)
             End If

@@ -354,6 +354,18 @@ Public Class MainScreenTests
         Assert.False(plugIn.chkShowAllPers.Visible)
     End Sub
 
+    ''' <summary>A drawing without rooms drops the site of the drawing before: its rights no longer apply.</summary>
+    <Fact>
+    Public Sub DrawingWithoutRoomsDropsThePreviousSite()
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(MakeMainSite())
+        Assert.True(plugIn.cmdAbtList.Enabled)
+
+        XMLDoc.CurrentXMLDoc = New XMLDoc(DemoHost.PlanFile)
+        plugIn.XMLDocChanged(XMLDoc.CurrentXMLDoc)
+        Assert.True(plugIn.lblNoKeyData.Visible)
+        Assert.False(plugIn.cmdAbtList.Enabled)
+    End Sub
+
     ''' <summary>The Bestand version follows the Bestand rights, not the general ones.</summary>
     <Fact>
     Public Sub BestandVersionFollowsTheBestandRights()
