@@ -208,9 +208,9 @@ Public Class Beleg_AP_ScriptIconHandler
           End If
 
           ' Rotates the source endpoint by the positive angle and compares its folded direction
-          ' with the target's. Math.CmpVal on this comparison decides whether the angle is
-          ' negated.
-          If Math.CmpVal(TargetP1Angle, BaseAngle) Then
+          ' with the target's (0 and π are the same line direction). The angle is negated only
+          ' when the positive turn does not make the edges parallel.
+          If Not (Math.CmpVal(TargetP1Angle, BaseAngle) OrElse Math.CmpVal(System.Math.Abs(TargetP1Angle - BaseAngle), System.Math.PI)) Then
 
             SourceDiffAngle = -SourceDiffAngle
 

@@ -208,7 +208,8 @@ Public Class ScriptIconTests
                                                           " Er darf nur im Raum """ & TestHost.Room1 & """ positioniert werden.", m))
     End Sub
 
-    ''' <summary>Snapping a selected palette symbol: a symbol without a screen outline yet finds no target.</summary>
+    ''' <summary>Snapping a selected palette symbol: its edge turns parallel to the target edge; a symbol without a screen
+    ''' outline yet finds no target.</summary>
     <Fact>
     Public Sub SnappingAPaletteSymbol()
         Try
@@ -219,6 +220,13 @@ Public Class ScriptIconTests
             deskIcon.SelectMe()
             Dim handler As GarlaRen.Beleg_AP_ScriptIconHandler = CType(deskIcon.ScriptHandler, GarlaRen.Beleg_AP_ScriptIconHandler)
             Assert.Null(handler.GetSnapObjects(doc.GraphDoc.Graph, deskIcon, New ISHGGroupInstance("Schreibtisch", "Schreibtisch", Nothing)))
+
+            ' An edge tilted up or down against a level target edge: turned by the angle it lies parallel to it.
+            For Each source As PointF() In {({New PointF(0, 5), New PointF(10, 15)}), ({New PointF(0, 5), New PointF(10, -5)})}
+                Dim snap As New GarlaRen.Beleg_AP_ScriptIconHandler.SnapResult With {
+                    .TargetExtends = {New PointF(0, 0), New PointF(20, 0)}, .TargetP2Index = 1, .SourceExtends = source, .SourceP2Index = 1}
+                Assert.Equal(0.0, System.Math.Sin(snap.SourceAngle + snap.TargetDiffAngle - snap.TargetAngle), 6)
+            Next
         Finally
             Markup.Core.Markup.Instance.Paletts.PalettsItems = Nothing
         End Try
