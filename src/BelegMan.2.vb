@@ -347,6 +347,10 @@ Partial Public Class BelegMan
 
 
                 Else
+                    If dt Is Nothing Then
+                        dt = New DataTable
+                        dt.Columns.Add("VERSION_IDS")
+                    End If
                     If Not dt.Columns.Contains("DISPLAY") Then
                         dt.Columns.Add("DISPLAY")
                     End If

@@ -135,7 +135,8 @@ Partial Public Class BelegMan
                 'update the list of persons when manually ucMit is switched to a different DVers
                 AddHandler m_ucMit.UpdateList, AddressOf ucMitRequestUpdate
             Catch ex As Exception
-
+                MsgBox("Fehler beim Ermitteln der Mitarbeiterdaten!", 16 + 32, "Fehler...")
+                panBeleg.Visible = True
             End Try
         End If
     End Sub

@@ -57,6 +57,7 @@ Partial Public Class BelegMan
             Dim cmdNext90 As System.Data.Common.DbCommand = m_dssql.Connection.CreateCommand()
             Dim sNext90Pnr As String = FMPerson.GetNextFreeExtPNR(cmdNext90)
             cmdNext90.Dispose()
+            If cstate = ConnectionState.Closed Then m_dssql.CloseConnection()
             ' The returned value is one above the result, e.g. "12" gives 13. Any failure,
             ' including a non-numeric result, returns -1.
             Return CInt(sNext90Pnr) + 1
@@ -479,7 +480,7 @@ Partial Public Class BelegMan
             If GrobVerstionTable IsNot Nothing AndAlso GrobVerstionTable.Rows.Count > 0 Then
                 ' The selected version must still be in the freshly loaded list; otherwise no
                 ' report is opened.
-                Dim GVDV As New DataView(GrobVerstionTable, "ID=" & cmbGBelegVersion.SelectedValue, "", DataViewRowState.CurrentRows)
+                Dim GVDV As New DataView(GrobVerstionTable, "ID=" & GVersID, "", DataViewRowState.CurrentRows)
                 If GVDV.Count > 0 Then
                     Dim dVersSQL As String = SessionService.Get(SessionDVersSQL, "''")
                     If dVersSQL = String.Empty Then
@@ -533,9 +534,11 @@ Partial Public Class BelegMan
                     m_tRepForm.StartPosition = FormStartPosition.CenterScreen
                     m_tRepForm.Show()
                 Else
+                    m_tRepForm.Dispose()
                     MsgBox("Keine Grobbelegungsversion gefunden! Berichte können nicht angezeigt werden!", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Berichte...")
                 End If
             Else
+                m_tRepForm.Dispose()
                 MsgBox("Keine Grobbelegungsversion gefunden! Berichte können nicht angezeigt werden!", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Berichte...")
             End If
 

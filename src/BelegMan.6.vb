@@ -179,6 +179,7 @@ Partial Public Class BelegMan
             Dim oVersVergleich = New TORTERIO.BLL.Versionsvergleich(m_dssql, m_DrawingLiegId, cmbDBelegVersion.SelectedValue,
                                                                DRARALIOSecurityProvider.CurrentUser.Name, "BELEGVersion", iVersVergl_Fall)
             oVersVergleich.ShowDialog()
+            oVersVergleich.Dispose()
         Catch ex As Exception
             LogHandler.ShowError(GetType(BelegMan), "Fehler beim Versionsvergleich-Bericht " & ex.Message, ex)
         End Try

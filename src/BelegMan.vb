@@ -217,10 +217,10 @@ Partial Public Class BelegMan
                 Case ErrScreenEnum.NoError
                     panMain.Visible = True
                     ' For example, with a Height of 600 and a top panel 40 high, panMain gets Top
-                    ' 42 and Height 562.
+                    ' 42 and Height 558.
                     panMain.Top = panTop.Height + 2
                     panMain.Width = MyBase.Width
-                    panMain.Height = MyBase.Height - panTop.Height + 2
+                    panMain.Height = MyBase.Height - panTop.Height - 2
                 Case ErrScreenEnum.NoDataSource
                     lblNoDataSource.Visible = True
                     cmdReloadDataSources.Visible = True

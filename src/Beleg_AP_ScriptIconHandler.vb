@@ -796,9 +796,11 @@ Public Class Beleg_AP_ScriptIconHandler
 
             Dim zaehlerartikeltextSize As SizeF = g.MeasureString("Zg", BemText)
 
+            BemText.Dispose()
             BemText = New Font("Arial", CSng(CurrentXMLDoc.GraphDoc.TransformDist2d(0.15 * icon.ScaleY * textScale)))
 
             g.DrawString(zaehlerartikeltext, BemText, Brushes.Gray, CSng(position.X), CSng(position.Y + h + zaehlerartikeltextSize.Height + 5))
+            BemText.Dispose()
 
 
           End If
@@ -881,6 +883,8 @@ Public Class Beleg_AP_ScriptIconHandler
             Dim textY As Double = location.Y - h / 2 - zaehlerTextSize.Height / 2
             g.DrawString(bemerkungText, zaehlerTextFont, Brushes.Black, textX, textY)
             g.DrawString(zaehlerartikeltext, zaehlerartikeltextFont, Brushes.Gray, textX, textY + zaehlerTextSize.Height * 1.05)
+            zaehlerTextFont.Dispose()
+            zaehlerartikeltextFont.Dispose()
 
 
           End If

@@ -174,6 +174,7 @@ Namespace Belegungsmanagement
                 End If
 
             Catch ex As Exception
+                m_Log.Error("Fehler bei PublishAll.", ex)
             End Try
         End Function
 
@@ -858,12 +859,16 @@ Namespace Belegungsmanagement
                         Abteilungen.Values.CopyTo(tAbteil, 0)
                         PropertyVal = New PropertyValue("DBAbteilungen", Join(tAbteil, ", "), "Abteilungen", "Detailbelegungsmanagement",, GetType(String).FullName)
                         PropertyVals.Add(PropertyVal.Name, PropertyVal)
+                        PropertyVal = New PropertyValue("DBAbteilung", "**MB**", "Abteilung", "Detailbelegungsmanagement",, GetType(String).FullName)
+                        PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
                         AddAbteilungKurzProperty(Zalsavex, PropertyVals, Abteilungen)
 
                         Dim tAbteilLang(AbteilungenLang.Count - 1) As String
                         AbteilungenLang.Values.CopyTo(tAbteilLang, 0)
                         PropertyVal = New PropertyValue("DBAbteilungenLang", Join(tAbteilLang, ", "), "Abteilungen Lang", "Detailbelegungsmanagement",, GetType(String).FullName)
+                        PropertyVals.Add(PropertyVal.Name, PropertyVal)
+                        PropertyVal = New PropertyValue("DBAbteilungLang", "**MB**", "Abteilung Lang", "Detailbelegungsmanagement",, GetType(String).FullName)
                         PropertyVals.Add(PropertyVal.Name, PropertyVal)
                     End If
 
