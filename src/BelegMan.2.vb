@@ -252,13 +252,13 @@ Partial Public Class BelegMan
     Public ReadOnly Property AllowReadD() As Boolean
         Get
             m_Log.DebugFormat("DVers Bestand: {0}, BestRead: {1}, PlanRead: {2}", Me.DVersBestand, m_SecPolicyBest.AllowRead, m_SecPolicyPlan.AllowRead)
-            Return (Me.DVersBestand AndAlso Me.m_SecPolicy.AllowRead) OrElse (Not Me.DVersBestand AndAlso m_SecPolicyPlan.AllowRead)
+            Return (Me.DVersBestand AndAlso m_SecPolicyBest.AllowRead) OrElse (Not Me.DVersBestand AndAlso m_SecPolicyPlan.AllowRead)
         End Get
     End Property
 
     Public ReadOnly Property AllowWriteD() As Boolean
         Get
-            Return (Me.DVersBestand AndAlso Me.m_SecPolicy.AllowWrite) OrElse (Not Me.DVersBestand AndAlso m_SecPolicyPlan.AllowWrite)
+            Return (Me.DVersBestand AndAlso m_SecPolicyBest.AllowWrite) OrElse (Not Me.DVersBestand AndAlso m_SecPolicyPlan.AllowWrite)
         End Get
     End Property
 
@@ -347,6 +347,10 @@ Partial Public Class BelegMan
 
 
                 Else
+                    If dt Is Nothing Then
+                        dt = New DataTable
+                        dt.Columns.Add("VERSION_IDS")
+                    End If
                     If Not dt.Columns.Contains("DISPLAY") Then
                         dt.Columns.Add("DISPLAY")
                     End If

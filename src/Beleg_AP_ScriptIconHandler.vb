@@ -208,9 +208,9 @@ Public Class Beleg_AP_ScriptIconHandler
           End If
 
           ' Rotates the source endpoint by the positive angle and compares its folded direction
-          ' with the target's. Math.CmpVal on this comparison decides whether the angle is
-          ' negated.
-          If Math.CmpVal(TargetP1Angle, BaseAngle) Then
+          ' with the target's (0 and π are the same line direction). The angle is negated only
+          ' when the positive turn does not make the edges parallel.
+          If Not (Math.CmpVal(TargetP1Angle, BaseAngle) OrElse Math.CmpVal(System.Math.Abs(TargetP1Angle - BaseAngle), System.Math.PI)) Then
 
             SourceDiffAngle = -SourceDiffAngle
 
@@ -378,6 +378,7 @@ Public Class Beleg_AP_ScriptIconHandler
     ' Rebuilds this handler's icons from the position table for the loaded plan. Icons owned by
     ' this handler are always removed first, so an empty versions string clears them and adds
     ' none.
+    Dim needAE As Boolean = False
     Try
       m_AllowWrite = allowWrite
 
@@ -422,6 +423,7 @@ Public Class Beleg_AP_ScriptIconHandler
 
         xmlDoc.GraphDoc.SuspendAE()
         xmlDoc.SuspendAE()
+        needAE = True
 
         For Each tRow As DataRow In tmpTable.Rows
 
@@ -530,6 +532,11 @@ Public Class Beleg_AP_ScriptIconHandler
 
     Catch ex As Exception
 
+      ' A row that fails skips the ResumeAE calls after the loop.
+      If needAE Then
+        xmlDoc.GraphDoc.ResumeAE()
+        xmlDoc.ResumeAE()
+      End If
       LogHandler.ShowError(GetType(Beleg_AP_ScriptIconHandler), "Fehler beim Laden der Positionsdaten.", ex)
 
     End Try
@@ -789,9 +796,11 @@ Public Class Beleg_AP_ScriptIconHandler
 
             Dim zaehlerartikeltextSize As SizeF = g.MeasureString("Zg", BemText)
 
+            BemText.Dispose()
             BemText = New Font("Arial", CSng(CurrentXMLDoc.GraphDoc.TransformDist2d(0.15 * icon.ScaleY * textScale)))
 
             g.DrawString(zaehlerartikeltext, BemText, Brushes.Gray, CSng(position.X), CSng(position.Y + h + zaehlerartikeltextSize.Height + 5))
+            BemText.Dispose()
 
 
           End If
@@ -874,6 +883,8 @@ Public Class Beleg_AP_ScriptIconHandler
             Dim textY As Double = location.Y - h / 2 - zaehlerTextSize.Height / 2
             g.DrawString(bemerkungText, zaehlerTextFont, Brushes.Black, textX, textY)
             g.DrawString(zaehlerartikeltext, zaehlerartikeltextFont, Brushes.Gray, textX, textY + zaehlerTextSize.Height * 1.05)
+            zaehlerTextFont.Dispose()
+            zaehlerartikeltextFont.Dispose()
 
 
           End If
@@ -908,6 +919,8 @@ Public Class Beleg_AP_ScriptIconHandler
 
       Dim SourceExtends As PointF() = tInstance.ExtendsScreen
       Dim SourceExtendsList As List(Of PointF) = If(SourceExtends Is Nothing, Nothing, SourceExtends.ToList)
+      ' Without a screen outline the symbol has no edge to snap with.
+      If SourceExtendsList Is Nothing Then Return Nothing
 
       Dim MinCurrentDist As Integer = 0
 

@@ -290,6 +290,11 @@ Public Class MainScreenTests
         Assert.Equal({"Beispiel, Eva" & vbCrLf & "*** FREIER AP ***", "2", "1", "1", "Controlling", "Doppelbüro"},
                      {"DBPersonen", "DBAnzahlAP", "AP", "DBAPCntCAD", "DBAbteilung", "DBRaumTyp"}.Select(Function(p) CStr(detail(TestHost.Room2)(p).Value)).ToArray())
         Assert.Contains(Published("APMan").Values, Function(v) v.ContainsKey("DBAPPers1") AndAlso CStr(v("DBAPPers1").Value) = "Muster, Max")
+        ' Max moves to desk 1-3: the drawing loaded again drops his old desk's entry.
+        ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS SET DESK = 3 WHERE PNR = '0000001' AND VERSION_ID = 2")
+        plugIn.XMLDocChanged(XMLDoc.CurrentXMLDoc)
+        Assert.False(Published("APMan").ContainsKey("1-1"))
+        Assert.Equal("Muster, Max", Published("APMan")("1-3")("DBAPPers1").Value)
 
         ' The plan version publishes its rooms; the host's PublishAll publishes the Bestand again.
         plugIn.cmbDBelegVersion.SelectedValue = "3"
@@ -303,10 +308,13 @@ Public Class MainScreenTests
         Dim recolour As Integer = PlugInManager.Instance.PublishCount("Eigenschaftenfärbung")
         GarlaRen.Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(PlugInManager.Instance, TestHost.Room1, GarlaRen.Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Detailbelegung)
         GarlaRen.Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(PlugInManager.Instance, TestHost.Room1, GarlaRen.Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Grobbelegung)
+        GarlaRen.Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(PlugInManager.Instance, "2-1", GarlaRen.Belegungsmanagement.BELDataProvider.InfoPublisherEnum.AP)
         Assert.False(Published("DBMan").ContainsKey(TestHost.Room1))
         Assert.True(Published("DBMan").ContainsKey(TestHost.Room2))
         Assert.Empty(Published("BELEGMan"))
-        Assert.Equal(recolour + 2, PlugInManager.Instance.PublishCount("Eigenschaftenfärbung"))
+        Assert.False(Published("APMan").ContainsKey("2-1"))
+        Assert.True(Published("APMan").ContainsKey("2-2"))
+        Assert.Equal(recolour + 3, PlugInManager.Instance.PublishCount("Eigenschaftenfärbung"))
     End Sub
 
     ''' <summary>The placeholder department shows "Keine Abteilung gewählt!"; without write right the person list has no
@@ -344,6 +352,54 @@ Public Class MainScreenTests
         Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
         Assert.Equal({"Bitte wählen...(1)", "Einkauf (EK)"}, ComboTexts(plugIn.cmbAbteilung))
         Assert.False(plugIn.chkShowAllPers.Visible)
+    End Sub
+
+    ''' <summary>A drawing without rooms drops the site of the drawing before: its rights no longer apply.</summary>
+    <Fact>
+    Public Sub DrawingWithoutRoomsDropsThePreviousSite()
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(MakeMainSite())
+        Assert.True(plugIn.cmdAbtList.Enabled)
+
+        XMLDoc.CurrentXMLDoc = New XMLDoc(DemoHost.PlanFile)
+        plugIn.XMLDocChanged(XMLDoc.CurrentXMLDoc)
+        Assert.True(plugIn.lblNoKeyData.Visible)
+        Assert.False(plugIn.cmdAbtList.Enabled)
+    End Sub
+
+    ''' <summary>The Bestand version follows the Bestand rights, not the general ones.</summary>
+    <Fact>
+    Public Sub BestandVersionFollowsTheBestandRights()
+        Dim ds As TORTERIODataSource = MakeMainSite(SettingsWithRight(DefaultRight & "<right area=""Belegungsmanagement_Bestand"" read=""false"" write=""false"" />"))
+        TestHost.Insert(ds, "T_FM_BELEGPERS_AP_POSITION", "versionid", 2, "RAUMNUMMER", "1", "TISCHNUMMER", "1", "X", 2.0, "Y", 2.0, "ROTATION", 0.0,
+                        "SCALE", 1.0, "SYMBOL_NAME", "", "RKVIDRAUM", TestHost.Room1, "FILENAME", "Plan.dwf")
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+        Assert.Empty(Published("DBMan"))
+        Assert.Empty(Published("APMan"))
+
+        ' The grid and the desk icon are read-only alike: a selected icon gets no grip.
+        Assert.True(plugIn.colFunktion.ReadOnly)
+        Dim icon = XMLDoc.CurrentXMLDoc.GraphDoc.GraphObjects.OfType(Of TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGScriptIcon)().Single()
+        icon.SelectMe()
+        Assert.Null(XMLDoc.CurrentXMLDoc.GraphDoc.GripPoints(icon.Name & "ICO_0"))
+    End Sub
+
+    ''' <summary>Above group level 600 a click on a person opens no editor, in a plan version as in the Bestand.</summary>
+    <Fact>
+    Public Sub HighGroupLevelOpensNoEditorFromThePersonList()
+        Dim ds As TORTERIODataSource = MakeMainSite(SettingsWithRight("<right area=""*"" read=""true"" write=""true"" groupLevel=""700"" />"))
+        TestHost.Insert(ds, "T_FM_VERSION", "ID", 3, "NAME", "Detail Plan", "VERSION", 3, "BER_ID", 2, "RKV_ID", TestHost.ObjId, "BESTAND", False)
+        TestHost.Insert(ds, "T_FM_BELEGPERS", "VERSION_ID", 3, "ABT_ID", 1, "PNR", "0000003", "DVERNR", "1", "IDENT", "Neu, Nina", "APFREI", False,
+                        "RAUMNR", 0, "DESK", 0, "UABTEILUNG", "Haushalt", "RKV_ID", TestHost.ObjId, "RKV_LEN", 10)
+        Dim plugIn As GarlaRen.BelegMan = TestHost.ShowPlugIn(ds)
+        plugIn.cmbDBelegVersion.SelectedValue = "3"
+        plugIn.cmbAbteilung.SelectedValue = 1
+        Application.DoEvents()
+
+        Dim cell As Rectangle = plugIn.dgPersList.GetCellDisplayRectangle(plugIn.colName.Index, Array.IndexOf(PersRows(plugIn), "Neu, Nina"), False)
+        GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(plugIn.dgPersList, {New MouseEventArgs(MouseButtons.Left, 1, cell.X + 5, cell.Y + cell.Height \ 2, 0)})
+        Application.DoEvents()
+        Assert.Empty(plugIn.splMain.Panel2.Controls.OfType(Of GarlaRen.ucMit)())
+        Assert.True(plugIn.panBeleg.Visible)
     End Sub
 
 End Class

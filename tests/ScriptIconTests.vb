@@ -109,6 +109,20 @@ Public Class ScriptIconTests
         Assert.Null(LogHandler.LastError)
     End Sub
 
+    ''' <summary>A stored position without a scale: the error is reported and the drawing takes its updates again.</summary>
+    <Fact>
+    Public Sub ARowThatFailsLeavesTheDrawingResumed()
+        Dim ds As TORTERIODataSource = Nothing
+        Dim doc As XMLDoc = ShowSite(ds)
+        ds.ExcecuteNonQuery("UPDATE T_FM_BELEGPERS_AP_POSITION SET SCALE = NULL WHERE POS_UID = @uid", ds.GetNewParameter("@uid", Desk))
+
+        GarlaRen.BelMan_Service.Beleg_AP_ScriptHandler.OnXmlDocChanged(doc, ds, True, "2")
+
+        Assert.NotNull(LogHandler.LastError)
+        Assert.False(doc.IsAESuspended)
+        Assert.False(doc.GraphDoc.IsAESuspended)
+    End Sub
+
     <Fact>
     Public Sub DrawsPinAndPaletteSymbolAndSelectsWithGrip()
         Try
@@ -192,6 +206,30 @@ Public Class ScriptIconTests
         Assert.Equal(2, TestHost.Messages.Count)
         Assert.All(TestHost.Messages, Sub(m) Assert.Equal("Der Arbeitsplatz kann in diesem Raum nicht positioniert werden! " & vbNewLine &
                                                           " Er darf nur im Raum """ & TestHost.Room1 & """ positioniert werden.", m))
+    End Sub
+
+    ''' <summary>Snapping a selected palette symbol: its edge turns parallel to the target edge; a symbol without a screen
+    ''' outline yet finds no target.</summary>
+    <Fact>
+    Public Sub SnappingAPaletteSymbol()
+        Try
+            Dim ds As TORTERIODataSource = Nothing
+            Dim doc As XMLDoc = ShowSite(ds, True)
+            Dim deskIcon As ISHGScriptIcon = Icon(doc, Desk)
+            Paint(doc)
+            deskIcon.SelectMe()
+            Dim handler As GarlaRen.Beleg_AP_ScriptIconHandler = CType(deskIcon.ScriptHandler, GarlaRen.Beleg_AP_ScriptIconHandler)
+            Assert.Null(handler.GetSnapObjects(doc.GraphDoc.Graph, deskIcon, New ISHGGroupInstance("Schreibtisch", "Schreibtisch", Nothing)))
+
+            ' An edge tilted up or down against a level target edge: turned by the angle it lies parallel to it.
+            For Each source As PointF() In {({New PointF(0, 5), New PointF(10, 15)}), ({New PointF(0, 5), New PointF(10, -5)})}
+                Dim snap As New GarlaRen.Beleg_AP_ScriptIconHandler.SnapResult With {
+                    .TargetExtends = {New PointF(0, 0), New PointF(20, 0)}, .TargetP2Index = 1, .SourceExtends = source, .SourceP2Index = 1}
+                Assert.Equal(0.0, System.Math.Sin(snap.SourceAngle + snap.TargetDiffAngle - snap.TargetAngle), 6)
+            Next
+        Finally
+            Markup.Core.Markup.Instance.Paletts.PalettsItems = Nothing
+        End Try
     End Sub
 
     <Fact>

@@ -100,7 +100,7 @@ Namespace Belegungsmanagement
 
             Select Case Publisher
                 Case InfoPublisherEnum.AP
-                    PlugInManager.PublishInformation(DataCollectorAdress, PNDetailBeleg, Key, Nothing)
+                    PlugInManager.PublishInformation(DataCollectorAdress, PNAP, Key, Nothing)
 
                 Case InfoPublisherEnum.Detailbelegung
                     PlugInManager.PublishInformation(DataCollectorAdress, PNDetailBeleg, Key, Nothing)
@@ -174,6 +174,7 @@ Namespace Belegungsmanagement
                 End If
 
             Catch ex As Exception
+                m_Log.Error("Fehler bei PublishAll.", ex)
             End Try
         End Function
 
@@ -858,12 +859,16 @@ Namespace Belegungsmanagement
                         Abteilungen.Values.CopyTo(tAbteil, 0)
                         PropertyVal = New PropertyValue("DBAbteilungen", Join(tAbteil, ", "), "Abteilungen", "Detailbelegungsmanagement",, GetType(String).FullName)
                         PropertyVals.Add(PropertyVal.Name, PropertyVal)
+                        PropertyVal = New PropertyValue("DBAbteilung", "**MB**", "Abteilung", "Detailbelegungsmanagement",, GetType(String).FullName)
+                        PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
                         AddAbteilungKurzProperty(Zalsavex, PropertyVals, Abteilungen)
 
                         Dim tAbteilLang(AbteilungenLang.Count - 1) As String
                         AbteilungenLang.Values.CopyTo(tAbteilLang, 0)
                         PropertyVal = New PropertyValue("DBAbteilungenLang", Join(tAbteilLang, ", "), "Abteilungen Lang", "Detailbelegungsmanagement",, GetType(String).FullName)
+                        PropertyVals.Add(PropertyVal.Name, PropertyVal)
+                        PropertyVal = New PropertyValue("DBAbteilungLang", "**MB**", "Abteilung Lang", "Detailbelegungsmanagement",, GetType(String).FullName)
                         PropertyVals.Add(PropertyVal.Name, PropertyVal)
                     End If
 
@@ -1008,7 +1013,8 @@ Namespace Belegungsmanagement
 
                 If ArbeitsPlatzInfo.ContainsKey(Source) AndAlso Not ArbeitsPlatzInfo.Item(Source) Is Nothing Then
                     For Each dr As DataRow In ArbeitsPlatzInfo.Item(Source).Rows
-                        PublishDetailDelete(dr("RAUM_ID"), PlugInManager)
+                        ' The key each row was published under below: ap_rkv_id, else "RAUMNR-DESK".
+                        PublishAPDelete(If(dr("ap_rkv_id").ToString = String.Empty, dr("RAUMNR").ToString & "-" & dr("DESK").ToString, dr("ap_rkv_id").ToString), PlugInManager)
                     Next
                     ArbeitsPlatzInfo.Remove(Source)
                 End If
