@@ -49,6 +49,15 @@ Public Class ScriptIconTests
         Return CType(doc.GraphDoc.GraphObjects(uid.ToString()), ISHGScriptIcon)
     End Function
 
+    ''' <summary>The site with the palette, drawn, and its palette symbol selected.</summary>
+    Private Shared Function SelectedPaletteSymbol(ByRef ds As TORTERIODataSource, ByRef doc As XMLDoc) As ISHGScriptIcon
+        doc = ShowSite(ds, True)
+        Dim deskIcon As ISHGScriptIcon = Icon(doc, Desk)
+        Paint(doc)
+        deskIcon.SelectMe()
+        Return deskIcon
+    End Function
+
     Private Shared Function Icons(ByVal doc As XMLDoc) As List(Of ISHGScriptIcon)
         Return doc.GraphDoc.GraphObjects.OfType(Of ISHGScriptIcon)().ToList()
     End Function
@@ -214,10 +223,8 @@ Public Class ScriptIconTests
     Public Sub SnappingAPaletteSymbol()
         Try
             Dim ds As TORTERIODataSource = Nothing
-            Dim doc As XMLDoc = ShowSite(ds, True)
-            Dim deskIcon As ISHGScriptIcon = Icon(doc, Desk)
-            Paint(doc)
-            deskIcon.SelectMe()
+            Dim doc As XMLDoc = Nothing
+            Dim deskIcon As ISHGScriptIcon = SelectedPaletteSymbol(ds, doc)
             Dim handler As GarlaRen.Beleg_AP_ScriptIconHandler = CType(deskIcon.ScriptHandler, GarlaRen.Beleg_AP_ScriptIconHandler)
             Assert.Null(handler.GetSnapObjects(doc.GraphDoc.Graph, deskIcon, New ISHGGroupInstance("Schreibtisch", "Schreibtisch", Nothing)))
 
@@ -236,10 +243,7 @@ Public Class ScriptIconTests
     Public Sub RotatingAPaletteSymbolSavesTheRotation()
         Try
             Dim ds As TORTERIODataSource = Nothing
-            Dim doc As XMLDoc = ShowSite(ds, True)
-            Dim deskIcon As ISHGScriptIcon = Icon(doc, Desk)
-            Paint(doc)
-            deskIcon.SelectMe()
+            Dim deskIcon As ISHGScriptIcon = SelectedPaletteSymbol(ds, Nothing)
 
             deskIcon.RotateDelta(20)
             deskIcon.RotateDelta(15)
