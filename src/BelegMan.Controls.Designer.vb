@@ -34,7 +34,7 @@ Partial Class BelegMan
     Friend WithEvents cmbDBelegVersion As ComboBox
     Friend WithEvents Label6 As Label
     Friend WithEvents cmdSavePersGridChanges As Button
-    Friend WithEvents cmdCancelPersGridCahnges As Button
+    Friend WithEvents cmdCancelPersGridChanges As Button
     Friend WithEvents panBeleg As Panel
     Friend WithEvents cmnuBelegGrid As ContextMenuStrip
     Friend WithEvents mnuEditMit As ToolStripMenuItem

@@ -199,7 +199,7 @@ Partial Public Class BelegMan
         ' While DVersIDs is "-1", the Save and Cancel buttons are left as they are.
         If DVersIDs = "-1" Then Return
         cmdSavePersGridChanges.Enabled = (m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand)
-        cmdCancelPersGridCahnges.Enabled = (m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand)
+        cmdCancelPersGridChanges.Enabled = (m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand)
     End Sub
 
     Private Sub cmdSavePersGridChanges_Click(sender As Object, e As EventArgs) Handles cmdSavePersGridChanges.Click
@@ -230,7 +230,7 @@ Partial Public Class BelegMan
             FillTextMenus()
             CorrectDetailTable()
 
-            cmdCancelPersGridCahnges.Enabled = False
+            cmdCancelPersGridChanges.Enabled = False
             cmdSavePersGridChanges.Enabled = False
             MsgBox("Änderungen erfolgreich gespeichert!", 64, "Speichern...")
         Catch ex As Exception
@@ -250,11 +250,11 @@ Partial Public Class BelegMan
         cmd.Parameters.Add(p)
     End Sub
 
-    Private Sub cmdCancelPersGridCahnges_Click(sender As Object, e As EventArgs) Handles cmdCancelPersGridCahnges.Click
+    Private Sub cmdCancelPersGridChanges_Click(sender As Object, e As EventArgs) Handles cmdCancelPersGridChanges.Click
         Dim DT As DataTable = DirectCast(dgBeleg.DataSource, DataTable)
         ' Returns every row to its last accepted values, which after a save are the saved ones.
         DT.RejectChanges()
-        cmdCancelPersGridCahnges.Enabled = False
+        cmdCancelPersGridChanges.Enabled = False
         cmdSavePersGridChanges.Enabled = False
     End Sub
 

@@ -59,7 +59,7 @@ Partial Class BelegMan
         Me.mnuTextPersonaldatenverwaltung = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuBelegCancel = New System.Windows.Forms.ToolStripMenuItem()
-        Me.cmdCancelPersGridCahnges = New System.Windows.Forms.Button()
+        Me.cmdCancelPersGridChanges = New System.Windows.Forms.Button()
         Me.cmdSavePersGridChanges = New System.Windows.Forms.Button()
         Me.panMain = New System.Windows.Forms.Panel()
         Me.lblNoDataSource = New System.Windows.Forms.Label()
@@ -502,7 +502,7 @@ Partial Class BelegMan
         'panBeleg
         '
         Me.panBeleg.Controls.Add(Me.dgBeleg)
-        Me.panBeleg.Controls.Add(Me.cmdCancelPersGridCahnges)
+        Me.panBeleg.Controls.Add(Me.cmdCancelPersGridChanges)
         Me.panBeleg.Controls.Add(Me.cmdSavePersGridChanges)
         Me.panBeleg.Dock = System.Windows.Forms.DockStyle.Fill
         Me.panBeleg.Location = New System.Drawing.Point(0, 0)
@@ -666,20 +666,20 @@ Partial Class BelegMan
         Me.mnuBelegCancel.Size = New System.Drawing.Size(271, 22)
         Me.mnuBelegCancel.Text = "Abbrechen"
         '
-        'cmdCancelPersGridCahnges
+        'cmdCancelPersGridChanges
         '
-        Me.cmdCancelPersGridCahnges.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.cmdCancelPersGridCahnges.Enabled = False
-        Me.cmdCancelPersGridCahnges.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.cmdCancelPersGridCahnges.ImageKey = "delete"
-        Me.cmdCancelPersGridCahnges.ImageList = Me.imgButtons
-        Me.cmdCancelPersGridCahnges.Location = New System.Drawing.Point(466, 242)
-        Me.cmdCancelPersGridCahnges.Name = "cmdCancelPersGridCahnges"
-        Me.cmdCancelPersGridCahnges.Size = New System.Drawing.Size(78, 24)
-        Me.cmdCancelPersGridCahnges.TabIndex = 6
-        Me.cmdCancelPersGridCahnges.Text = "Verwerfen"
-        Me.cmdCancelPersGridCahnges.TextAlign = System.Drawing.ContentAlignment.MiddleRight
-        Me.cmdCancelPersGridCahnges.UseVisualStyleBackColor = True
+        Me.cmdCancelPersGridChanges.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cmdCancelPersGridChanges.Enabled = False
+        Me.cmdCancelPersGridChanges.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.cmdCancelPersGridChanges.ImageKey = "delete"
+        Me.cmdCancelPersGridChanges.ImageList = Me.imgButtons
+        Me.cmdCancelPersGridChanges.Location = New System.Drawing.Point(466, 242)
+        Me.cmdCancelPersGridChanges.Name = "cmdCancelPersGridChanges"
+        Me.cmdCancelPersGridChanges.Size = New System.Drawing.Size(78, 24)
+        Me.cmdCancelPersGridChanges.TabIndex = 6
+        Me.cmdCancelPersGridChanges.Text = "Verwerfen"
+        Me.cmdCancelPersGridChanges.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.cmdCancelPersGridChanges.UseVisualStyleBackColor = True
         '
         'cmdSavePersGridChanges
         '

@@ -223,8 +223,8 @@ Public Class MainScreenTests
         Assert.False(plugIn.cmdSavePersGridChanges.Enabled)
 
         TypeIntoCell(plugIn, 0, plugIn.colBemerkung, "Elternzeit")
-        Assert.True(plugIn.cmdCancelPersGridCahnges.Enabled)
-        plugIn.cmdCancelPersGridCahnges.PerformClick()
+        Assert.True(plugIn.cmdCancelPersGridChanges.Enabled)
+        plugIn.cmdCancelPersGridChanges.PerformClick()
         Assert.Equal({"Beispiel, Eva||Teamleitung||", "Muster, Max|Haushalt|Teamleitung||"}, GridRows(plugIn))
         Assert.Equal({"Beispiel, Eva||Teamleitung|", "Muster, Max|Haushalt|Teamleitung|"}, DbRows(ds))
     End Sub
