@@ -77,7 +77,7 @@ Partial Public Class BelegMan
             Dim query As String = "SELECT DISTINCT @field FROM T_FM_BELEGPERS WHERE @field is not null and len(@field)>0 and ABT_ID='" & AbtIDObjectDependend & "' AND VERSION_ID in (" & DVersIDs & ")"
             Dim dtUAbt As DataTable = m_dssql.RunQuery(query.Replace("@field", "UABTEILUNG"))
             Dim dtFunk As DataTable = m_dssql.RunQuery(query.Replace("@field", "FUNKTION"))
-            Dim dtnemerk As DataTable = m_dssql.RunQuery(query.Replace("@field", "BEMERKUNG"))
+            Dim dtBemerk As DataTable = m_dssql.RunQuery(query.Replace("@field", "BEMERKUNG"))
 
             mnuTextUAbt.DropDownItems.Clear()
             mnuTextFunktion.DropDownItems.Clear()
@@ -100,7 +100,7 @@ Partial Public Class BelegMan
                 mnuTextFunktion.DropDownItems.Add(R.Item(0))
             Next
 
-            For Each R As DataRow In dtnemerk.Rows
+            For Each R As DataRow In dtBemerk.Rows
                 mnuTextBemerkung.DropDownItems.Add(R.Item(0).ToString)
             Next
         Catch ex As Exception
@@ -185,9 +185,9 @@ Partial Public Class BelegMan
             If dgBeleg.SelectedRows.Count = 1 Then
                 Dim row_a As DataRow = DirectCast(dgBeleg.SelectedRows(0).DataBoundItem, DataRowView).Row
                 Dim pnr As String = row_a("PNR").ToString()
-                Dim dverwas As String = row_a("DVERNR").ToString()
+                Dim dvernr As String = row_a("DVERNR").ToString()
                 Dim ist_ausgetreten As String = row_a("IsAusgetreten").ToString()
-                PlugInManager.PluginSwitch.JumpToSpecificPersonInPersonaldatenverwaltungFromOutside(pnr, dverwas, ist_ausgetreten)
+                PlugInManager.PluginSwitch.JumpToSpecificPersonInPersonaldatenverwaltungFromOutside(pnr, dvernr, ist_ausgetreten)
             End If
         Catch ex As Exception
             ISH.LogHandler.ShowError(GetType(BelegMan), "Fehler beim switchen zu einer Person in Personaldatenverwaltung", ex)
