@@ -476,11 +476,11 @@ Partial Public Class BelegMan
             AddHandler m_tRepForm.UpdateReportDataSetEvent, AddressOf BelegDetail.UpdateReportDataSet
             AddHandler m_tRepForm.ReportNameChangedEvent, AddressOf SetVersParameter
 
-            Dim GrobVerstionTable As DataTable = FMVersionLayer.GetVersionsByBerIdAndRKVId(m_dssql, 1, m_DrawingLiegId, False)
-            If GrobVerstionTable IsNot Nothing AndAlso GrobVerstionTable.Rows.Count > 0 Then
+            Dim GrobVersionTable As DataTable = FMVersionLayer.GetVersionsByBerIdAndRKVId(m_dssql, 1, m_DrawingLiegId, False)
+            If GrobVersionTable IsNot Nothing AndAlso GrobVersionTable.Rows.Count > 0 Then
                 ' The selected version must still be in the freshly loaded list; otherwise no
                 ' report is opened.
-                Dim GVDV As New DataView(GrobVerstionTable, "ID=" & GVersID, "", DataViewRowState.CurrentRows)
+                Dim GVDV As New DataView(GrobVersionTable, "ID=" & GVersID, "", DataViewRowState.CurrentRows)
                 If GVDV.Count > 0 Then
                     Dim dVersSQL As String = SessionService.Get(SessionDVersSQL, "''")
                     If dVersSQL = String.Empty Then
