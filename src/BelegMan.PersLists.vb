@@ -64,19 +64,19 @@ Partial Public Class BelegMan
             Dim dr As DataRow = CType(dgrow.DataBoundItem, DataRowView).Row
 
             If dr.Item("APFREI") = False AndAlso Not dr.Item("PNR").ToString().Substring(0, 2) = "90" AndAlso InStr(CStr(dr.Item("BEL_DSTNRK")), "'" & dr.Item("IPA_DSTNRK").ToString().Trim() & "'") = 0 Then
-                Dim BeleghTmp As String = CStr(dr.Item("BEL_DSTNRK"))
+                Dim BelDstnrk As String = CStr(dr.Item("BEL_DSTNRK"))
 
-                If BeleghTmp <> String.Empty Then
-                    BeleghTmp = BeleghTmp.Split(","c)(0)
+                If BelDstnrk <> String.Empty Then
+                    BelDstnrk = BelDstnrk.Split(","c)(0)
                 End If
 
-                Dim BeleghTmp2 As String = dr.Item("BEL_DSTNRZK").ToString()
+                Dim BelDstnrzk As String = dr.Item("BEL_DSTNRZK").ToString()
 
-                If BeleghTmp2 <> String.Empty Then
-                    BeleghTmp2 = BeleghTmp2.Split(","c)(0)
+                If BelDstnrzk <> String.Empty Then
+                    BelDstnrzk = BelDstnrzk.Split(","c)(0)
                 End If
 
-                dr.Item("DSTNRZK_BE") = BeleghTmp.Trim & " / " & BeleghTmp2.Trim
+                dr.Item("DSTNRZK_BE") = BelDstnrk.Trim & " / " & BelDstnrzk.Trim
 
                 dr.Item("DSTNRZK_IPA") = dr.Item("FMS_DSTNRK") & " / " & dr.Item("FMS_DSTNRZK")
 
@@ -200,11 +200,11 @@ Partial Public Class BelegMan
 
             dgPersList.DataSource = dt
 
-            Dim ww As Boolean = (m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand)
+            Dim bAllowWrite As Boolean = (m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand)
 
             Dim dr2 As DataRow = dt.NewRow()
 
-            If ww Then
+            If bAllowWrite Then
                 dr2.Item("IDENT") = ZustMit
                 dt.Rows.InsertAt(dr2, 0)
 
@@ -216,7 +216,7 @@ Partial Public Class BelegMan
                 dr2 = dt.NewRow()
             End If
 
-            dr2.Item("IDENT") = "Anz. Mitarbeiter: " & (dt.Rows.Count - If(ww, 2, 0))
+            dr2.Item("IDENT") = "Anz. Mitarbeiter: " & (dt.Rows.Count - If(bAllowWrite, 2, 0))
 
             dt.Rows.InsertAt(dr2, 0)
 
@@ -231,15 +231,15 @@ Partial Public Class BelegMan
 
 
     Private Sub CorrectPersTree(ByVal ShowBold As Boolean)
-        Dim ww As Boolean = (m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand)
+        Dim bAllowWrite As Boolean = (m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand)
 
         For Each row As DataGridViewRow In dgPersList.Rows
             Dim dr As DataRow = CType(row.DataBoundItem, DataRowView).Row
 
             If ShowBold Then
-                If ww AndAlso row.Index < 3 Then
+                If bAllowWrite AndAlso row.Index < 3 Then
                     row.DefaultCellStyle.Font = New Font(row.InheritedStyle.Font, FontStyle.Bold)
-                ElseIf Not ww AndAlso row.Index = 0 Then
+                ElseIf Not bAllowWrite AndAlso row.Index = 0 Then
                     row.DefaultCellStyle.Font = New Font(row.InheritedStyle.Font, FontStyle.Bold)
                 End If
             End If
