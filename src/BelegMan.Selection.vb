@@ -426,14 +426,14 @@ Partial Public Class BelegMan
                     ' gives {"R1", "5"}. The object part must therefore hold no underscore,
                     ' and the second piece must parse as an integer.
                     Dim s As String() = rkv.Split("__".ToCharArray, StringSplitOptions.RemoveEmptyEntries)
-                    Dim rkvs2 As String = s(0)
+                    Dim rkvId As String = s(0)
                     Dim versionId As Integer = CInt(s(1))
                     ' Existing keys are overwritten and none are removed, so entries from
                     ' earlier selected versions stay in both dictionaries.
-                    If Not m_DVersions.ContainsKey(rkvs2) Then m_DVersions.Add(rkvs2, versionId)
-                    m_DVersions.Item(rkvs2) = versionId
-                    If Not m_SelectedDVersions.ContainsKey(rkvs2) Then m_SelectedDVersions.Add(rkvs2, versionId)
-                    m_SelectedDVersions.Item(rkvs2) = versionId
+                    If Not m_DVersions.ContainsKey(rkvId) Then m_DVersions.Add(rkvId, versionId)
+                    m_DVersions.Item(rkvId) = versionId
+                    If Not m_SelectedDVersions.ContainsKey(rkvId) Then m_SelectedDVersions.Add(rkvId, versionId)
+                    m_SelectedDVersions.Item(rkvId) = versionId
                 Next
             End If
         End If
