@@ -9,7 +9,7 @@ Module M_InfoPanel
     Const InfoPanelName As String = "Belegungsplanung"
 
     Dim m_InfoPanelUC As New ucBelegInfo
-    Dim m_InfoPanelInitiazed As Boolean = False
+    Dim m_InfoPanelInitialized As Boolean = False
 
 
     Public Sub RemoveInfoPanel(ByVal PlugInManager As TORTERIO.PlugInLib.PlugInManager)
@@ -36,15 +36,15 @@ Module M_InfoPanel
 
             End If
             If TORTERIO.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc IsNot Nothing AndAlso TORTERIO.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SelectedObjects IsNot Nothing Then
-                Dim ohs As ArrayList = TORTERIO.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SelectedObjects
-                If ohs IsNot Nothing AndAlso ohs.Count > 0 Then
+                Dim selObjects As ArrayList = TORTERIO.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SelectedObjects
+                If selObjects IsNot Nothing AndAlso selObjects.Count > 0 Then
 
                     Dim ids As New ArrayList
                     ' Reset before summing, because the total is shown on every row of the next
                     ' refresh.
                     m_SelectedArea = 0
 
-                    For Each element As TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGBase In ohs
+                    For Each element As TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGBase In selObjects
                         If ObjectKeyProvider.IsValidRKVID(element.RKVId) Then
                             ' Only objects with GewerkID 0 or 49 count towards the selection.
                             If element.GewerkID = 0 OrElse element.GewerkID = 49 Then
@@ -207,7 +207,7 @@ Module M_InfoPanel
     ''' </summary>
     Private Function GetRelatedVersionsOrActual(ByVal da As System.Data.Common.DbDataAdapter, ByVal SrcVersions As String, ByVal BerId As Integer, ByVal RKVId As String) As String
         Dim ids As String = ""
-        Dim relationTable As DataTable = GetVersionRealtionsDestinations(da, SrcVersions, BerId)
+        Dim relationTable As DataTable = GetVersionRelationsDestinations(da, SrcVersions, BerId)
         'get related versions
         If Not relationTable Is Nothing AndAlso relationTable.Rows.Count > 0 Then
             For Each rowx As DataRow In relationTable.Rows
@@ -236,7 +236,7 @@ Module M_InfoPanel
     ''' SrcVersions is inserted verbatim into the IN list. An empty BerIds leaves out the area
     ''' filter.
     ''' </summary>
-    Private Function GetVersionRealtionsDestinations(ByVal da As System.Data.Common.DbDataAdapter, ByVal SrcVersions As String, ByVal BerIds As String) As DataTable
+    Private Function GetVersionRelationsDestinations(ByVal da As System.Data.Common.DbDataAdapter, ByVal SrcVersions As String, ByVal BerIds As String) As DataTable
         Dim dt As DataTable = Nothing
         Try
             dt = New DataTable
