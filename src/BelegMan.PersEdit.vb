@@ -135,7 +135,7 @@ Partial Public Class BelegMan
                 'update the list of persons when manually ucMit is switched to a different DVers
                 AddHandler m_ucMit.UpdateList, AddressOf ucMitRequestUpdate
             Catch ex As Exception
-                MsgBox("Fehler beim Ermitteln der Mitarbeiterdaten!", 16 + 32, "Fehler...")
+                MsgBox("Fehler beim Ermitteln der Mitarbeiterdaten!", MsgBoxStyle.Critical Or MsgBoxStyle.Question, "Fehler...")
                 panBeleg.Visible = True
             End Try
         End If
@@ -232,9 +232,9 @@ Partial Public Class BelegMan
 
             cmdCancelPersGridChanges.Enabled = False
             cmdSavePersGridChanges.Enabled = False
-            MsgBox("Änderungen erfolgreich gespeichert!", 64, "Speichern...")
+            MsgBox("Änderungen erfolgreich gespeichert!", MsgBoxStyle.Information, "Speichern...")
         Catch ex As Exception
-            MsgBox("Fehler beim Speichern der Änderungen!", 16 + 32, "Speichern...")
+            MsgBox("Fehler beim Speichern der Änderungen!", MsgBoxStyle.Critical Or MsgBoxStyle.Question, "Speichern...")
         End Try
         m_dssql.CloseConnection()
     End Sub
@@ -291,7 +291,7 @@ Partial Public Class BelegMan
             ' Clears the person filter once the editor closes.
             dgvFilterPersTree.SetFiltertext = ""
         Catch ex As Exception
-            MsgBox("Fehler beim Schließen der Mitarbeiterbearbeitung!" & vbNewLine & ex.Message, 16 + 32, "Mitarbeiter...")
+            MsgBox("Fehler beim Schließen der Mitarbeiterbearbeitung!" & vbNewLine & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.Question, "Mitarbeiter...")
         End Try
     End Sub
 
@@ -342,7 +342,7 @@ Partial Public Class BelegMan
                                         bDelete = True
                                     End If
                                     If rdb.Item("RAUMNR") > 0 Then
-                                        If MsgBox("Die Person hat bereits einen Arbeitsplatz in einem anderen Raum. Wollen Sie diesen Arbeitsplatz löschen?", 32 + 4, "") = MsgBoxResult.Yes Then
+                                        If MsgBox("Die Person hat bereits einen Arbeitsplatz in einem anderen Raum. Wollen Sie diesen Arbeitsplatz löschen?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "") = MsgBoxResult.Yes Then
                                             bDelete = True
                                         End If
                                     End If
@@ -375,7 +375,7 @@ Partial Public Class BelegMan
                             End If
                         End If
                     Catch ex As Exception
-                        MsgBox("Fehler beim Ermitteln der Mitarbeiterdaten!", 16 + 32, "Fehler...")
+                        MsgBox("Fehler beim Ermitteln der Mitarbeiterdaten!", MsgBoxStyle.Critical Or MsgBoxStyle.Question, "Fehler...")
                         panBeleg.Visible = True
                     End Try
                     Me.ResumeLayout()
