@@ -47,7 +47,7 @@ Module M_InfoPanel
                     For Each element As TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGBase In selObjects
                         If ObjectKeyProvider.IsValidRKVID(element.RKVId) Then
                             ' Only objects with GewerkID 0 or 49 count towards the selection.
-                            If element.GewerkID = 0 OrElse element.GewerkID = 49 Then
+                            If element.GewerkID = 0 OrElse element.GewerkID = ObjectKeyProvider.GewerkIds.Raum Then
                                 ids.Add(element.RKVId)
                                 ' Each counted object must implement ISHGPolyLine, or the cast
                                 ' throws and the whole update stops.
