@@ -467,8 +467,7 @@ Partial Public Class BelegMan
             'Schnittstelle zum Berichtsgenerator
             Dim arFloors() As String = ObjectKeyProvider.GetFloorIds_FromROOMs_SQLIn().Split(","c)
             Dim arRKV() As String = ObjectKeyProvider.GetRKVIds_FromCurrentSel_SQLIn("NETTOFLAECHE").Split(","c)
-            Dim REPORTSPATH As String = PlugInManager.ReportsPath
-            m_tRepForm = New TORTERIO.BLL.DRARALIO.FReports(REPORTSPATH, "BELEG", arFloors, m_dssql.Connection, arRKV, DRARALIOSecurityProvider.CurrentUser.Name, TORTERIO.BLL.DRARALIO.ReportWindowStyle.Child)
+            m_tRepForm = New TORTERIO.BLL.DRARALIO.FReports(PlugInManager.ReportsPath, "BELEG", arFloors, m_dssql.Connection, arRKV, DRARALIOSecurityProvider.CurrentUser.Name, TORTERIO.BLL.DRARALIO.ReportWindowStyle.Child)
             AddHandler m_tRepForm.FormClosing, AddressOf ReportFormClosing
             AddHandler m_tRepForm.ArrangeReportWindows, AddressOf ArrangeReportWindows
             AddHandler m_tRepForm.MinimizeReportWindows, AddressOf MinimizeWindows

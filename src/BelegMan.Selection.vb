@@ -419,7 +419,7 @@ Partial Public Class BelegMan
             Dim VERSION_RKV_IDS As String = CType(Me.cmbDBelegVersion.SelectedItem, DataRowView).Item("VERSION_RKV_IDS").ToString
             Dim rkvs As String() = VERSION_RKV_IDS.Split(","c)
 
-            If VERSION_RKV_IDS.ToString <> String.Empty Then
+            If VERSION_RKV_IDS <> String.Empty Then
                 For Each rkv As String In rkvs
                     ' Splitting on "__".ToCharArray splits at every single underscore, and
                     ' RemoveEmptyEntries drops the empty piece between the two, so "R1__5"
