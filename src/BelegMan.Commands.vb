@@ -467,8 +467,7 @@ Partial Public Class BelegMan
             'Schnittstelle zum Berichtsgenerator
             Dim arFloors() As String = ObjectKeyProvider.GetFloorIds_FromROOMs_SQLIn().Split(","c)
             Dim arRKV() As String = ObjectKeyProvider.GetRKVIds_FromCurrentSel_SQLIn("NETTOFLAECHE").Split(","c)
-            Dim REPORTSPATH As String = PlugInManager.ReportsPath
-            m_tRepForm = New TORTERIO.BLL.DRARALIO.FReports(REPORTSPATH, "BELEG", arFloors, m_dssql.Connection, arRKV, DRARALIOSecurityProvider.CurrentUser.Name, TORTERIO.BLL.DRARALIO.ReportWindowStyle.Child)
+            m_tRepForm = New TORTERIO.BLL.DRARALIO.FReports(PlugInManager.ReportsPath, "BELEG", arFloors, m_dssql.Connection, arRKV, DRARALIOSecurityProvider.CurrentUser.Name, TORTERIO.BLL.DRARALIO.ReportWindowStyle.Child)
             AddHandler m_tRepForm.FormClosing, AddressOf ReportFormClosing
             AddHandler m_tRepForm.ArrangeReportWindows, AddressOf ArrangeReportWindows
             AddHandler m_tRepForm.MinimizeReportWindows, AddressOf MinimizeWindows
@@ -476,11 +475,11 @@ Partial Public Class BelegMan
             AddHandler m_tRepForm.UpdateReportDataSetEvent, AddressOf BelegDetail.UpdateReportDataSet
             AddHandler m_tRepForm.ReportNameChangedEvent, AddressOf SetVersParameter
 
-            Dim GrobVerstionTable As DataTable = FMVersionLayer.GetVersionsByBerIdAndRKVId(m_dssql, 1, m_DrawingLiegId, False)
-            If GrobVerstionTable IsNot Nothing AndAlso GrobVerstionTable.Rows.Count > 0 Then
+            Dim GrobVersionTable As DataTable = FMVersionLayer.GetVersionsByBerIdAndRKVId(m_dssql, 1, m_DrawingLiegId, False)
+            If GrobVersionTable IsNot Nothing AndAlso GrobVersionTable.Rows.Count > 0 Then
                 ' The selected version must still be in the freshly loaded list; otherwise no
                 ' report is opened.
-                Dim GVDV As New DataView(GrobVerstionTable, "ID=" & GVersID, "", DataViewRowState.CurrentRows)
+                Dim GVDV As New DataView(GrobVersionTable, "ID=" & GVersID, "", DataViewRowState.CurrentRows)
                 If GVDV.Count > 0 Then
                     Dim dVersSQL As String = SessionService.Get(SessionDVersSQL, "''")
                     If dVersSQL = String.Empty Then

@@ -77,7 +77,7 @@ Partial Public Class BelegMan
             Dim query As String = "SELECT DISTINCT @field FROM T_FM_BELEGPERS WHERE @field is not null and len(@field)>0 and ABT_ID='" & AbtIDObjectDependend & "' AND VERSION_ID in (" & DVersIDs & ")"
             Dim dtUAbt As DataTable = m_dssql.RunQuery(query.Replace("@field", "UABTEILUNG"))
             Dim dtFunk As DataTable = m_dssql.RunQuery(query.Replace("@field", "FUNKTION"))
-            Dim dtnemerk As DataTable = m_dssql.RunQuery(query.Replace("@field", "BEMERKUNG"))
+            Dim dtBemerk As DataTable = m_dssql.RunQuery(query.Replace("@field", "BEMERKUNG"))
 
             mnuTextUAbt.DropDownItems.Clear()
             mnuTextFunktion.DropDownItems.Clear()
@@ -100,7 +100,7 @@ Partial Public Class BelegMan
                 mnuTextFunktion.DropDownItems.Add(R.Item(0))
             Next
 
-            For Each R As DataRow In dtnemerk.Rows
+            For Each R As DataRow In dtBemerk.Rows
                 mnuTextBemerkung.DropDownItems.Add(R.Item(0).ToString)
             Next
         Catch ex As Exception
@@ -135,7 +135,7 @@ Partial Public Class BelegMan
                 'update the list of persons when manually ucMit is switched to a different DVers
                 AddHandler m_ucMit.UpdateList, AddressOf ucMitRequestUpdate
             Catch ex As Exception
-                MsgBox("Fehler beim Ermitteln der Mitarbeiterdaten!", 16 + 32, "Fehler...")
+                MsgBox("Fehler beim Ermitteln der Mitarbeiterdaten!", MsgBoxStyle.Critical Or MsgBoxStyle.Question, "Fehler...")
                 panBeleg.Visible = True
             End Try
         End If
@@ -185,9 +185,9 @@ Partial Public Class BelegMan
             If dgBeleg.SelectedRows.Count = 1 Then
                 Dim row_a As DataRow = DirectCast(dgBeleg.SelectedRows(0).DataBoundItem, DataRowView).Row
                 Dim pnr As String = row_a("PNR").ToString()
-                Dim dverwas As String = row_a("DVERNR").ToString()
+                Dim dvernr As String = row_a("DVERNR").ToString()
                 Dim ist_ausgetreten As String = row_a("IsAusgetreten").ToString()
-                PlugInManager.PluginSwitch.JumpToSpecificPersonInPersonaldatenverwaltungFromOutside(pnr, dverwas, ist_ausgetreten)
+                PlugInManager.PluginSwitch.JumpToSpecificPersonInPersonaldatenverwaltungFromOutside(pnr, dvernr, ist_ausgetreten)
             End If
         Catch ex As Exception
             ISH.LogHandler.ShowError(GetType(BelegMan), "Fehler beim switchen zu einer Person in Personaldatenverwaltung", ex)
@@ -199,7 +199,7 @@ Partial Public Class BelegMan
         ' While DVersIDs is "-1", the Save and Cancel buttons are left as they are.
         If DVersIDs = "-1" Then Return
         cmdSavePersGridChanges.Enabled = (m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand)
-        cmdCancelPersGridCahnges.Enabled = (m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand)
+        cmdCancelPersGridChanges.Enabled = (m_SecPolicyBest.AllowWrite And DVersBestand) Or (m_SecPolicyPlan.AllowWrite And Not DVersBestand)
     End Sub
 
     Private Sub cmdSavePersGridChanges_Click(sender As Object, e As EventArgs) Handles cmdSavePersGridChanges.Click
@@ -230,11 +230,11 @@ Partial Public Class BelegMan
             FillTextMenus()
             CorrectDetailTable()
 
-            cmdCancelPersGridCahnges.Enabled = False
+            cmdCancelPersGridChanges.Enabled = False
             cmdSavePersGridChanges.Enabled = False
-            MsgBox("Änderungen erfolgreich gespeichert!", 64, "Speichern...")
+            MsgBox("Änderungen erfolgreich gespeichert!", MsgBoxStyle.Information, "Speichern...")
         Catch ex As Exception
-            MsgBox("Fehler beim Speichern der Änderungen!", 16 + 32, "Speichern...")
+            MsgBox("Fehler beim Speichern der Änderungen!", MsgBoxStyle.Critical Or MsgBoxStyle.Question, "Speichern...")
         End Try
         m_dssql.CloseConnection()
     End Sub
@@ -250,11 +250,11 @@ Partial Public Class BelegMan
         cmd.Parameters.Add(p)
     End Sub
 
-    Private Sub cmdCancelPersGridCahnges_Click(sender As Object, e As EventArgs) Handles cmdCancelPersGridCahnges.Click
+    Private Sub cmdCancelPersGridChanges_Click(sender As Object, e As EventArgs) Handles cmdCancelPersGridChanges.Click
         Dim DT As DataTable = DirectCast(dgBeleg.DataSource, DataTable)
         ' Returns every row to its last accepted values, which after a save are the saved ones.
         DT.RejectChanges()
-        cmdCancelPersGridCahnges.Enabled = False
+        cmdCancelPersGridChanges.Enabled = False
         cmdSavePersGridChanges.Enabled = False
     End Sub
 
@@ -291,7 +291,7 @@ Partial Public Class BelegMan
             ' Clears the person filter once the editor closes.
             dgvFilterPersTree.SetFiltertext = ""
         Catch ex As Exception
-            MsgBox("Fehler beim Schließen der Mitarbeiterbearbeitung!" & vbNewLine & ex.Message, 16 + 32, "Mitarbeiter...")
+            MsgBox("Fehler beim Schließen der Mitarbeiterbearbeitung!" & vbNewLine & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.Question, "Mitarbeiter...")
         End Try
     End Sub
 
@@ -342,7 +342,7 @@ Partial Public Class BelegMan
                                         bDelete = True
                                     End If
                                     If rdb.Item("RAUMNR") > 0 Then
-                                        If MsgBox("Die Person hat bereits einen Arbeitsplatz in einem anderen Raum. Wollen Sie diesen Arbeitsplatz löschen?", 32 + 4, "") = MsgBoxResult.Yes Then
+                                        If MsgBox("Die Person hat bereits einen Arbeitsplatz in einem anderen Raum. Wollen Sie diesen Arbeitsplatz löschen?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "") = MsgBoxResult.Yes Then
                                             bDelete = True
                                         End If
                                     End If
@@ -375,7 +375,7 @@ Partial Public Class BelegMan
                             End If
                         End If
                     Catch ex As Exception
-                        MsgBox("Fehler beim Ermitteln der Mitarbeiterdaten!", 16 + 32, "Fehler...")
+                        MsgBox("Fehler beim Ermitteln der Mitarbeiterdaten!", MsgBoxStyle.Critical Or MsgBoxStyle.Question, "Fehler...")
                         panBeleg.Visible = True
                     End Try
                     Me.ResumeLayout()
