@@ -1106,8 +1106,8 @@ Namespace Belegungsmanagement
                     PlugInManager.PublishInformation(DataCollectorAdress, PNAP, gObj.RKVId, iPVals)
                 Next
 
-                For Each RaumnrUnDesk As String In raumNrDesks.Keys
-                    Dim drled As List(Of DataRow) = raumNrDesks(RaumnrUnDesk)
+                For Each raumNrDesk As String In raumNrDesks.Keys
+                    Dim deskRows As List(Of DataRow) = raumNrDesks(raumNrDesk)
 
 
                     Dim PropertyVals As New Dictionary(Of String, PropertyValue)
@@ -1116,16 +1116,16 @@ Namespace Belegungsmanagement
                     Dim PersonenFN As String = ""
                     Dim Klappen As String = ""
 
-                    PropertyVal = New PropertyValue("DBAPRaumNr", drled(0).Item("RAUMNR").ToString(), "Raum Nr.", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPRaumNr", deskRows(0).Item("RAUMNR").ToString(), "Raum Nr.", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                    PropertyVal = New PropertyValue("DBAPDesk", drled(0).Item("DESK").ToString(), "Desk", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPDesk", deskRows(0).Item("DESK").ToString(), "Desk", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                    PropertyVal = New PropertyValue("DBAPTSNR", drled(0).Item("TUERSNR").ToString(), "Türschildnummer", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPTSNR", deskRows(0).Item("TUERSNR").ToString(), "Türschildnummer", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                    For Each dr As DataRow In drled
+                    For Each dr As DataRow In deskRows
                         Dim PropertyValBeschart As String = String.Empty
 
                         '----> Eigenschaften für Personen
@@ -1210,13 +1210,13 @@ Namespace Belegungsmanagement
                     If PersonenFN.EndsWith(ControlChars.NewLine) Then PersonenFN = PersonenFN.Substring(0, PersonenFN.Length - 2)
 
                     '----> Version(en)
-                    PropertyVal = New PropertyValue("DBAPVersion", drled(0).Item("Version").ToString(), "Version", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPVersion", deskRows(0).Item("Version").ToString(), "Version", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                    PropertyVal = New PropertyValue("DBAPVersName", drled(0).Item("DVersName").ToString(), "Versionsname", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPVersName", deskRows(0).Item("DVersName").ToString(), "Versionsname", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                    PropertyVal = New PropertyValue("DBAPVersID", drled(0).Item("DVersID").ToString(), "Versions-Id", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPVersID", deskRows(0).Item("DVersID").ToString(), "Versions-Id", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
                     PropertyVal = New PropertyValue("DBAPPersonen", Personen, "Personen", "Arbeitsplatz",, GetType(String).FullName)
@@ -1228,15 +1228,15 @@ Namespace Belegungsmanagement
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
                     '----> Belegt Info für Arbeitsplatz
-                    PropertyVal = New PropertyValue("APBelegt", If(CBool(drled(0).Item("APFREI")), "Nein", "Ja"), "AP Belegt", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("APBelegt", If(CBool(deskRows(0).Item("APFREI")), "Nein", "Ja"), "AP Belegt", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
                     ' With an ap_rkv_id, the properties land on the desk object itself. Otherwise
                     ' they are published under the "RAUMNR-DESK" key.
-                    If Not IsDBNull(drled(0).Item("ap_rkv_id")) AndAlso Not drled(0).Item("ap_rkv_id").ToString = String.Empty Then
-                        PlugInManager.PublishInformation(DataCollectorAdress, PNAP, drled(0).Item("ap_rkv_id"), PropertyVals)
+                    If Not IsDBNull(deskRows(0).Item("ap_rkv_id")) AndAlso Not deskRows(0).Item("ap_rkv_id").ToString = String.Empty Then
+                        PlugInManager.PublishInformation(DataCollectorAdress, PNAP, deskRows(0).Item("ap_rkv_id"), PropertyVals)
                     Else
-                        PlugInManager.PublishInformation(DataCollectorAdress, PNAP, RaumnrUnDesk, PropertyVals)
+                        PlugInManager.PublishInformation(DataCollectorAdress, PNAP, raumNrDesk, PropertyVals)
                     End If
                 Next
 
