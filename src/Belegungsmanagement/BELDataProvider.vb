@@ -512,7 +512,7 @@ Namespace Belegungsmanagement
                 Dim FreierAP As String = "*** FREIER AP"
                 ' The short department properties are added only when this setting equals the
                 ' exact value compared below.
-                Dim Zalsavex As String = PropertyService.Get(Of String)("RKVView.Costumer", "")
+                Dim Customer As String = PropertyService.Get(Of String)("RKVView.Costumer", "")
 
                 m_Log.Debug("PublishInfoDetailBeleg Anzahl der Elemente:" & dt.Rows.Count)
 
@@ -646,7 +646,7 @@ Namespace Belegungsmanagement
                                 PropertyVal = New PropertyValue("DBAbteilungLang", tAbteilLang(0), "Abteilung Lang", "Detailbelegungsmanagement",, GetType(String).FullName)
                                 PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                                If Zalsavex = "ZALSAVEX" Then
+                                If Customer = "ZALSAVEX" Then
                                     Dim Abt As String = tAbteil(0)
 
                                     ' The short name is the text before the first "(", trimmed.
@@ -677,7 +677,7 @@ Namespace Belegungsmanagement
                                 PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
 
-                                AddAbteilungKurzProperty(Zalsavex, PropertyVals, Abteilungen)
+                                AddAbteilungKurzProperty(Customer, PropertyVals, Abteilungen)
 
                             End If
 
@@ -832,7 +832,7 @@ Namespace Belegungsmanagement
                         PropertyVal = New PropertyValue("DBAbteilung", etor.Current.Value, "Abteilung", "Detailbelegungsmanagement",, GetType(String).FullName)
                         PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                        If Zalsavex = "ZALSAVEX" Then
+                        If Customer = "ZALSAVEX" Then
                             Dim Abt As String = etor.Current.Value
                             Dim idx As Integer = Abt.IndexOf("(")
                             If (idx = -1) Then idx = etor.Current.Value.Length
@@ -862,7 +862,7 @@ Namespace Belegungsmanagement
                         PropertyVal = New PropertyValue("DBAbteilung", "**MB**", "Abteilung", "Detailbelegungsmanagement",, GetType(String).FullName)
                         PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                        AddAbteilungKurzProperty(Zalsavex, PropertyVals, Abteilungen)
+                        AddAbteilungKurzProperty(Customer, PropertyVals, Abteilungen)
 
                         Dim tAbteilLang(AbteilungenLang.Count - 1) As String
                         AbteilungenLang.Values.CopyTo(tAbteilLang, 0)
