@@ -1026,7 +1026,7 @@ Namespace Belegungsmanagement
                 ' Rows are grouped by "RAUMNR-DESK". For example, room 12 and desk "a" give the
                 ' key "12-a". Within a group, rows keep the query order, which is by name.
                 Dim raumNrDesks As New Dictionary(Of String, List(Of DataRow))
-                Dim tschildnummern As New HashSet(Of String)
+                Dim objKeys As New HashSet(Of String)
 
                 For Each dr As DataRow In dt.Rows
                     Dim raumNrDesk As String = dr("RAUMNR").ToString() & "-" & dr("DESK").ToString()
@@ -1041,9 +1041,9 @@ Namespace Belegungsmanagement
                         ' Door-sign lookup uses the first 10 characters of RAUM_ID. Ids shorter
                         ' than that are skipped.
                         If dr("RAUM_ID").ToString.Length >= 10 Then
-                            Dim tschildnummer As String = dr("RAUM_ID").ToString.Substring(0, 10)
-                            If Not tschildnummern.Contains(tschildnummer) Then
-                                tschildnummern.Add(tschildnummer)
+                            Dim objKey As String = dr("RAUM_ID").ToString.Substring(0, 10)
+                            If Not objKeys.Contains(objKey) Then
+                                objKeys.Add(objKey)
                             End If
                         End If
                     End If
@@ -1051,9 +1051,9 @@ Namespace Belegungsmanagement
 
                 Dim tschildNRs As New Dictionary(Of String, String)
 
-                If tschildnummern.Count > 0 Then
+                If objKeys.Count > 0 Then
                     ' Single quotes inside each prefix are doubled for the IN list.
-                    Dim Sql As String = "select rkv_id,tuersnr from qrr_raum where left(rkv_id,10) in ('" & Join(tschildnummern.Select(Function(t) t.Replace("'", "''")).ToArray, "','") & "')"
+                    Dim Sql As String = "select rkv_id,tuersnr from qrr_raum where left(rkv_id,10) in ('" & Join(objKeys.Select(Function(t) t.Replace("'", "''")).ToArray, "','") & "')"
                     Dim dtt As DataTable = m_ds.RunQuery(Sql)
                     For Each drT As DataRow In dtt.Rows
                         ' Add throws on a repeated rkv_id, and that aborts the whole desk publish
