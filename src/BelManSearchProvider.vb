@@ -291,16 +291,16 @@ Public Class BelManSearchProvider
             actFNAM = DBNull.Value
             actKlappe = DBNull.Value
             ' An unknown name, and also KLAPPE, leaves the count running against FNAM.
-            Dim searchString As String = "FNAM"
-            For Each ipa As ISearchParameter In Parameter
-                If ipa.Name = paramName Then
-                    Select Case ipa.Name
+            Dim searchColumn As String = "FNAM"
+            For Each objParam As ISearchParameter In Parameter
+                If objParam.Name = paramName Then
+                    Select Case objParam.Name
                         Case "PNR"
-                            searchString = "PNR"
+                            searchColumn = "PNR"
                         Case "FNAM"
-                            searchString = "FNAM"
+                            searchColumn = "FNAM"
                         Case "VNAM"
-                            searchString = "VNAM"
+                            searchColumn = "VNAM"
                         Case "KLAPPE"
                     End Select
                 End If
@@ -330,8 +330,8 @@ Public Class BelManSearchProvider
             ' @value filters.
             sql &= "( (db.PNR like @pnr or IsNull(@pnr,'x')='x') and (db.VNAM like @vnam or IsNull(@vnam,'x')='x') and (db.FNAM like @fnam or IsNull(@fnam,'x')='x')" & vbNewLine
             sql &= "and (tel.klappe like @klappe or IsNull(@klappe,'x')='x'))) as Search" & vbNewLine
-            ' searchString only ever holds PNR, VNAM or FNAM, never user input.
-            sql &= "where " & searchString & " like @value" & vbNewLine
+            ' searchColumn only ever holds PNR, VNAM or FNAM, never user input.
+            sql &= "where " & searchColumn & " like @value" & vbNewLine
 
             Dim param As New List(Of DbParameter)
             param.Add(m_ds.GetNewParameter("@pnr", actPNR))
