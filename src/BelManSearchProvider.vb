@@ -182,7 +182,7 @@ Public Class BelManSearchProvider
                         RKVElement = New RKVElement("Gehe zu Raum (" & dr.Item("Tuersnr") & ")", CType(dr.Item("raum_id"), String), RKVElementType.Element)
                         RKVElementList.Add(RKVElement)
 
-                        RKVElement = New RKVElement("Gehe zu Arbeitsplatz (" & dr.Item("ap_rkvid").ToString & ")", CType(dr.Item("ap_rkvid").ToString, String), RKVElementType.Element)
+                        RKVElement = New RKVElement("Gehe zu Arbeitsplatz (" & dr.Item("ap_rkvid").ToString & ")", dr.Item("ap_rkvid").ToString, RKVElementType.Element)
                         RKVElementList.Add(RKVElement)
                     End If
                     Dim resultEntry As SearchResultEntryForDataRow
@@ -217,8 +217,7 @@ Public Class BelManSearchProvider
         Dim matchedKeyValuePair As KeyValuePair(Of String, String()) = Nothing
         Dim highestMatchCount As Integer = 0
         For Each keyValuePair As KeyValuePair(Of String, String()) In searchPattern
-            Dim fieldSearchPatterns As String() = keyValuePair.Value
-            For Each fieldSearchPattern As String In fieldSearchPatterns
+            For Each fieldSearchPattern As String In keyValuePair.Value
                 If searchString Like fieldSearchPattern Then
                     Dim matchCount As Integer = GetValueCount(keyValuePair.Key, searchString, Parameters)
                     ' While every count so far is 0, each matching field replaces the previous
