@@ -1098,20 +1098,20 @@ Public Class Beleg_AP_ScriptIconHandler
 
     Dim tBounds As RectangleF = icon.GetBounds
 
-    Dim tOverlaldRect As New ISHRectangle(icon.X, icon.Y, 0.0, 0.0)
+    Dim tOverlaidRect As New ISHRectangle(icon.X, icon.Y, 0.0, 0.0)
 
     If tBounds <> RectangleF.Empty Then
 
-      tOverlaldRect.Left -= tBounds.Width / 2.0F
-      tOverlaldRect.Bottom -= tBounds.Height / 2.0F
+      tOverlaidRect.Left -= tBounds.Width / 2.0F
+      tOverlaidRect.Bottom -= tBounds.Height / 2.0F
 
-      tOverlaldRect.Right = tOverlaldRect.Left + tBounds.Width
-      tOverlaldRect.Top = tOverlaldRect.Bottom + tBounds.Height
+      tOverlaidRect.Right = tOverlaidRect.Left + tBounds.Width
+      tOverlaidRect.Top = tOverlaidRect.Bottom + tBounds.Height
 
     End If
 
 
-    Dim IntersectList As List(Of ISHPoint) = Math.IntersectionAreaWithArea(area, tOverlaldRect.ToPointArray)
+    Dim IntersectList As List(Of ISHPoint) = Math.IntersectionAreaWithArea(area, tOverlaidRect.ToPointArray)
 
     Return IntersectList IsNot Nothing AndAlso IntersectList.Count > 0
 
