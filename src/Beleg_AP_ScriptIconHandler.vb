@@ -928,8 +928,8 @@ Public Class Beleg_AP_ScriptIconHandler
       ' between loop passes: 100 for other script icons and 20 for polylines.
       Dim MaxDist As Integer = 100
 
-      Dim SourceIsPolyline As Boolean = (icon.Document.SnapMode And ISHGDocument.SnapModes.SnapTo_FG_Line) = ISHGDocument.SnapModes.SnapTo_FG_Line
-      Dim SourceIsScriptIcon As Boolean = (icon.Document.SnapMode And ISHGDocument.SnapModes.SnapTo_TreeSymbol) = ISHGDocument.SnapModes.SnapTo_TreeSymbol
+      Dim SnapToPolyline As Boolean = (icon.Document.SnapMode And ISHGDocument.SnapModes.SnapTo_FG_Line) = ISHGDocument.SnapModes.SnapTo_FG_Line
+      Dim SnapToScriptIcon As Boolean = (icon.Document.SnapMode And ISHGDocument.SnapModes.SnapTo_TreeSymbol) = ISHGDocument.SnapModes.SnapTo_TreeSymbol
 
       ' Closes the outline by repeating the first point so the edge from the last corner back to
       ' the first is also tested.
@@ -946,7 +946,7 @@ Public Class Beleg_AP_ScriptIconHandler
         Dim TargetExtendsList As List(Of PointF) = Nothing
 
         'ScriptIcon
-        If SourceIsScriptIcon AndAlso tGraphObject.GraphObjectType = ISH2DEngine.GraphObjectType.gtScriptIcon AndAlso Not tGraphObject.Name = icon.Name Then
+        If SnapToScriptIcon AndAlso tGraphObject.GraphObjectType = ISH2DEngine.GraphObjectType.gtScriptIcon AndAlso Not tGraphObject.Name = icon.Name Then
 
           TargetGraphObject = tGraphObject
 
@@ -959,7 +959,7 @@ Public Class Beleg_AP_ScriptIconHandler
           End If
 
           MaxDist = 100
-        ElseIf SourceIsPolyline AndAlso tGraphObject.GraphObjectType = ISH2DEngine.GraphObjectType.gtPolyline AndAlso tGraphObject.GewerkID = 49 Then
+        ElseIf SnapToPolyline AndAlso tGraphObject.GraphObjectType = ISH2DEngine.GraphObjectType.gtPolyline AndAlso tGraphObject.GewerkID = 49 Then
 
           TargetGraphObject = tGraphObject
 
