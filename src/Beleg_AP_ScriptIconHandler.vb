@@ -1270,7 +1270,7 @@ Public Class Beleg_AP_ScriptIconHandler
 
     Dim tSnapPoint As ISHPoint = point
 
-    Dim tSnapList As SnapResult = Nothing
+    Dim tSnapResult As SnapResult = Nothing
 
 
     If icon?.Tag IsNot Nothing Then
@@ -1281,24 +1281,24 @@ Public Class Beleg_AP_ScriptIconHandler
 
         If (doc.SnapMode And ISHGDocument.SnapModes.SnapTo_FG_Line) = ISHGDocument.SnapModes.SnapTo_FG_Line OrElse (doc.SnapMode And ISHGDocument.SnapModes.SnapTo_TreeSymbol) = ISHGDocument.SnapModes.SnapTo_TreeSymbol Then
 
-          tSnapList = GetSnapObjects(doc.Graph, icon, tTagData.PaletteItemInstance)
+          tSnapResult = GetSnapObjects(doc.Graph, icon, tTagData.PaletteItemInstance)
 
         End If
 
-        If tSnapList IsNot Nothing Then
+        If tSnapResult IsNot Nothing Then
 
           ' Turns the symbol to align with the target edge only if the user is not rotating it at
           ' that moment. Without this check the snap turn would fight the user's own rotation.
           If icon.InRotate = False Then
 
-            Dim tDiffAngle As Double = tSnapList.TargetDiffAngle
+            Dim tDiffAngle As Double = tSnapResult.TargetDiffAngle
 
             icon.RotateDelta(Math.RadToDegree(tDiffAngle))
 
           End If
 
           Dim SourcePoint As PointF = doc.TransformPoint(point)
-          Dim TargetPoint As PointF = tSnapList.GetTargetPoint(doc.Graph, SourcePoint)
+          Dim TargetPoint As PointF = tSnapResult.GetTargetPoint(doc.Graph, SourcePoint)
 
           ' Per GetTargetPoint, a point with X <= 0 means no snap target was found, and the point
           ' is left as is.
