@@ -488,9 +488,7 @@ Public Class Beleg_AP_ScriptIconHandler
           tScriptIcon.Rotation += tRow("ROTATION")
 
           'Layer erzeugen
-          Dim tLayer As ISHLayer = GetLayer(xmlDoc, MyBase.Name)
-
-          tScriptIcon.LayerName = tLayer.Name
+          tScriptIcon.LayerName = GetLayer(xmlDoc, MyBase.Name).Name
 
 
           'Themen Knoten anlegen
@@ -830,8 +828,7 @@ Public Class Beleg_AP_ScriptIconHandler
             paletteItemInstance.Document = icon.Document
             If palItem.Attributes IsNot Nothing Then
               For Each attr As ISHGAttribute In palItem.Attributes
-                Dim AttrCopy = attr.Copy
-                paletteItemInstance.Attributes.Add(AttrCopy)
+                paletteItemInstance.Attributes.Add(attr.Copy)
               Next
             End If
           Else
@@ -1192,9 +1189,7 @@ Public Class Beleg_AP_ScriptIconHandler
       Dim w As Single = icon.Document.TransformDist2d(New Point(0, 0), New Point(tmpRectF.Width, 0)).X
       Dim h As Single = icon.Document.TransformDist2d(New Point(0, 0), New Point(0, tmpRectF.Height)).Y
 
-      Dim retRectF As New RectangleF(icon.X - w / 2.0F, icon.Y - h / 2.0F, w, h)
-
-      Return retRectF
+      Return New RectangleF(icon.X - w / 2.0F, icon.Y - h / 2.0F, w, h)
 
     End If
 
@@ -1291,9 +1286,7 @@ Public Class Beleg_AP_ScriptIconHandler
           ' that moment. Without this check the snap turn would fight the user's own rotation.
           If icon.InRotate = False Then
 
-            Dim tDiffAngle As Double = tSnapResult.TargetDiffAngle
-
-            icon.RotateDelta(Math.RadToDegree(tDiffAngle))
+            icon.RotateDelta(Math.RadToDegree(tSnapResult.TargetDiffAngle))
 
           End If
 
