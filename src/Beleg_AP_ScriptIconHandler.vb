@@ -473,7 +473,7 @@ Public Class Beleg_AP_ScriptIconHandler
           tScriptIcon.SetGripPointVisible(True)
 
           'GewerkID und Raumn sind nötig um richtig positioniert zu werden
-          tScriptIcon.GewerkID = 196
+          tScriptIcon.GewerkID = BLL.Common.ObjectKeyProvider.GewerkIds.Arbeitsplatz
 
           tScriptIcon.RKVId = tRow("RAUMNUMMER").ToString & "-" & tRow("TISCHNUMMER").ToString
 
@@ -956,7 +956,7 @@ Public Class Beleg_AP_ScriptIconHandler
           End If
 
           MaxDist = 100
-        ElseIf SnapToPolyline AndAlso tGraphObject.GraphObjectType = ISH2DEngine.GraphObjectType.gtPolyline AndAlso tGraphObject.GewerkID = 49 Then
+        ElseIf SnapToPolyline AndAlso tGraphObject.GraphObjectType = ISH2DEngine.GraphObjectType.gtPolyline AndAlso tGraphObject.GewerkID = BLL.Common.ObjectKeyProvider.GewerkIds.Raum Then
 
           TargetGraphObject = tGraphObject
 
@@ -1408,7 +1408,7 @@ Public Class Beleg_AP_ScriptIconHandler
 
       Dim IsAbort As Boolean = False
 
-      If ucRaumZuwML.IsPointInRkvID(CurrentXMLDoc, tTagData.Row("RKVIDRAUM").ToString, newPoint, 49) Then
+      If ucRaumZuwML.IsPointInRkvID(CurrentXMLDoc, tTagData.Row("RKVIDRAUM").ToString, newPoint, BLL.Common.ObjectKeyProvider.GewerkIds.Raum) Then
 
         BLL.FMBelegungLayer.UpdateAPPosition(m_ds, tTagData.PosUid, newPoint.X, newPoint.Y)
 
