@@ -182,7 +182,7 @@ Public Class BelManSearchProvider
                         RKVElement = New RKVElement("Gehe zu Raum (" & dr.Item("Tuersnr") & ")", CType(dr.Item("raum_id"), String), RKVElementType.Element)
                         RKVElementList.Add(RKVElement)
 
-                        RKVElement = New RKVElement("Gehe zu Arbeitsplatz (" & dr.Item("ap_rkvid").ToString & ")", CType(dr.Item("ap_rkvid").ToString, String), RKVElementType.Element)
+                        RKVElement = New RKVElement("Gehe zu Arbeitsplatz (" & dr.Item("ap_rkvid").ToString & ")", dr.Item("ap_rkvid").ToString, RKVElementType.Element)
                         RKVElementList.Add(RKVElement)
                     End If
                     Dim resultEntry As SearchResultEntryForDataRow
@@ -217,8 +217,7 @@ Public Class BelManSearchProvider
         Dim matchedKeyValuePair As KeyValuePair(Of String, String()) = Nothing
         Dim highestMatchCount As Integer = 0
         For Each keyValuePair As KeyValuePair(Of String, String()) In searchPattern
-            Dim fieldSearchPatterns As String() = keyValuePair.Value
-            For Each fieldSearchPattern As String In fieldSearchPatterns
+            For Each fieldSearchPattern As String In keyValuePair.Value
                 If searchString Like fieldSearchPattern Then
                     Dim matchCount As Integer = GetValueCount(keyValuePair.Key, searchString, Parameters)
                     ' While every count so far is 0, each matching field replaces the previous
@@ -291,16 +290,16 @@ Public Class BelManSearchProvider
             actFNAM = DBNull.Value
             actKlappe = DBNull.Value
             ' An unknown name, and also KLAPPE, leaves the count running against FNAM.
-            Dim searchString As String = "FNAM"
-            For Each ipa As ISearchParameter In Parameter
-                If ipa.Name = paramName Then
-                    Select Case ipa.Name
+            Dim searchColumn As String = "FNAM"
+            For Each objParam As ISearchParameter In Parameter
+                If objParam.Name = paramName Then
+                    Select Case objParam.Name
                         Case "PNR"
-                            searchString = "PNR"
+                            searchColumn = "PNR"
                         Case "FNAM"
-                            searchString = "FNAM"
+                            searchColumn = "FNAM"
                         Case "VNAM"
-                            searchString = "VNAM"
+                            searchColumn = "VNAM"
                         Case "KLAPPE"
                     End Select
                 End If
@@ -330,8 +329,8 @@ Public Class BelManSearchProvider
             ' @value filters.
             sql &= "( (db.PNR like @pnr or IsNull(@pnr,'x')='x') and (db.VNAM like @vnam or IsNull(@vnam,'x')='x') and (db.FNAM like @fnam or IsNull(@fnam,'x')='x')" & vbNewLine
             sql &= "and (tel.klappe like @klappe or IsNull(@klappe,'x')='x'))) as Search" & vbNewLine
-            ' searchString only ever holds PNR, VNAM or FNAM, never user input.
-            sql &= "where " & searchString & " like @value" & vbNewLine
+            ' searchColumn only ever holds PNR, VNAM or FNAM, never user input.
+            sql &= "where " & searchColumn & " like @value" & vbNewLine
 
             Dim param As New List(Of DbParameter)
             param.Add(m_ds.GetNewParameter("@pnr", actPNR))

@@ -473,7 +473,7 @@ Public Class Beleg_AP_ScriptIconHandler
           tScriptIcon.SetGripPointVisible(True)
 
           'GewerkID und Raumn sind nötig um richtig positioniert zu werden
-          tScriptIcon.GewerkID = 196
+          tScriptIcon.GewerkID = BLL.Common.ObjectKeyProvider.GewerkIds.Arbeitsplatz
 
           tScriptIcon.RKVId = tRow("RAUMNUMMER").ToString & "-" & tRow("TISCHNUMMER").ToString
 
@@ -481,16 +481,14 @@ Public Class Beleg_AP_ScriptIconHandler
 
             ' Subtracts the viewport rotation before adding the stored ROTATION, so the stored
             ' angle is measured against the sheet rather than the rotated view.
-            tScriptIcon.Rotation = -Math.RadToDegree(DirectCast(xmlDoc.ViewPort.Item(1), ISHAcadViewport).Rotation)
+            tScriptIcon.Rotation = -Math.RadToDegree(xmlDoc.ViewPort.Item(1).Rotation)
 
           End If
 
           tScriptIcon.Rotation += tRow("ROTATION")
 
           'Layer erzeugen
-          Dim tLayer As ISHLayer = GetLayer(xmlDoc, MyBase.Name)
-
-          tScriptIcon.LayerName = tLayer.Name
+          tScriptIcon.LayerName = GetLayer(xmlDoc, MyBase.Name).Name
 
 
           'Themen Knoten anlegen
@@ -821,7 +819,7 @@ Public Class Beleg_AP_ScriptIconHandler
           ' the palette item's scale times the icon's scale.
           If d.PaletteItemInstance Is Nothing Then
 
-            Dim palItem As ISHGGroupInstance = DirectCast(d.PaletteItem.Item, ISHGGroupInstance)
+            Dim palItem As ISHGGroupInstance = d.PaletteItem.Item
             d.PaletteItemInstance = New ISHGGroupInstance(Guid.NewGuid.ToString, palItem.BlockName, icon)
             paletteItemInstance = DirectCast(d.PaletteItemInstance, ISHGGroupInstance)
             paletteItemInstance.ScaleX = palItem.ScaleX * icon.ScaleX
@@ -830,8 +828,7 @@ Public Class Beleg_AP_ScriptIconHandler
             paletteItemInstance.Document = icon.Document
             If palItem.Attributes IsNot Nothing Then
               For Each attr As ISHGAttribute In palItem.Attributes
-                Dim AttrCopy = attr.Copy
-                paletteItemInstance.Attributes.Add(AttrCopy)
+                paletteItemInstance.Attributes.Add(attr.Copy)
               Next
             End If
           Else
@@ -928,8 +925,8 @@ Public Class Beleg_AP_ScriptIconHandler
       ' between loop passes: 100 for other script icons and 20 for polylines.
       Dim MaxDist As Integer = 100
 
-      Dim SourceIsPolyline As Boolean = (icon.Document.SnapMode And ISHGDocument.SnapModes.SnapTo_FG_Line) = ISHGDocument.SnapModes.SnapTo_FG_Line
-      Dim SourceIsScriptIcon As Boolean = (icon.Document.SnapMode And ISHGDocument.SnapModes.SnapTo_TreeSymbol) = ISHGDocument.SnapModes.SnapTo_TreeSymbol
+      Dim SnapToPolyline As Boolean = (icon.Document.SnapMode And ISHGDocument.SnapModes.SnapTo_FG_Line) = ISHGDocument.SnapModes.SnapTo_FG_Line
+      Dim SnapToScriptIcon As Boolean = (icon.Document.SnapMode And ISHGDocument.SnapModes.SnapTo_TreeSymbol) = ISHGDocument.SnapModes.SnapTo_TreeSymbol
 
       ' Closes the outline by repeating the first point so the edge from the last corner back to
       ' the first is also tested.
@@ -946,7 +943,7 @@ Public Class Beleg_AP_ScriptIconHandler
         Dim TargetExtendsList As List(Of PointF) = Nothing
 
         'ScriptIcon
-        If SourceIsScriptIcon AndAlso tGraphObject.GraphObjectType = ISH2DEngine.GraphObjectType.gtScriptIcon AndAlso Not tGraphObject.Name = icon.Name Then
+        If SnapToScriptIcon AndAlso tGraphObject.GraphObjectType = ISH2DEngine.GraphObjectType.gtScriptIcon AndAlso Not tGraphObject.Name = icon.Name Then
 
           TargetGraphObject = tGraphObject
 
@@ -959,7 +956,7 @@ Public Class Beleg_AP_ScriptIconHandler
           End If
 
           MaxDist = 100
-        ElseIf SourceIsPolyline AndAlso tGraphObject.GraphObjectType = ISH2DEngine.GraphObjectType.gtPolyline AndAlso tGraphObject.GewerkID = 49 Then
+        ElseIf SnapToPolyline AndAlso tGraphObject.GraphObjectType = ISH2DEngine.GraphObjectType.gtPolyline AndAlso tGraphObject.GewerkID = BLL.Common.ObjectKeyProvider.GewerkIds.Raum Then
 
           TargetGraphObject = tGraphObject
 
@@ -1098,20 +1095,20 @@ Public Class Beleg_AP_ScriptIconHandler
 
     Dim tBounds As RectangleF = icon.GetBounds
 
-    Dim tOverlaldRect As New ISHRectangle(icon.X, icon.Y, 0.0, 0.0)
+    Dim tOverlaidRect As New ISHRectangle(icon.X, icon.Y, 0.0, 0.0)
 
     If tBounds <> RectangleF.Empty Then
 
-      tOverlaldRect.Left -= tBounds.Width / 2.0F
-      tOverlaldRect.Bottom -= tBounds.Height / 2.0F
+      tOverlaidRect.Left -= tBounds.Width / 2.0F
+      tOverlaidRect.Bottom -= tBounds.Height / 2.0F
 
-      tOverlaldRect.Right = tOverlaldRect.Left + tBounds.Width
-      tOverlaldRect.Top = tOverlaldRect.Bottom + tBounds.Height
+      tOverlaidRect.Right = tOverlaidRect.Left + tBounds.Width
+      tOverlaidRect.Top = tOverlaidRect.Bottom + tBounds.Height
 
     End If
 
 
-    Dim IntersectList As List(Of ISHPoint) = Math.IntersectionAreaWithArea(area, tOverlaldRect.ToPointArray)
+    Dim IntersectList As List(Of ISHPoint) = Math.IntersectionAreaWithArea(area, tOverlaidRect.ToPointArray)
 
     Return IntersectList IsNot Nothing AndAlso IntersectList.Count > 0
 
@@ -1192,9 +1189,7 @@ Public Class Beleg_AP_ScriptIconHandler
       Dim w As Single = icon.Document.TransformDist2d(New Point(0, 0), New Point(tmpRectF.Width, 0)).X
       Dim h As Single = icon.Document.TransformDist2d(New Point(0, 0), New Point(0, tmpRectF.Height)).Y
 
-      Dim retRectF As New RectangleF(icon.X - w / 2.0F, icon.Y - h / 2.0F, w, h)
-
-      Return retRectF
+      Return New RectangleF(icon.X - w / 2.0F, icon.Y - h / 2.0F, w, h)
 
     End If
 
@@ -1270,7 +1265,7 @@ Public Class Beleg_AP_ScriptIconHandler
 
     Dim tSnapPoint As ISHPoint = point
 
-    Dim tSnapList As SnapResult = Nothing
+    Dim tSnapResult As SnapResult = Nothing
 
 
     If icon?.Tag IsNot Nothing Then
@@ -1281,24 +1276,22 @@ Public Class Beleg_AP_ScriptIconHandler
 
         If (doc.SnapMode And ISHGDocument.SnapModes.SnapTo_FG_Line) = ISHGDocument.SnapModes.SnapTo_FG_Line OrElse (doc.SnapMode And ISHGDocument.SnapModes.SnapTo_TreeSymbol) = ISHGDocument.SnapModes.SnapTo_TreeSymbol Then
 
-          tSnapList = GetSnapObjects(doc.Graph, icon, tTagData.PaletteItemInstance)
+          tSnapResult = GetSnapObjects(doc.Graph, icon, tTagData.PaletteItemInstance)
 
         End If
 
-        If tSnapList IsNot Nothing Then
+        If tSnapResult IsNot Nothing Then
 
           ' Turns the symbol to align with the target edge only if the user is not rotating it at
           ' that moment. Without this check the snap turn would fight the user's own rotation.
           If icon.InRotate = False Then
 
-            Dim tDiffAngle As Double = tSnapList.TargetDiffAngle
-
-            icon.RotateDelta(Math.RadToDegree(tDiffAngle))
+            icon.RotateDelta(Math.RadToDegree(tSnapResult.TargetDiffAngle))
 
           End If
 
           Dim SourcePoint As PointF = doc.TransformPoint(point)
-          Dim TargetPoint As PointF = tSnapList.GetTargetPoint(doc.Graph, SourcePoint)
+          Dim TargetPoint As PointF = tSnapResult.GetTargetPoint(doc.Graph, SourcePoint)
 
           ' Per GetTargetPoint, a point with X <= 0 means no snap target was found, and the point
           ' is left as is.
@@ -1415,7 +1408,7 @@ Public Class Beleg_AP_ScriptIconHandler
 
       Dim IsAbort As Boolean = False
 
-      If ucRaumZuwML.IsPointInRkvID(CurrentXMLDoc, tTagData.Row("RKVIDRAUM").ToString, newPoint, 49) Then
+      If ucRaumZuwML.IsPointInRkvID(CurrentXMLDoc, tTagData.Row("RKVIDRAUM").ToString, newPoint, BLL.Common.ObjectKeyProvider.GewerkIds.Raum) Then
 
         BLL.FMBelegungLayer.UpdateAPPosition(m_ds, tTagData.PosUid, newPoint.X, newPoint.Y)
 

@@ -512,7 +512,7 @@ Namespace Belegungsmanagement
                 Dim FreierAP As String = "*** FREIER AP"
                 ' The short department properties are added only when this setting equals the
                 ' exact value compared below.
-                Dim Zalsavex As String = PropertyService.Get(Of String)("RKVView.Costumer", "")
+                Dim Customer As String = PropertyService.Get(Of String)("RKVView.Costumer", "")
 
                 m_Log.Debug("PublishInfoDetailBeleg Anzahl der Elemente:" & dt.Rows.Count)
 
@@ -646,7 +646,7 @@ Namespace Belegungsmanagement
                                 PropertyVal = New PropertyValue("DBAbteilungLang", tAbteilLang(0), "Abteilung Lang", "Detailbelegungsmanagement",, GetType(String).FullName)
                                 PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                                If Zalsavex = "ZALSAVEX" Then
+                                If Customer = "ZALSAVEX" Then
                                     Dim Abt As String = tAbteil(0)
 
                                     ' The short name is the text before the first "(", trimmed.
@@ -677,7 +677,7 @@ Namespace Belegungsmanagement
                                 PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
 
-                                AddAbteilungKurzProperty(Zalsavex, PropertyVals, Abteilungen)
+                                AddAbteilungKurzProperty(Customer, PropertyVals, Abteilungen)
 
                             End If
 
@@ -832,7 +832,7 @@ Namespace Belegungsmanagement
                         PropertyVal = New PropertyValue("DBAbteilung", etor.Current.Value, "Abteilung", "Detailbelegungsmanagement",, GetType(String).FullName)
                         PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                        If Zalsavex = "ZALSAVEX" Then
+                        If Customer = "ZALSAVEX" Then
                             Dim Abt As String = etor.Current.Value
                             Dim idx As Integer = Abt.IndexOf("(")
                             If (idx = -1) Then idx = etor.Current.Value.Length
@@ -862,7 +862,7 @@ Namespace Belegungsmanagement
                         PropertyVal = New PropertyValue("DBAbteilung", "**MB**", "Abteilung", "Detailbelegungsmanagement",, GetType(String).FullName)
                         PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                        AddAbteilungKurzProperty(Zalsavex, PropertyVals, Abteilungen)
+                        AddAbteilungKurzProperty(Customer, PropertyVals, Abteilungen)
 
                         Dim tAbteilLang(AbteilungenLang.Count - 1) As String
                         AbteilungenLang.Values.CopyTo(tAbteilLang, 0)
@@ -1026,7 +1026,7 @@ Namespace Belegungsmanagement
                 ' Rows are grouped by "RAUMNR-DESK". For example, room 12 and desk "a" give the
                 ' key "12-a". Within a group, rows keep the query order, which is by name.
                 Dim raumNrDesks As New Dictionary(Of String, List(Of DataRow))
-                Dim tschildnummern As New HashSet(Of String)
+                Dim objKeys As New HashSet(Of String)
 
                 For Each dr As DataRow In dt.Rows
                     Dim raumNrDesk As String = dr("RAUMNR").ToString() & "-" & dr("DESK").ToString()
@@ -1041,9 +1041,9 @@ Namespace Belegungsmanagement
                         ' Door-sign lookup uses the first 10 characters of RAUM_ID. Ids shorter
                         ' than that are skipped.
                         If dr("RAUM_ID").ToString.Length >= 10 Then
-                            Dim tschildnummer As String = dr("RAUM_ID").ToString.Substring(0, 10)
-                            If Not tschildnummern.Contains(tschildnummer) Then
-                                tschildnummern.Add(tschildnummer)
+                            Dim objKey As String = dr("RAUM_ID").ToString.Substring(0, 10)
+                            If Not objKeys.Contains(objKey) Then
+                                objKeys.Add(objKey)
                             End If
                         End If
                     End If
@@ -1051,9 +1051,9 @@ Namespace Belegungsmanagement
 
                 Dim tschildNRs As New Dictionary(Of String, String)
 
-                If tschildnummern.Count > 0 Then
+                If objKeys.Count > 0 Then
                     ' Single quotes inside each prefix are doubled for the IN list.
-                    Dim Sql As String = "select rkv_id,tuersnr from qrr_raum where left(rkv_id,10) in ('" & Join(tschildnummern.Select(Function(t) t.Replace("'", "''")).ToArray, "','") & "')"
+                    Dim Sql As String = "select rkv_id,tuersnr from qrr_raum where left(rkv_id,10) in ('" & Join(objKeys.Select(Function(t) t.Replace("'", "''")).ToArray, "','") & "')"
                     Dim dtt As DataTable = m_ds.RunQuery(Sql)
                     For Each drT As DataRow In dtt.Rows
                         ' Add throws on a repeated rkv_id, and that aborts the whole desk publish
@@ -1106,8 +1106,8 @@ Namespace Belegungsmanagement
                     PlugInManager.PublishInformation(DataCollectorAdress, PNAP, gObj.RKVId, iPVals)
                 Next
 
-                For Each RaumnrUnDesk As String In raumNrDesks.Keys
-                    Dim drled As List(Of DataRow) = raumNrDesks(RaumnrUnDesk)
+                For Each raumNrDesk As String In raumNrDesks.Keys
+                    Dim deskRows As List(Of DataRow) = raumNrDesks(raumNrDesk)
 
 
                     Dim PropertyVals As New Dictionary(Of String, PropertyValue)
@@ -1116,16 +1116,16 @@ Namespace Belegungsmanagement
                     Dim PersonenFN As String = ""
                     Dim Klappen As String = ""
 
-                    PropertyVal = New PropertyValue("DBAPRaumNr", drled(0).Item("RAUMNR").ToString(), "Raum Nr.", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPRaumNr", deskRows(0).Item("RAUMNR").ToString(), "Raum Nr.", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                    PropertyVal = New PropertyValue("DBAPDesk", drled(0).Item("DESK").ToString(), "Desk", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPDesk", deskRows(0).Item("DESK").ToString(), "Desk", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                    PropertyVal = New PropertyValue("DBAPTSNR", drled(0).Item("TUERSNR").ToString(), "Türschildnummer", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPTSNR", deskRows(0).Item("TUERSNR").ToString(), "Türschildnummer", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                    For Each dr As DataRow In drled
+                    For Each dr As DataRow In deskRows
                         Dim PropertyValBeschart As String = String.Empty
 
                         '----> Eigenschaften für Personen
@@ -1210,13 +1210,13 @@ Namespace Belegungsmanagement
                     If PersonenFN.EndsWith(ControlChars.NewLine) Then PersonenFN = PersonenFN.Substring(0, PersonenFN.Length - 2)
 
                     '----> Version(en)
-                    PropertyVal = New PropertyValue("DBAPVersion", drled(0).Item("Version").ToString(), "Version", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPVersion", deskRows(0).Item("Version").ToString(), "Version", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                    PropertyVal = New PropertyValue("DBAPVersName", drled(0).Item("DVersName").ToString(), "Versionsname", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPVersName", deskRows(0).Item("DVersName").ToString(), "Versionsname", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
-                    PropertyVal = New PropertyValue("DBAPVersID", drled(0).Item("DVersID").ToString(), "Versions-Id", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("DBAPVersID", deskRows(0).Item("DVersID").ToString(), "Versions-Id", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
                     PropertyVal = New PropertyValue("DBAPPersonen", Personen, "Personen", "Arbeitsplatz",, GetType(String).FullName)
@@ -1228,15 +1228,15 @@ Namespace Belegungsmanagement
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
                     '----> Belegt Info für Arbeitsplatz
-                    PropertyVal = New PropertyValue("APBelegt", If(CBool(drled(0).Item("APFREI")), "Nein", "Ja"), "AP Belegt", "Arbeitsplatz",, GetType(String).FullName)
+                    PropertyVal = New PropertyValue("APBelegt", If(CBool(deskRows(0).Item("APFREI")), "Nein", "Ja"), "AP Belegt", "Arbeitsplatz",, GetType(String).FullName)
                     PropertyVals.Add(PropertyVal.Name, PropertyVal)
 
                     ' With an ap_rkv_id, the properties land on the desk object itself. Otherwise
                     ' they are published under the "RAUMNR-DESK" key.
-                    If Not IsDBNull(drled(0).Item("ap_rkv_id")) AndAlso Not drled(0).Item("ap_rkv_id").ToString = String.Empty Then
-                        PlugInManager.PublishInformation(DataCollectorAdress, PNAP, drled(0).Item("ap_rkv_id"), PropertyVals)
+                    If Not IsDBNull(deskRows(0).Item("ap_rkv_id")) AndAlso Not deskRows(0).Item("ap_rkv_id").ToString = String.Empty Then
+                        PlugInManager.PublishInformation(DataCollectorAdress, PNAP, deskRows(0).Item("ap_rkv_id"), PropertyVals)
                     Else
-                        PlugInManager.PublishInformation(DataCollectorAdress, PNAP, RaumnrUnDesk, PropertyVals)
+                        PlugInManager.PublishInformation(DataCollectorAdress, PNAP, raumNrDesk, PropertyVals)
                     End If
                 Next
 
