@@ -44,18 +44,18 @@ Partial Public Class ucRaumZuwML
                 Dim pnr = rowContainer.Item("SRC_PNR")
                 Dim DVERNR = rowContainer.Item("SRC_DVERNR")
                 Dim abtid = rowContainer.Item("SRC_ABTID")
-                Dim desid As String = ""
+                Dim destAbtId As String = ""
                 Dim rkvID = row.Item("RKV_ID")
                 ' This finds the department with the same name as the source department under the
                 ' first ten characters of the target row's RKV_ID.
                 Dim statement As String = "select ID from T_FM_ABTEILUNG where NAME = (select NAME from T_FM_ABTEILUNG where ID=" & abtid & ") and RKV_ID = '" & rkvID.ToString _
                         .Substring(0, 10).Replace("'", "''") & "'"
 
-                desid = CType(m_dsixfms.GetValue(statement, "ID"), String)
+                destAbtId = CType(m_dsixfms.GetValue(statement, "ID"), String)
                 ' If no department matches, the staff member keeps the source department ID. A
                 ' Nothing result also compares equal to "" here.
-                If desid = "" Then
-                    desid = abtid
+                If destAbtId = "" Then
+                    destAbtId = abtid
                 End If
 
                 Dim ROW_ID = row.Item("ROW_ID")
@@ -70,7 +70,7 @@ Partial Public Class ucRaumZuwML
                 m_ui.AddDataParameter("DEST_ROW_ID", ROW_ID)
                 m_ui.AddDataParameter("DEST_DVERNR", DVERNR)
                 m_ui.AddDataParameter("DEST_PNR", pnr)
-                m_ui.AddDataParameter("DEST_ABTID", desid)
+                m_ui.AddDataParameter("DEST_ABTID", destAbtId)
                 m_ui.AddDataParameter("DEST_RAUMNR", row("RAUMNR"))
                 m_ui.AddDataParameter("DEST_DESK", row("DESK"))
                 m_ui.AddDataParameter("DEST_RKV_ID", row("RKV_ID"))
@@ -79,7 +79,7 @@ Partial Public Class ucRaumZuwML
                 ' The container row is updated first and the workstation row second. Both lists
                 ' are then reloaded so the moved entry leaves the container list.
                 m_ui.PerformUpdate()
-                APUpdateRowWithPNR(m_dsixfms, pnr, DVERNR, desid, ROW_ID, CHUID)
+                APUpdateRowWithPNR(m_dsixfms, pnr, DVERNR, destAbtId, ROW_ID, CHUID)
                 Me.FillRaumList()
                 Me.FillRaumContainerList()
             End If
@@ -124,7 +124,7 @@ Partial Public Class ucRaumZuwML
                             XMLDocument.XMLDoc.CurrentXMLDoc.SuspendAE()
                             XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SuspendAE()
 
-                            If RegisterDrawindCommandHandler() Then
+                            If RegisterDrawingCommandHandler() Then
                                 ' m_AddingNew limits OnCommandCommitAbort to point commands
                                 ' started by this button.
                                 m_AddingNew = True
@@ -187,7 +187,7 @@ Partial Public Class ucRaumZuwML
         End Try
     End Sub
 
-    Private Function RegisterDrawindCommandHandler() As Boolean
+    Private Function RegisterDrawingCommandHandler() As Boolean
         If XMLDocument.XMLDoc.CurrentXMLDoc?.GraphDoc IsNot Nothing Then
             Dim doc = XMLDoc.CurrentXMLDoc.GraphDoc
             ' The handler is registered once per key, so repeated clicks do not attach it again.

@@ -9,17 +9,17 @@ Partial Public Class ucRaumZuwML
 
     Private Sub GroupUngroupGrid()
         ' Raumzusammenführung 
-        Dim lastRauNR As Integer = -1
+        Dim lastRaumNR As Integer = -1
         For Each r As System.Windows.Forms.DataGridViewRow In dgRaum.Rows
             If chkHideGroup.Checked Then
                 ' Only consecutive rows are compared, so the grouping relies on rows of one room
                 ' being adjacent.
-                If CType(r.DataBoundItem, DataRowView).Item("RAUMNR") = lastRauNR Then
+                If CType(r.DataBoundItem, DataRowView).Item("RAUMNR") = lastRaumNR Then
                     ' Repeated rooms get a plain text cell, so only the first row of a room keeps
                     ' the combo box.
                     r.Cells("colRaumNr") = New DataGridViewTextBoxCell
                 End If
-                lastRauNR = CType(r.DataBoundItem, DataRowView).Item("RAUMNR")
+                lastRaumNR = CType(r.DataBoundItem, DataRowView).Item("RAUMNR")
             Else
                 ' Ungrouping puts the combo cell back and resets text colours to black.
                 r.Cells(colRaumNR.Name) = colRaumNR.CellTemplate.Clone

@@ -38,8 +38,8 @@ Partial Public Class ucRaumZuwML
 #Region "KeyDown Event"
     Private Sub dgRaum_KeyDown(sender As Object, e As KeyEventArgs) Handles dgRaum.KeyDown
         ' Ctrl+G repeats the last column search, continuing after the selected row.
-        If e.KeyCode = Keys.G AndAlso e.Control AndAlso m_LastSerchColumnIndex >= 0 Then
-            SearchInColumn(m_LastSerchColumnIndex, m_LastSearchText)
+        If e.KeyCode = Keys.G AndAlso e.Control AndAlso m_LastSearchColumnIndex >= 0 Then
+            SearchInColumn(m_LastSearchColumnIndex, m_LastSearchText)
         End If
     End Sub
 
@@ -65,7 +65,7 @@ Partial Public Class ucRaumZuwML
     Private Sub SearchInColumn(ColIndex As Integer, Pattern As String)
         ' The pattern is stored before searching, so Ctrl+G repeats it even after a search that
         ' found nothing.
-        m_LastSerchColumnIndex = ColIndex
+        m_LastSearchColumnIndex = ColIndex
         m_LastSearchText = Pattern
         Dim possibleRowIndexes As New HashSet(Of Integer)
         Dim selIdx As Integer = If((Me.dgRaum.SelectedRows.Count > 0), Me.dgRaum.SelectedRows(0).Index, -1)

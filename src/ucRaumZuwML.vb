@@ -97,7 +97,7 @@ Partial Public Class ucRaumZuwML
     Public Event UpdateList As IucRaumZuw.UpdateListEventHandler Implements IucRaumZuw.UpdateList
 
     Private m_LastSearchText As String
-    Private m_LastSerchColumnIndex As Integer
+    Private m_LastSearchColumnIndex As Integer
     Private m_AddingNew As Boolean
     Private m_CommandCommitHandlerKey As String = Guid.NewGuid.ToString
 
