@@ -711,9 +711,9 @@ Module M_Shared
 
 		params(0) = ds.GetNewParameter("@rowid", rowid)
 
-		Dim db_row As DataTable = ds.RunQuery(sql, params)
-		If Not db_row Is Nothing AndAlso db_row.Rows.Count > 0 Then
-			dr = db_row.Rows(0)
+		Dim dt As DataTable = ds.RunQuery(sql, params)
+		If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
+			dr = dt.Rows(0)
 			Return APCheckRoomIsDeskSharing(ds, CType(dr("RAUMNR"), Integer), CType(dr("DESK"), Integer), CType(dr("VERSION_ID"), Integer))
 		Else
 			Return False
