@@ -117,8 +117,8 @@ Partial Public Class ucRaumZuwML
             ' aborts every action in this block.
             Dim roomnr As String = CStr(DirectCast(ContextMenu.Tag, DataRow)("RaumNr"))
             Dim deskNumber As String = CStr(DirectCast(ContextMenu.Tag, DataRow)("DESK"))
-            ' The current user's ID is what gets passed as elemAbtId to APAppendEmptyDesks.
-            Dim elemAbtId = TORTERIO.PlugInLib.PlugInManager.Instance.SecurityProvider.CurrentUser.ID
+            ' The current user's ID is what gets passed as UID to APAppendEmptyDesks.
+            Dim currentUserID = TORTERIO.PlugInLib.PlugInManager.Instance.SecurityProvider.CurrentUser.ID
 
             Select Case e.ClickedItem.Name
 
@@ -290,7 +290,7 @@ Partial Public Class ucRaumZuwML
                     'Arbeitsplatz anlegen.
                     If M_Shared.APCheckRoomNOTIsFull(m_dsixfms, RoomData.RaumNr, RoomData.VersionId) Then
                         ' CInt requires the room number to be numeric.
-                        M_Shared.APAppendEmptyDesks(m_dsixfms, CInt(roomnr), RoomData.AbtId, RoomData.RKV_ID, RoomData.VersionId, elemAbtId)
+                        M_Shared.APAppendEmptyDesks(m_dsixfms, CInt(roomnr), RoomData.AbtId, RoomData.RKV_ID, RoomData.VersionId, currentUserID)
                         OpenKstZuweisung(m_dsixfms, RoomData.VersionId, CStr(RoomData.RaumNr))
                     Else
                         MsgBox("Die Kapazität von diesem Raum ist leider ausgeschöpft! Der zusätzliche Arbeitsplatz konnte nicht angelegt werden.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Arbeitsplatz anlegen...")
@@ -299,14 +299,14 @@ Partial Public Class ucRaumZuwML
                 ' check used by APPENDDESK.
                 Case "APPENDDESKSHARING"
                     'Arbeitsplatz anlegen.
-                    M_Shared.APAppendEmptyDesks(m_dsixfms, CInt(roomnr), CInt(deskNumber), RoomData.AbtId, RoomData.RKV_ID, RoomData.VersionId, elemAbtId)
+                    M_Shared.APAppendEmptyDesks(m_dsixfms, CInt(roomnr), CInt(deskNumber), RoomData.AbtId, RoomData.RKV_ID, RoomData.VersionId, currentUserID)
                     OpenKstZuweisung(m_dsixfms, RoomData.VersionId, CStr(RoomData.RaumNr))
                 Case "CHANGEDDESK"
-                    Dim str1 = InputBox("Neue Desk Nummer:")
-                    If str1 <> String.Empty Then
+                    Dim newDeskNumber = InputBox("Neue Desk Nummer:")
+                    If newDeskNumber <> String.Empty Then
                         Dim checkdeskNumber As UInteger
 
-                        If UInteger.TryParse(str1, checkdeskNumber) AndAlso checkdeskNumber > 0 Then
+                        If UInteger.TryParse(newDeskNumber, checkdeskNumber) AndAlso checkdeskNumber > 0 Then
                             ' The new number must not already exist for this row's room, or
                             ' nothing is changed.
                             If FMBelegungLayer.ExistsDeskNumber(m_dsixfms, RoomData.RowId, CInt(checkdeskNumber)) Then

@@ -111,7 +111,7 @@ Partial Public Class ucRaumZuwML
             Dim rkvid As String = e.Row.Item("RKV_ID").ToString
             Dim verid As String = e.Row.Item("VERSION_ID").ToString
             Dim rwid As String = e.Row.Item("ROW_ID").ToString
-            Dim oldBem = e.Row.Item("BEMERKUNG")
+            Dim newBem = e.Row.Item("BEMERKUNG")
             Dim strSQL As String = ""
             'Wird auch bei Klick auf neue Zeile ausgeführt
             If e.Action = DataRowAction.Change Then
@@ -170,7 +170,7 @@ Partial Public Class ucRaumZuwML
             If e.Action = DataRowAction.Change Then
                 If e.Row.Item("BEMERKUNG", DataRowVersion.Current).ToString <> e.Row.Item("BEMERKUNG", DataRowVersion.Original).ToString Then
                     strSQL = "UPDATE T_FM_BELEGPERS SET BEMERKUNG=@bem WHERE ROW_ID=@rowid"
-                    m_dsixfms.ExcecuteNonQuery(strSQL, m_dsixfms.GetNewParameter("@bem", oldBem), m_dsixfms.GetNewParameter("@rowid", rwid))
+                    m_dsixfms.ExcecuteNonQuery(strSQL, m_dsixfms.GetNewParameter("@bem", newBem), m_dsixfms.GetNewParameter("@rowid", rwid))
                     ' The saved remark becomes the original, so a later edit back to the loaded text is saved too.
                     e.Row.AcceptChanges()
                 End If

@@ -39,7 +39,7 @@ Partial Public Class ucRaumZuwML
                 'validations
                 If TypeOf rowId Is Int32 Then
                     ' KOPF_NEU wins over KOPF when it is set.
-                    Dim KopfId As Int32 = If(Not IsDBNull(drv("KOPF_NEU")), drv("KOPF_NEU"), drv("KOPF"))
+                    Dim Kopf As Int32 = If(Not IsDBNull(drv("KOPF_NEU")), drv("KOPF_NEU"), drv("KOPF"))
                     Dim RaumTyp As Int32 = drv("ID")
 
 
@@ -75,7 +75,7 @@ Partial Public Class ucRaumZuwML
                                     End If
                                     ' Desks are created only for a room that got a positive id.
                                     If roomId > 0 Then
-                                        If Not M_Shared.APCreateEmptyDesks(m_dsixfms, roomId, m_AbtId, ObjektRkvId, NewVersionId, KopfId, ChangerUserID) Then
+                                        If Not M_Shared.APCreateEmptyDesks(m_dsixfms, roomId, m_AbtId, ObjektRkvId, NewVersionId, Kopf, ChangerUserID) Then
                                             MsgBox("Fehler beim anlegen der neuen Arbeitzplätze!", MsgBoxStyle.Critical, "Arbeitzplätze anlegen...")
                                         Else
                                             MsgBox("Arbeitsplätze wurden erfolgreich angelegt!", MsgBoxStyle.Information, "Arbeitsplätze anlegen...")
@@ -372,18 +372,18 @@ Partial Public Class ucRaumZuwML
             Dim dg As Windows.Forms.DataGridView = dgRaumContainer
 
             'Namensplatz aus dem Container drag und dropen
-            Dim RowIndex As DataGridView.HitTestInfo = dg.HitTest(e.X, e.Y)
+            Dim hit As DataGridView.HitTestInfo = dg.HitTest(e.X, e.Y)
 
-            If RowIndex.RowIndex >= 0 Then
-                If RowIndex.ColumnIndex >= 0 Then
+            If hit.RowIndex >= 0 Then
+                If hit.ColumnIndex >= 0 Then
 
-                    Dim dt As DataGridViewColumn = dg.Columns(RowIndex.ColumnIndex)
+                    Dim col As DataGridViewColumn = dg.Columns(hit.ColumnIndex)
 
-                    If dt.Name = colDelete.Name Then
+                    If col.Name = colDelete.Name Then
                         ' This is a soft delete: DELETED_DATE and change fields are set and the
                         ' row is kept.
                         If (CType(MsgBox("Möchten Sie die gewählte Person löschen?", MsgBoxStyle.YesNo + MsgBoxStyle.Information), MsgBoxResult)) = MsgBoxResult.Yes Then
-                            Dim row As DataRow = CType(CType(dg.Rows(RowIndex.RowIndex).DataBoundItem, DataRowView).Row, DataRow)
+                            Dim row As DataRow = CType(CType(dg.Rows(hit.RowIndex).DataBoundItem, DataRowView).Row, DataRow)
 
                             Dim im As InsertUpateManager = New InsertUpateManager(m_dsixfms, "T_FM_BELEGPERS_UMZC")
                             im.AddDataParameter("CHUID", PlugInManager.Instance.SecurityProvider.CurrentUser.ID.ToString)
@@ -395,7 +395,7 @@ Partial Public Class ucRaumZuwML
                         End If
                     Else
 
-                        Dim dr As DataRow = CType(CType(dg.Rows(RowIndex.RowIndex).DataBoundItem, DataRowView).Row, DataRow)
+                        Dim dr As DataRow = CType(CType(dg.Rows(hit.RowIndex).DataBoundItem, DataRowView).Row, DataRow)
 
                         'Drag and Drop
                         m_doDragDropContainer = dr

@@ -154,17 +154,17 @@ Partial Public Class ucRaumZuwML
                 Dim newAbt As String = APGetAbtName(m_dsixfms, fAbt.SelectedAbt)
 
                 If newAbt <> String.Empty Then
-                    Dim vRoomNr As Integer
+                    Dim vRowId As Integer
                     Dim vRKVID As String
                     Dim newAbtId As Integer
                     'Für jeden gewählten Raum durchlaufen 
-                    For Each vRoomNr In rows.Keys
-                        vRKVID = rows.Item(vRoomNr).Item("RKV_ID").ToString()
+                    For Each vRowId In rows.Keys
+                        vRKVID = rows.Item(vRowId).Item("RKV_ID").ToString()
                         newAbtId = APGetAbtIDByRKVIdAndName(m_dsixfms, newAbt, vRKVID)
                         ' A room whose object has no department of that name is skipped with a
                         ' message. The other rooms are still changed.
                         If newAbtId > 0 Then
-                            APChangeAbt(m_dsixfms, vRoomNr, newAbtId)
+                            APChangeAbt(m_dsixfms, vRowId, newAbtId)
                         Else
                             MsgBox(String.Format("Zu dieser Abteilung ({0}) konnte keine Id im Objekt ({1}) gefunden werden!", _
                                                  newAbt, vRKVID), MsgBoxStyle.Exclamation)
