@@ -382,8 +382,8 @@ Partial Public Class ucRaumZuwML
                     If col.Name = colDelete.Name Then
                         ' This is a soft delete: DELETED_DATE and change fields are set and the
                         ' row is kept.
-                        If (CType(MsgBox("Möchten Sie die gewählte Person löschen?", MsgBoxStyle.YesNo + MsgBoxStyle.Information), MsgBoxResult)) = MsgBoxResult.Yes Then
-                            Dim row As DataRow = CType(CType(dg.Rows(hit.RowIndex).DataBoundItem, DataRowView).Row, DataRow)
+                        If (MsgBox("Möchten Sie die gewählte Person löschen?", MsgBoxStyle.YesNo + MsgBoxStyle.Information)) = MsgBoxResult.Yes Then
+                            Dim row As DataRow = CType(dg.Rows(hit.RowIndex).DataBoundItem, DataRowView).Row
 
                             Dim im As InsertUpateManager = New InsertUpateManager(m_dsixfms, "T_FM_BELEGPERS_UMZC")
                             im.AddDataParameter("CHUID", PlugInManager.Instance.SecurityProvider.CurrentUser.ID.ToString)
@@ -395,7 +395,7 @@ Partial Public Class ucRaumZuwML
                         End If
                     Else
 
-                        Dim dr As DataRow = CType(CType(dg.Rows(hit.RowIndex).DataBoundItem, DataRowView).Row, DataRow)
+                        Dim dr As DataRow = CType(dg.Rows(hit.RowIndex).DataBoundItem, DataRowView).Row
 
                         'Drag and Drop
                         m_doDragDropContainer = dr

@@ -266,7 +266,7 @@ Partial Public Class ucRaumZuwML
                 If gb.GewerkID = 49 Then
                     'Zuweisungsfunktion
                     If bRKVFound Then
-                        If Not CBool(m_RKVIds.Contains(sRKV_ID)) Then
+                        If Not m_RKVIds.Contains(sRKV_ID) Then
                             tMnu.Items.Add("Aktuell ausgew. Raum ist im falschem Objekt").Enabled = False
                         Else
                             Dim sRoomName As String = FMRKVLayer.GetRoomName(m_dsixfms, gb.RKVId, True, "Kein Raum gefunden")
@@ -286,7 +286,7 @@ Partial Public Class ucRaumZuwML
                 ElseIf gb.GewerkID = 196 Then
                     'Zuweisungsfunktion
                     If bRKVFound Then
-                        If Not CBool(m_RKVIds.Contains(sRKV_ID)) Then
+                        If Not m_RKVIds.Contains(sRKV_ID) Then
                             tMnu.Items.Add("Aktuell ausgew. Arbeitsplatz ist im falschem Objekt").Enabled = False
                         Else
                             tMnu.Items.Add("Aktuell ausgew. Arbeitsplatz zuweisen (" & gb.RKVId & ")").Name = "AP_ADD"

@@ -891,7 +891,7 @@ Module M_Shared
 			Next
 			Return result
 		Catch ex As Exception
-			Return CBool(False)
+			Return False
 		End Try
 	End Function
 
