@@ -538,10 +538,9 @@ Module M_Shared
 	''' </summary>
 	Public Sub APUpdateRowWithPNR(ByVal ds As TORTERIODataSource, ByVal newPNR As String, ByVal newDVNR As Integer, abtid As Integer, ByVal rowId As Integer, ByVal uid As Integer)
 
-		Dim people As DataTable = FMPerson.GetPersonByPNR(ds, newPNR, newDVNR)
 		' With no matching person, Rows(0) throws and the error reaches the caller. With several
 		' matches, the first one is used.
-		Dim person As DataRow = people.Rows(0)
+		Dim person As DataRow = FMPerson.GetPersonByPNR(ds, newPNR, newDVNR).Rows(0)
 
 		Dim iu As TORTERIO.BLL.InsertUpateManager = New TORTERIO.BLL.InsertUpateManager(ds, "T_FM_BELEGPERS")
 
@@ -691,8 +690,7 @@ Module M_Shared
 
 			params(0) = ds.GetNewParameter("@rnr", RaumNr)
 			params(1) = ds.GetNewParameter("@versid", Version)
-			Dim offen As Integer = CType(ds.GetValue(sql, params), Integer)
-			Return offen < kopf
+			Return CType(ds.GetValue(sql, params), Integer) < kopf
 		Catch ex As Exception
 			' Any error reports the room as full.
 			Return False
@@ -822,7 +820,6 @@ Module M_Shared
 	''' Prüft ob die PNR in den angegebenen Versionen verwendet wird
 	''' </summary>
 	Public Function APIsPNRUsed(ByVal ds As TORTERIODataSource, ByVal PNR As String, ByVal DVERNR As String, ByVal LiegId As String, ByVal VersIdSQLIn As String) As Boolean
-		Dim sql As String
 		Dim result As Object
 		Dim conState As ConnectionState = ds.Connection.State
 		Try
@@ -831,9 +828,8 @@ Module M_Shared
 
 			Dim versParams As New System.Collections.Generic.List(Of System.Data.Common.DbParameter)
 			' The version ids end up as bound parameters, not as literal text.
-			sql = "SELECT PNR FROM T_FM_BELEGPERS WHERE PNR=@pnr AND DVERNR=@dvernr AND VERSION_ID IN (" & BuildVersionInList(ds, VersIdSQLIn, versParams) & ")"
+			cmd.CommandText = "SELECT PNR FROM T_FM_BELEGPERS WHERE PNR=@pnr AND DVERNR=@dvernr AND VERSION_ID IN (" & BuildVersionInList(ds, VersIdSQLIn, versParams) & ")"
 
-			cmd.CommandText = sql
 			cmd.Parameters.Add(ds.GetNewParameter("pnr", If(PNR, String.Empty)))
 			cmd.Parameters.Add(ds.GetNewParameter("dvernr", If(DVERNR, String.Empty)))
 			For Each p As System.Data.Common.DbParameter In versParams
