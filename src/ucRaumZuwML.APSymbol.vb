@@ -192,8 +192,7 @@ Partial Public Class ucRaumZuwML
             Dim doc = XMLDoc.CurrentXMLDoc.GraphDoc
             ' The handler is registered once per key, so repeated clicks do not attach it again.
             If Not doc.ExistEventHandler(m_CommandCommitHandlerKey) Then
-                Dim ca As CommandCommitAbort = New CommandCommitAbort(AddressOf OnCommandCommitAbort)
-                doc.AddEventHandler(m_CommandCommitHandlerKey, ca)
+                doc.AddEventHandler(m_CommandCommitHandlerKey, New CommandCommitAbort(AddressOf OnCommandCommitAbort))
             End If
             Return True
         End If

@@ -201,8 +201,7 @@ Partial Public Class ucRaumZuwML
             'Neues View Erzeugen
             Dim dv As DataView = m_dtRaumContainerList.DefaultView
             'Sortierung setzen
-            Dim strSort As String = "SRC_RAUMNR,Ident"
-            dv.Sort = strSort
+            dv.Sort = "SRC_RAUMNR,Ident"
 
             Tools.DataGridViewServiceProvider.Fill(dgRaumContainer, dv)
             m_dsixfms.CloseConnection()
@@ -308,9 +307,8 @@ Partial Public Class ucRaumZuwML
             'Neues View Erzeugen
             Dim dv As DataView = m_dtRaumList.DefaultView
             'Sortierung setzen
-            Dim strSort As String = ISH.PropertyService.Get(Of String)("RKVView.BelegMan.RaumListSort", "objekt_name,tuersnr_sort")
             ' The sort order is configurable and defaults to object name, then door number.
-            dv.Sort = strSort
+            dv.Sort = ISH.PropertyService.Get(Of String)("RKVView.BelegMan.RaumListSort", "objekt_name,tuersnr_sort")
 
             Tools.DataGridViewServiceProvider.Fill(dgRaum, dv)
             If chkHideGroup.Checked Then
@@ -333,8 +331,7 @@ Partial Public Class ucRaumZuwML
             Next
 
             Dim dversSQL As String = CType(ISH.SessionService.Get("DVersionsSQL"), String)
-            Dim tempSql As String = My.Resources.sqlDetailBelegInfoPublish.Replace("@gesid", "'" & gesID & "'").Replace("@dvers", dversSQL)
-            Dim tempData As DataTable = m_dsixfms.RunQuery(tempSql)
+            Dim tempData As DataTable = m_dsixfms.RunQuery(My.Resources.sqlDetailBelegInfoPublish.Replace("@gesid", "'" & gesID & "'").Replace("@dvers", dversSQL))
             Dim tempCadApCount As DataTable = ISH.BLL.FMBelegungLayer.SelectCadAPCount(m_dsixfms, "'" & gesID & "'")
 
             Belegungsmanagement.BELDataProvider.Instance.PublishInfoDetailBeleg(tempData, tempCadApCount, m_SecPolicy.GroupLevel, m_PlugInManager, "Default")

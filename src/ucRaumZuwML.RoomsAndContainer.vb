@@ -184,9 +184,8 @@ Partial Public Class ucRaumZuwML
                 ' empty.
                 If drv.Item("apfrei") = True Then PNR = "" 'rem PNR wenn freier Arbeitsplatz zur Bearbeitung geöffnet wird
                 Dim FAdd As FAddChangeMit = New FAddChangeMit(m_dsixfms, PNR, drv.Item("DVERNR").ToString, drv.Item("ABT_ID"), drv.Item("RKV_ID"))
-                Dim Res As DialogResult = FAdd.ShowDialog
                 ' Nothing is written unless the dialog was confirmed and a person was chosen.
-                If Res = Windows.Forms.DialogResult.OK And Not FAdd.PNR = String.Empty Then
+                If FAdd.ShowDialog = Windows.Forms.DialogResult.OK And Not FAdd.PNR = String.Empty Then
                     ' Must run before APUpdateRowWithPNR so the person's other placements are
                     ' freed before being written into this row.
                     CheckCurrentBelegMakeAPFrei(Belegung, FAdd.PNR, FAdd.DVERNR)
@@ -281,8 +280,7 @@ Partial Public Class ucRaumZuwML
         Try
             Dim frm As New FProzentAufteilung(ds, VersionID, Raumnr)
             frm.StartPosition = FormStartPosition.CenterParent
-            Dim Res As DialogResult = frm.ShowDialog
-            If Res = Windows.Forms.DialogResult.OK Then
+            If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
                 ' The grid reloads only after OK, so a cancelled split leaves the shown
                 ' percentages as they were.
                 FillRaumList()
@@ -335,8 +333,7 @@ Partial Public Class ucRaumZuwML
         ' jumps to the room's first desk in the door-number order of the query.
         If obj.GewerkID = 49 AndAlso obj.RKVId <> String.Empty Then
             For Each x As DataGridViewRow In dgRaum.Rows
-                Dim se As String = CType(x.DataBoundItem, DataRowView).Item("RKVIDRAUM").ToString
-                If se = obj.RKVId Then
+                If CType(x.DataBoundItem, DataRowView).Item("RKVIDRAUM").ToString = obj.RKVId Then
                     BringFoundRowIntoView(x.Index)
                     Exit For
                 End If

@@ -138,8 +138,7 @@ Partial Public Class ucRaumZuwML
         If rows.Count = 0 Then
             For Each raums As DataGridViewRow In Me.dgRaum.SelectedRows
                 Dim raum As DataRow = raums.DataBoundItem.Row
-                Dim raumid As Object = raums.DataBoundItem("ROW_ID")
-                rows.Add(CInt(raumid), raum)
+                rows.Add(CInt(raums.DataBoundItem("ROW_ID")), raum)
             Next
         End If
 
