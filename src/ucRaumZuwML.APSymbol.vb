@@ -243,7 +243,7 @@ Partial Public Class ucRaumZuwML
                 '   -> den Gewerkfilter mit einem Gewerkfilter "hide no related" mitgeben
                 Dim myRow As DataRow = Me.dgRaum.SelectedRows(0).DataBoundItem.Row
                 'Wenn nicht im hier gefundenen RaumRkvID, dann Abbruch!
-                If IsPointInRkvID(doc, myRow("RKVIDRAUM").ToString, point, 49) Then
+                If IsPointInRkvID(doc, myRow("RKVIDRAUM").ToString, point, Common.ObjectKeyProvider.GewerkIds.Raum) Then
 
 
                     ' Several list rows can stand for the same desk. All rows with the same
@@ -261,7 +261,7 @@ Partial Public Class ucRaumZuwML
                     Next
 
                     'Symbol positionieren
-                    FMBelegungLayer.InsertAPPosition(m_dsixfms, doc, point.X, point.Y, myRow("RAUMNR"), myRow("DESK"), myRow("VERSION_ID"), 0.0, 1, tscbSymbol.ComboBox.SelectedItem.ToString, myRow("RKVIDRAUM").ToString, uid, 49)
+                    FMBelegungLayer.InsertAPPosition(m_dsixfms, doc, point.X, point.Y, myRow("RAUMNR"), myRow("DESK"), myRow("VERSION_ID"), 0.0, 1, tscbSymbol.ComboBox.SelectedItem.ToString, myRow("RKVIDRAUM").ToString, uid, Common.ObjectKeyProvider.GewerkIds.Raum)
                 Else
                     MsgBox(String.Format("Der Arbeitsplatz kann in diesem Raum nicht positioniert werden! {0} Er darf nur im Raum ""{1}"" positioniert werden.", vbNewLine, myRow("RKVIDRAUM").ToString), MsgBoxStyle.Exclamation, "Positionieren...")
                 End If

@@ -177,7 +177,7 @@ Partial Public Class ucRaumZuwML
                     Dim RKVId As String = DirectCast(XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SelectedObjects(0), TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGBase).RKVId
 
                     'Ist Rever?
-                    If GewerkId = 196 AndAlso RKVId <> String.Empty AndAlso RKVId.StartsWith(RoomData.RKV_ID) AndAlso RKVId.Length > 14 Then
+                    If GewerkId = Common.ObjectKeyProvider.GewerkIds.Arbeitsplatz AndAlso RKVId <> String.Empty AndAlso RKVId.StartsWith(RoomData.RKV_ID) AndAlso RKVId.Length > 14 Then
 
 
                         ' There are three cases. If a row already exists for the element, it is

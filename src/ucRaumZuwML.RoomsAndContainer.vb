@@ -331,7 +331,7 @@ Partial Public Class ucRaumZuwML
         Dim obj As ISHGBase = CType(Elements.Item(0), ISHGBase)
         ' Several rows share one RKVIDRAUM, one per desk. The loop stops at the first, so the view
         ' jumps to the room's first desk in the door-number order of the query.
-        If obj.GewerkID = 49 AndAlso obj.RKVId <> String.Empty Then
+        If obj.GewerkID = Common.ObjectKeyProvider.GewerkIds.Raum AndAlso obj.RKVId <> String.Empty Then
             For Each x As DataGridViewRow In dgRaum.Rows
                 If CType(x.DataBoundItem, DataRowView).Item("RKVIDRAUM").ToString = obj.RKVId Then
                     BringFoundRowIntoView(x.Index)

@@ -262,7 +262,7 @@ Partial Public Class ucRaumZuwML
                 Dim sRKV_ID As String = If(gb.RKVId <> String.Empty AndAlso gb.RKVId.Length >= 10, gb.RKVId.Substring(0, 10), "")
                 ' GewerkID 49 yields room items and 196 yields workplace items. Any other value
                 ' adds no assignment or removal items.
-                If gb.GewerkID = 49 Then
+                If gb.GewerkID = Common.ObjectKeyProvider.GewerkIds.Raum Then
                     'Zuweisungsfunktion
                     If bRKVFound Then
                         If Not m_RKVIds.Contains(sRKV_ID) Then
@@ -282,7 +282,7 @@ Partial Public Class ucRaumZuwML
                         tMnu.Items.Add("Raumzuweisung löschen (" & dr.Item("tuersnr").ToString & ")").Name = "ROOM_DELETE"
                     End If
 
-                ElseIf gb.GewerkID = 196 Then
+                ElseIf gb.GewerkID = Common.ObjectKeyProvider.GewerkIds.Arbeitsplatz Then
                     'Zuweisungsfunktion
                     If bRKVFound Then
                         If Not m_RKVIds.Contains(sRKV_ID) Then
