@@ -267,7 +267,7 @@ Partial Public Class ucRaumZuwML
             m_dtRaumList.Columns.Add("RaumLFNR", GetType(Integer))
             Dim intOldRaumNr As Integer = -1
             Dim strOldTsnr As String = String.Empty
-            Dim m_Zuordnungen As New Hashtable
+            Dim Zuordnungen As New Hashtable
             Dim PersWithApID As New ArrayList
             m_DSHColCount = 0
             Dim RaumLfNr As Integer = 0
