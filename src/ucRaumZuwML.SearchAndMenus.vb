@@ -38,8 +38,8 @@ Partial Public Class ucRaumZuwML
 #Region "KeyDown Event"
     Private Sub dgRaum_KeyDown(sender As Object, e As KeyEventArgs) Handles dgRaum.KeyDown
         ' Ctrl+G repeats the last column search, continuing after the selected row.
-        If e.KeyCode = Keys.G AndAlso e.Control AndAlso m_LastSerchColumnIndex >= 0 Then
-            SearchInColumn(m_LastSerchColumnIndex, m_LastSearchText)
+        If e.KeyCode = Keys.G AndAlso e.Control AndAlso m_LastSearchColumnIndex >= 0 Then
+            SearchInColumn(m_LastSearchColumnIndex, m_LastSearchText)
         End If
     End Sub
 
@@ -65,7 +65,7 @@ Partial Public Class ucRaumZuwML
     Private Sub SearchInColumn(ColIndex As Integer, Pattern As String)
         ' The pattern is stored before searching, so Ctrl+G repeats it even after a search that
         ' found nothing.
-        m_LastSerchColumnIndex = ColIndex
+        m_LastSearchColumnIndex = ColIndex
         m_LastSearchText = Pattern
         Dim possibleRowIndexes As New HashSet(Of Integer)
         Dim selIdx As Integer = If((Me.dgRaum.SelectedRows.Count > 0), Me.dgRaum.SelectedRows(0).Index, -1)
@@ -138,8 +138,7 @@ Partial Public Class ucRaumZuwML
         If rows.Count = 0 Then
             For Each raums As DataGridViewRow In Me.dgRaum.SelectedRows
                 Dim raum As DataRow = raums.DataBoundItem.Row
-                Dim raumid As Object = raums.DataBoundItem("ROW_ID")
-                rows.Add(CInt(raumid), raum)
+                rows.Add(CInt(raums.DataBoundItem("ROW_ID")), raum)
             Next
         End If
 
@@ -154,17 +153,17 @@ Partial Public Class ucRaumZuwML
                 Dim newAbt As String = APGetAbtName(m_dsixfms, fAbt.SelectedAbt)
 
                 If newAbt <> String.Empty Then
-                    Dim vRoomNr As Integer
+                    Dim vRowId As Integer
                     Dim vRKVID As String
                     Dim newAbtId As Integer
                     'Für jeden gewählten Raum durchlaufen 
-                    For Each vRoomNr In rows.Keys
-                        vRKVID = rows.Item(vRoomNr).Item("RKV_ID").ToString()
+                    For Each vRowId In rows.Keys
+                        vRKVID = rows.Item(vRowId).Item("RKV_ID").ToString()
                         newAbtId = APGetAbtIDByRKVIdAndName(m_dsixfms, newAbt, vRKVID)
                         ' A room whose object has no department of that name is skipped with a
                         ' message. The other rooms are still changed.
                         If newAbtId > 0 Then
-                            APChangeAbt(m_dsixfms, vRoomNr, newAbtId)
+                            APChangeAbt(m_dsixfms, vRowId, newAbtId)
                         Else
                             MsgBox(String.Format("Zu dieser Abteilung ({0}) konnte keine Id im Objekt ({1}) gefunden werden!", _
                                                  newAbt, vRKVID), MsgBoxStyle.Exclamation)
@@ -263,10 +262,10 @@ Partial Public Class ucRaumZuwML
                 Dim sRKV_ID As String = If(gb.RKVId <> String.Empty AndAlso gb.RKVId.Length >= 10, gb.RKVId.Substring(0, 10), "")
                 ' GewerkID 49 yields room items and 196 yields workplace items. Any other value
                 ' adds no assignment or removal items.
-                If gb.GewerkID = 49 Then
+                If gb.GewerkID = Common.ObjectKeyProvider.GewerkIds.Raum Then
                     'Zuweisungsfunktion
                     If bRKVFound Then
-                        If Not CBool(m_RKVIds.Contains(sRKV_ID)) Then
+                        If Not m_RKVIds.Contains(sRKV_ID) Then
                             tMnu.Items.Add("Aktuell ausgew. Raum ist im falschem Objekt").Enabled = False
                         Else
                             Dim sRoomName As String = FMRKVLayer.GetRoomName(m_dsixfms, gb.RKVId, True, "Kein Raum gefunden")
@@ -283,10 +282,10 @@ Partial Public Class ucRaumZuwML
                         tMnu.Items.Add("Raumzuweisung löschen (" & dr.Item("tuersnr").ToString & ")").Name = "ROOM_DELETE"
                     End If
 
-                ElseIf gb.GewerkID = 196 Then
+                ElseIf gb.GewerkID = Common.ObjectKeyProvider.GewerkIds.Arbeitsplatz Then
                     'Zuweisungsfunktion
                     If bRKVFound Then
-                        If Not CBool(m_RKVIds.Contains(sRKV_ID)) Then
+                        If Not m_RKVIds.Contains(sRKV_ID) Then
                             tMnu.Items.Add("Aktuell ausgew. Arbeitsplatz ist im falschem Objekt").Enabled = False
                         Else
                             tMnu.Items.Add("Aktuell ausgew. Arbeitsplatz zuweisen (" & gb.RKVId & ")").Name = "AP_ADD"

@@ -39,7 +39,7 @@ Partial Public Class ucRaumZuwML
                 'validations
                 If TypeOf rowId Is Int32 Then
                     ' KOPF_NEU wins over KOPF when it is set.
-                    Dim KopfId As Int32 = If(Not IsDBNull(drv("KOPF_NEU")), drv("KOPF_NEU"), drv("KOPF"))
+                    Dim Kopf As Int32 = If(Not IsDBNull(drv("KOPF_NEU")), drv("KOPF_NEU"), drv("KOPF"))
                     Dim RaumTyp As Int32 = drv("ID")
 
 
@@ -75,7 +75,7 @@ Partial Public Class ucRaumZuwML
                                     End If
                                     ' Desks are created only for a room that got a positive id.
                                     If roomId > 0 Then
-                                        If Not M_Shared.APCreateEmptyDesks(m_dsixfms, roomId, m_AbtId, ObjektRkvId, NewVersionId, KopfId, ChangerUserID) Then
+                                        If Not M_Shared.APCreateEmptyDesks(m_dsixfms, roomId, m_AbtId, ObjektRkvId, NewVersionId, Kopf, ChangerUserID) Then
                                             MsgBox("Fehler beim anlegen der neuen Arbeitzplätze!", MsgBoxStyle.Critical, "Arbeitzplätze anlegen...")
                                         Else
                                             MsgBox("Arbeitsplätze wurden erfolgreich angelegt!", MsgBoxStyle.Information, "Arbeitsplätze anlegen...")
@@ -184,9 +184,8 @@ Partial Public Class ucRaumZuwML
                 ' empty.
                 If drv.Item("apfrei") = True Then PNR = "" 'rem PNR wenn freier Arbeitsplatz zur Bearbeitung geöffnet wird
                 Dim FAdd As FAddChangeMit = New FAddChangeMit(m_dsixfms, PNR, drv.Item("DVERNR").ToString, drv.Item("ABT_ID"), drv.Item("RKV_ID"))
-                Dim Res As DialogResult = FAdd.ShowDialog
                 ' Nothing is written unless the dialog was confirmed and a person was chosen.
-                If Res = Windows.Forms.DialogResult.OK And Not FAdd.PNR = String.Empty Then
+                If FAdd.ShowDialog = Windows.Forms.DialogResult.OK And Not FAdd.PNR = String.Empty Then
                     ' Must run before APUpdateRowWithPNR so the person's other placements are
                     ' freed before being written into this row.
                     CheckCurrentBelegMakeAPFrei(Belegung, FAdd.PNR, FAdd.DVERNR)
@@ -281,8 +280,7 @@ Partial Public Class ucRaumZuwML
         Try
             Dim frm As New FProzentAufteilung(ds, VersionID, Raumnr)
             frm.StartPosition = FormStartPosition.CenterParent
-            Dim Res As DialogResult = frm.ShowDialog
-            If Res = Windows.Forms.DialogResult.OK Then
+            If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
                 ' The grid reloads only after OK, so a cancelled split leaves the shown
                 ' percentages as they were.
                 FillRaumList()
@@ -333,10 +331,9 @@ Partial Public Class ucRaumZuwML
         Dim obj As ISHGBase = CType(Elements.Item(0), ISHGBase)
         ' Several rows share one RKVIDRAUM, one per desk. The loop stops at the first, so the view
         ' jumps to the room's first desk in the door-number order of the query.
-        If obj.GewerkID = 49 AndAlso obj.RKVId <> String.Empty Then
+        If obj.GewerkID = Common.ObjectKeyProvider.GewerkIds.Raum AndAlso obj.RKVId <> String.Empty Then
             For Each x As DataGridViewRow In dgRaum.Rows
-                Dim se As String = CType(x.DataBoundItem, DataRowView).Item("RKVIDRAUM").ToString
-                If se = obj.RKVId Then
+                If CType(x.DataBoundItem, DataRowView).Item("RKVIDRAUM").ToString = obj.RKVId Then
                     BringFoundRowIntoView(x.Index)
                     Exit For
                 End If
@@ -372,18 +369,18 @@ Partial Public Class ucRaumZuwML
             Dim dg As Windows.Forms.DataGridView = dgRaumContainer
 
             'Namensplatz aus dem Container drag und dropen
-            Dim RowIndex As DataGridView.HitTestInfo = dg.HitTest(e.X, e.Y)
+            Dim hit As DataGridView.HitTestInfo = dg.HitTest(e.X, e.Y)
 
-            If RowIndex.RowIndex >= 0 Then
-                If RowIndex.ColumnIndex >= 0 Then
+            If hit.RowIndex >= 0 Then
+                If hit.ColumnIndex >= 0 Then
 
-                    Dim dt As DataGridViewColumn = dg.Columns(RowIndex.ColumnIndex)
+                    Dim col As DataGridViewColumn = dg.Columns(hit.ColumnIndex)
 
-                    If dt.Name = colDelete.Name Then
+                    If col.Name = colDelete.Name Then
                         ' This is a soft delete: DELETED_DATE and change fields are set and the
                         ' row is kept.
-                        If (CType(MsgBox("Möchten Sie die gewählte Person löschen?", MsgBoxStyle.YesNo + MsgBoxStyle.Information), MsgBoxResult)) = MsgBoxResult.Yes Then
-                            Dim row As DataRow = CType(CType(dg.Rows(RowIndex.RowIndex).DataBoundItem, DataRowView).Row, DataRow)
+                        If (MsgBox("Möchten Sie die gewählte Person löschen?", MsgBoxStyle.YesNo + MsgBoxStyle.Information)) = MsgBoxResult.Yes Then
+                            Dim row As DataRow = CType(dg.Rows(hit.RowIndex).DataBoundItem, DataRowView).Row
 
                             Dim im As InsertUpateManager = New InsertUpateManager(m_dsixfms, "T_FM_BELEGPERS_UMZC")
                             im.AddDataParameter("CHUID", PlugInManager.Instance.SecurityProvider.CurrentUser.ID.ToString)
@@ -395,7 +392,7 @@ Partial Public Class ucRaumZuwML
                         End If
                     Else
 
-                        Dim dr As DataRow = CType(CType(dg.Rows(RowIndex.RowIndex).DataBoundItem, DataRowView).Row, DataRow)
+                        Dim dr As DataRow = CType(dg.Rows(hit.RowIndex).DataBoundItem, DataRowView).Row
 
                         'Drag and Drop
                         m_doDragDropContainer = dr

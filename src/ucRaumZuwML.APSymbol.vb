@@ -44,18 +44,18 @@ Partial Public Class ucRaumZuwML
                 Dim pnr = rowContainer.Item("SRC_PNR")
                 Dim DVERNR = rowContainer.Item("SRC_DVERNR")
                 Dim abtid = rowContainer.Item("SRC_ABTID")
-                Dim desid As String = ""
+                Dim destAbtId As String = ""
                 Dim rkvID = row.Item("RKV_ID")
                 ' This finds the department with the same name as the source department under the
                 ' first ten characters of the target row's RKV_ID.
                 Dim statement As String = "select ID from T_FM_ABTEILUNG where NAME = (select NAME from T_FM_ABTEILUNG where ID=" & abtid & ") and RKV_ID = '" & rkvID.ToString _
                         .Substring(0, 10).Replace("'", "''") & "'"
 
-                desid = CType(m_dsixfms.GetValue(statement, "ID"), String)
+                destAbtId = CType(m_dsixfms.GetValue(statement, "ID"), String)
                 ' If no department matches, the staff member keeps the source department ID. A
                 ' Nothing result also compares equal to "" here.
-                If desid = "" Then
-                    desid = abtid
+                If destAbtId = "" Then
+                    destAbtId = abtid
                 End If
 
                 Dim ROW_ID = row.Item("ROW_ID")
@@ -63,23 +63,23 @@ Partial Public Class ucRaumZuwML
                 Dim CHUID As String =
                     TORTERIO.PlugInLib.PlugInManager.Instance.SecurityProvider.CurrentUser.ID.ToString
                 'Implace Umzugspersonal
-                Dim m_ui As New TORTERIO.BLL.InsertUpateManager(Me.m_dsixfms, "T_FM_BELEGPERS_UMZC")
-                m_ui.AddDataParameter("CHUID", CHUID)
-                m_ui.AddDataParameter("CHDAT", Now)
-                m_ui.AddDataParameter("DELETED_DATE", Now)
-                m_ui.AddDataParameter("DEST_ROW_ID", ROW_ID)
-                m_ui.AddDataParameter("DEST_DVERNR", DVERNR)
-                m_ui.AddDataParameter("DEST_PNR", pnr)
-                m_ui.AddDataParameter("DEST_ABTID", desid)
-                m_ui.AddDataParameter("DEST_RAUMNR", row("RAUMNR"))
-                m_ui.AddDataParameter("DEST_DESK", row("DESK"))
-                m_ui.AddDataParameter("DEST_RKV_ID", row("RKV_ID"))
-                m_ui.AddDataParameter("DEST_VERSION_ID", row("VERSION_ID"))
-                m_ui.AddWhereParameter("ID", rowContainer("ID"))
+                Dim im As New TORTERIO.BLL.InsertUpateManager(Me.m_dsixfms, "T_FM_BELEGPERS_UMZC")
+                im.AddDataParameter("CHUID", CHUID)
+                im.AddDataParameter("CHDAT", Now)
+                im.AddDataParameter("DELETED_DATE", Now)
+                im.AddDataParameter("DEST_ROW_ID", ROW_ID)
+                im.AddDataParameter("DEST_DVERNR", DVERNR)
+                im.AddDataParameter("DEST_PNR", pnr)
+                im.AddDataParameter("DEST_ABTID", destAbtId)
+                im.AddDataParameter("DEST_RAUMNR", row("RAUMNR"))
+                im.AddDataParameter("DEST_DESK", row("DESK"))
+                im.AddDataParameter("DEST_RKV_ID", row("RKV_ID"))
+                im.AddDataParameter("DEST_VERSION_ID", row("VERSION_ID"))
+                im.AddWhereParameter("ID", rowContainer("ID"))
                 ' The container row is updated first and the workstation row second. Both lists
                 ' are then reloaded so the moved entry leaves the container list.
-                m_ui.PerformUpdate()
-                APUpdateRowWithPNR(m_dsixfms, pnr, DVERNR, desid, ROW_ID, CHUID)
+                im.PerformUpdate()
+                APUpdateRowWithPNR(m_dsixfms, pnr, DVERNR, destAbtId, ROW_ID, CHUID)
                 Me.FillRaumList()
                 Me.FillRaumContainerList()
             End If
@@ -124,7 +124,7 @@ Partial Public Class ucRaumZuwML
                             XMLDocument.XMLDoc.CurrentXMLDoc.SuspendAE()
                             XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SuspendAE()
 
-                            If RegisterDrawindCommandHandler() Then
+                            If RegisterDrawingCommandHandler() Then
                                 ' m_AddingNew limits OnCommandCommitAbort to point commands
                                 ' started by this button.
                                 m_AddingNew = True
@@ -187,13 +187,12 @@ Partial Public Class ucRaumZuwML
         End Try
     End Sub
 
-    Private Function RegisterDrawindCommandHandler() As Boolean
+    Private Function RegisterDrawingCommandHandler() As Boolean
         If XMLDocument.XMLDoc.CurrentXMLDoc?.GraphDoc IsNot Nothing Then
             Dim doc = XMLDoc.CurrentXMLDoc.GraphDoc
             ' The handler is registered once per key, so repeated clicks do not attach it again.
             If Not doc.ExistEventHandler(m_CommandCommitHandlerKey) Then
-                Dim ca As CommandCommitAbort = New CommandCommitAbort(AddressOf OnCommandCommitAbort)
-                doc.AddEventHandler(m_CommandCommitHandlerKey, ca)
+                doc.AddEventHandler(m_CommandCommitHandlerKey, New CommandCommitAbort(AddressOf OnCommandCommitAbort))
             End If
             Return True
         End If
@@ -244,7 +243,7 @@ Partial Public Class ucRaumZuwML
                 '   -> den Gewerkfilter mit einem Gewerkfilter "hide no related" mitgeben
                 Dim myRow As DataRow = Me.dgRaum.SelectedRows(0).DataBoundItem.Row
                 'Wenn nicht im hier gefundenen RaumRkvID, dann Abbruch!
-                If IsPointInRkvID(doc, myRow("RKVIDRAUM").ToString, point, 49) Then
+                If IsPointInRkvID(doc, myRow("RKVIDRAUM").ToString, point, Common.ObjectKeyProvider.GewerkIds.Raum) Then
 
 
                     ' Several list rows can stand for the same desk. All rows with the same
@@ -262,7 +261,7 @@ Partial Public Class ucRaumZuwML
                     Next
 
                     'Symbol positionieren
-                    FMBelegungLayer.InsertAPPosition(m_dsixfms, doc, point.X, point.Y, myRow("RAUMNR"), myRow("DESK"), myRow("VERSION_ID"), 0.0, 1, tscbSymbol.ComboBox.SelectedItem.ToString, myRow("RKVIDRAUM").ToString, uid, 49)
+                    FMBelegungLayer.InsertAPPosition(m_dsixfms, doc, point.X, point.Y, myRow("RAUMNR"), myRow("DESK"), myRow("VERSION_ID"), 0.0, 1, tscbSymbol.ComboBox.SelectedItem.ToString, myRow("RKVIDRAUM").ToString, uid, Common.ObjectKeyProvider.GewerkIds.Raum)
                 Else
                     MsgBox(String.Format("Der Arbeitsplatz kann in diesem Raum nicht positioniert werden! {0} Er darf nur im Raum ""{1}"" positioniert werden.", vbNewLine, myRow("RKVIDRAUM").ToString), MsgBoxStyle.Exclamation, "Positionieren...")
                 End If
