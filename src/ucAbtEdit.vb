@@ -35,7 +35,7 @@ Public Class ucAbtEdit
     ''' Runs on first display: fills both selection combos without a filter, then lists every
     ''' department the query returns.
     ''' </summary>
-    Private Sub ucRaumZuw_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ucAbtEdit_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         dgAbt.AutoGenerateColumns = False
         FillCombos()
         FillAbtList()
@@ -520,7 +520,7 @@ Public Class ucAbtEdit
     ''' <summary>
     ''' Typing in any edit field enables saving. Setting Text from code does not raise KeyPress.
     ''' </summary>
-    Private Sub txtStockwerk_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNameKurz.KeyPress, txtNameLang.KeyPress, txtKopf.KeyPress, _
+    Private Sub txtNameKurz_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNameKurz.KeyPress, txtNameLang.KeyPress, txtKopf.KeyPress, _
         txtObjekt.KeyPress, txtNameGrp.KeyPress, txtDirektion.KeyPress
         cmdSave.Enabled = True
     End Sub
