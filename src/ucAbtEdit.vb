@@ -100,8 +100,7 @@ Public Class ucAbtEdit
                 ' throws, the row stays in the list.
                 For Each rw As DataRow In dtpt.Rows
                     Try
-                        Dim srv As LROOESecurityPolicy = LROOESecurityProvider.GetInheritedSecPolicyProjectDependend("BelegungsManagement_Bestand", rw("RKVID"))
-                        If Not srv.AllowRead Then
+                        If Not LROOESecurityProvider.GetInheritedSecPolicyProjectDependend("BelegungsManagement_Bestand", rw("RKVID")).AllowRead Then
                             removes.Add(rw)
                         End If
                     Catch ex As Exception
@@ -166,7 +165,7 @@ Public Class ucAbtEdit
                 End If
                 sql = sql & "  ORDER BY OBJBEZ,ABT.NAME_KURZ"
 
-                DataGridViewServiceProvider.Fill(dgAbt, CType(m_dsixfms.RunQuery(sql), DataTable))
+                DataGridViewServiceProvider.Fill(dgAbt, m_dsixfms.RunQuery(sql))
 
                 cmbNRK.DisplayMember = "DSTNRK"
                 cmbNRK.ValueMember = "DSTNRK"
@@ -343,8 +342,7 @@ Public Class ucAbtEdit
                     ' A department may move to another object only if no rows in t_fm_belegpers
                     ' reference its ID.
                     If m_ObjektAlt <> txtObjekt.Tag Then
-                        Dim test As String = "Select * from t_fm_belegpers where abt_id=" & RowID
-                        If m_dsixfms.RunQuery(test).Rows.Count > 0 Then
+                        If m_dsixfms.RunQuery("Select * from t_fm_belegpers where abt_id=" & RowID).Rows.Count > 0 Then
                             DoUpdate = False
                         End If
                     End If
