@@ -268,12 +268,12 @@ Public Class ucGBeleg
                     strsql = strsql.Replace("@rkvlen", CStr(strRKV.Length))
                     strsql = strsql.Replace("@vers", CStr(Me.m_GVersion))
                 End If
-                Dim strtemp As String = CStr(Me.cmbAbteilung.SelectedValue & "")
-                If strtemp = "-1" Then 'NOTRANS
+                Dim strAbtId As String = CStr(Me.cmbAbteilung.SelectedValue & "")
+                If strAbtId = "-1" Then 'NOTRANS
                     strsql = strsql.Replace("@abtfilter", "")
                 Else
                     ' The value comes from the integer ID column of the department table.
-                    strsql = strsql.Replace("@abtfilter", " AND T_FM_BELEGFLAECHE.BELEG_ID = " & strtemp)
+                    strsql = strsql.Replace("@abtfilter", " AND T_FM_BELEGFLAECHE.BELEG_ID = " & strAbtId)
                 End If
                 Dim table As DataTable
                 table = m_ds.RunQuery(strsql)
@@ -286,8 +286,8 @@ Public Class ucGBeleg
             Dim Versionssuchstring As String = CStr(TORTERIO.SessionService.Get("DVersionsSQL"))
             ' Publishing runs even when the query was skipped. The read flag follows the same mode
             ' rule as AllowWrite.
-            Dim Bestand As Boolean = ((m_Bestand AndAlso m_SecPolicyBest.AllowRead) OrElse (Not m_Bestand AndAlso m_SecPolicyPlan.AllowRead))
-            BELDataProvider.Instance.PublishAllInt(Versionssuchstring, Me.m_GVersion, Bestand, m_SecPolicy.GroupLevel, True, "")
+            Dim AllowRead As Boolean = ((m_Bestand AndAlso m_SecPolicyBest.AllowRead) OrElse (Not m_Bestand AndAlso m_SecPolicyPlan.AllowRead))
+            BELDataProvider.Instance.PublishAllInt(Versionssuchstring, Me.m_GVersion, AllowRead, m_SecPolicy.GroupLevel, True, "")
         Catch ex As Exception
             If Not m_ds Is Nothing Then m_ds.CloseConnection()
         End Try
@@ -388,14 +388,14 @@ Public Class ucGBeleg
                 If Not aRoomAttached.Contains(sRoomID) Then
                     aRoomAttached.Add(sRoomID)
                     Dim doAbtAttached As Integer = 1
-                    Dim sAbtId As String = sRoomID.Substring(0, 10)
-                    If sAbtId <> m_RKVId Then
+                    Dim sObjId As String = sRoomID.Substring(0, 10)
+                    If sObjId <> m_RKVId Then
                         'Abteilung zuweisen, damit sie im Belegungsplan erscheint
-                        Dim AbtId As Integer = TORTERIO.BLL.FMGBelegLayer.CheckAbteilung(m_ds, sAbtId, m_RKVId, CStr(row("NAME")), CInt(cmbAbteilung.SelectedValue), uid)
+                        Dim AbtId As Integer = TORTERIO.BLL.FMGBelegLayer.CheckAbteilung(m_ds, sObjId, m_RKVId, CStr(row("NAME")), CInt(cmbAbteilung.SelectedValue), uid)
                         ' If CheckAbteilung returns -1, the prefix gets no entry. The lookup at
                         ' AttachRoom then throws, the outer handler reports the error, and rooms
                         ' attached earlier stay attached.
-                        If AbtId <> -1 AndAlso Not htAbt.ContainsKey(sAbtId) Then htAbt.Add(sAbtId, AbtId)
+                        If AbtId <> -1 AndAlso Not htAbt.ContainsKey(sObjId) Then htAbt.Add(sObjId, AbtId)
                     End If
                     'Raum zuweisen, wenn noch nicht zugewiesen'
                     If doAbtAttached Then
@@ -416,7 +416,7 @@ Public Class ucGBeleg
                                 End If
                             End If
                             If AllowAttach Then
-                                TORTERIO.BLL.FMGBelegLayer.AttachRoom(m_ds, sRoomID, htAbt(sAbtId), GBelegVersion, uid)
+                                TORTERIO.BLL.FMGBelegLayer.AttachRoom(m_ds, sRoomID, htAbt(sObjId), GBelegVersion, uid)
                                 bAbtRoomAttached = True
                             End If
                         Else
