@@ -204,8 +204,7 @@ Public Class ucGBeleg
                 Dim strSQL As String = TORTERIO.BLL.FMBelegungLayer.GetAbtFromUIDByVersion(m_ds, DRARALIOSecurityProvider.CurrentUser.ID, TORTERIO.SessionService.Get("DVersionsSQL") & "")
                 If Tabelle.Rows.Count > 0 Then
                     'Daten einschränken
-                    Dim dvTabelle As New DataView(Tabelle, "(ID) IN (" & strSQL & ") OR ID=-1", "", DataViewRowState.CurrentRows)
-                    Tabelle = dvTabelle.ToTable
+                    Tabelle = New DataView(Tabelle, "(ID) IN (" & strSQL & ") OR ID=-1", "", DataViewRowState.CurrentRows).ToTable
                     Tabelle.Rows(0).Item("name") = "Alle anzeigen" 'NOTRANS
                     Tabelle.Rows(0).Item("name_kurz") = Tabelle.Rows(0).Item("name")
                 End If
@@ -494,8 +493,7 @@ Public Class ucGBeleg
             Return False
         End If
 
-        Dim Result As MsgBoxResult = MsgBox("Wollen Sie diese Zuweisunge(n) wirklich löschen?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Löschen...")
-        If Result = MsgBoxResult.Yes Then
+        If MsgBox("Wollen Sie diese Zuweisunge(n) wirklich löschen?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Löschen...") = MsgBoxResult.Yes Then
             Try
                 For Each row As DataGridViewRow In dg.SelectedRows
                     Dim RKVId As String = CStr(CType(row.DataBoundItem, DataRowView)("RKV_ID"))
