@@ -56,12 +56,12 @@ Public Class FCopyAbt
         End If
     End Sub
     Private Sub cmdSelectObjekt_Click(sender As Object, e As EventArgs) Handles cmdSelectObjekt.Click
-        Dim sIDWhereClause = ""
+        Dim sObjektId = ""
         ' Before any choice Tag is Nothing, which VB compares equal to an empty string, so "" is
         ' passed on.
-        If Me.txtObjekt.Tag <> String.Empty Then sIDWhereClause = Me.txtObjekt.Tag
+        If Me.txtObjekt.Tag <> String.Empty Then sObjektId = Me.txtObjekt.Tag
 
-        Dim objSelect As New FObjektSelect(m_ds, "Belegungsmanagement", DRARALIOSecurityProvider.ProviderInstance, sIDWhereClause)
+        Dim objSelect As New FObjektSelect(m_ds, "Belegungsmanagement", DRARALIOSecurityProvider.ProviderInstance, sObjektId)
         If objSelect.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' Tag holds the destination object ID used for loading destination versions and for
             ' the copy itself.
