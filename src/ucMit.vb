@@ -218,12 +218,12 @@ Public Class ucMit
 
           ' Yes releases the other entries, No keeps them and still saves, and Cancel aborts the
           ' whole save.
-          Dim dr As MsgBoxResult = MsgBox("Mitarbeiter ist bereits bei einer anderen Liegenschaft / Objekt zugewiesen." & vbCrLf &
+          Dim Result As MsgBoxResult = MsgBox("Mitarbeiter ist bereits bei einer anderen Liegenschaft / Objekt zugewiesen." & vbCrLf &
                                   "Wollen Sie den Mitarbeiter von den anderen Orten entfernen? (wird ein freier Arbeitsplatz)" & _
                                   vbCrLf & sOtherRkvId, MsgBoxStyle.DefaultButton1 Or MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Exclamation, "Mitarbeiter entfernen...")
 
 
-          If dr = MsgBoxResult.Yes Then
+          If Result = MsgBoxResult.Yes Then
             Dim dt As DataTable = M_Shared.APGetRowsByPNR_ExcludeRkvId(m_dsixfms, m_IPAPNR, m_IPADVERNR, m_RKVId)
 
             For Each drow As DataRow In dt.Rows
@@ -241,8 +241,8 @@ Public Class ucMit
                 End If
               End If
             Next
-          ElseIf dr = MsgBoxResult.No Then
-          ElseIf dr = MsgBoxResult.Cancel Then
+          ElseIf Result = MsgBoxResult.No Then
+          ElseIf Result = MsgBoxResult.Cancel Then
             Exit Sub
           End If
         End If
@@ -258,10 +258,10 @@ Public Class ucMit
         ' only "Lena", the outer Trim gives "Lena".
         Dim IPA_IDENT As String = IIf(m_IDENT <> String.Empty, m_IDENT, Trim(Trim(m_FNAM) & " " & Trim(m_VNAM)))
         ' The fields are Nothing when no person row was read; If turns them into "".
-        Dim C1 As String = If(m_FNAM, "").ToString.Trim
-        Dim C2 As String = If(m_VNAM, "").ToString.Trim
+        Dim IPA_FNAM As String = If(m_FNAM, "").ToString.Trim
+        Dim IPA_VNAM As String = If(m_VNAM, "").ToString.Trim
         Dim objCommand As System.Data.IDbCommand = m_dsixfms.Connection.CreateCommand
-        M_Shared.APInsertNewPerson(m_dsixfms, m_AbtId, m_VersIds, m_IPAPNR, m_IPADVERNR, IPA_IDENT, C1, C2, txtUAbt.Text, txtFunktion.Text, txtBemerkung.Text, 0, 0, If(m_IPA_DSTNRK, ""), If(m_IPA_DSTNRZK, ""), m_RKVId, m_UID)
+        M_Shared.APInsertNewPerson(m_dsixfms, m_AbtId, m_VersIds, m_IPAPNR, m_IPADVERNR, IPA_IDENT, IPA_FNAM, IPA_VNAM, txtUAbt.Text, txtFunktion.Text, txtBemerkung.Text, 0, 0, If(m_IPA_DSTNRK, ""), If(m_IPA_DSTNRZK, ""), m_RKVId, m_UID)
 
         If ((m_ZustAus Or m_ZustMit)) Then
           ' Rows(0) throws if the department row is missing, and the Catch then reports a write
@@ -380,10 +380,10 @@ Public Class ucMit
       If m_VNAM = String.Empty Then m_VNAM = txtMitarbeiter.Text
       If m_FNAM = String.Empty Then m_FNAM = txtFNAM.Text
       Dim IPA_IDENT As String = IIf(m_IDENT <> String.Empty, m_IDENT, Trim(Trim(m_FNAM) & " " & Trim(m_VNAM)))
-      Dim C1 As String = If(m_FNAM, "").ToString.Trim
-      Dim C2 As String = If(m_VNAM, "").ToString.Trim
+      Dim IPA_FNAM As String = If(m_FNAM, "").ToString.Trim
+      Dim IPA_VNAM As String = If(m_VNAM, "").ToString.Trim
       ' & "" turns Nothing into "" for entries loaded without a person row.
-      M_Shared.APInsertNewPerson(m_dsixfms, m_AbtId, m_VersIds, m_IPAPNR, m_IPADVERNR, IPA_IDENT, C1, C2, txtUAbt.Text, txtFunktion.Text, txtBemerkung.Text, 0, 0, m_IPA_DSTNRK & "", m_IPA_DSTNRZK & "", m_RKVId, m_UID)
+      M_Shared.APInsertNewPerson(m_dsixfms, m_AbtId, m_VersIds, m_IPAPNR, m_IPADVERNR, IPA_IDENT, IPA_FNAM, IPA_VNAM, txtUAbt.Text, txtFunktion.Text, txtBemerkung.Text, 0, 0, m_IPA_DSTNRK & "", m_IPA_DSTNRZK & "", m_RKVId, m_UID)
       cmdSave.Enabled = False
       DataChanged = True
       ucMit_Load(Me, Nothing)
