@@ -311,10 +311,9 @@ Public Class ucMit
         RaiseEvent UpdateList(Me, New EventArgs)
       Else
         Dim objCommand As System.Data.IDbCommand = m_dsixfms.Connection.CreateCommand
-        Dim strCMD As String = "UPDATE T_FM_BELEGPERS SET UABTEILUNG='" & SqlText(txtUAbt.Text) & "', FUNKTION='" & SqlText(txtFunktion.Text) & _
+        objCommand.CommandText = "UPDATE T_FM_BELEGPERS SET UABTEILUNG='" & SqlText(txtUAbt.Text) & "', FUNKTION='" & SqlText(txtFunktion.Text) & _
                                "', BEMERKUNG='" & SqlText(txtBemerkung.Text) & "' WHERE ROW_ID=" & m_RowId
 
-        objCommand.CommandText = strCMD
         objCommand.ExecuteNonQuery()
 
         If m_VNAM = String.Empty Then m_VNAM = txtMitarbeiter.Text
