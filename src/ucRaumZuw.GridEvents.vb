@@ -1,6 +1,6 @@
 Imports TORTERIO.TORTERIO_Theming
 Imports TORTERIO.XMLStructure
-Imports DX = GarlaRen.Belegung.M_Shared
+Imports GarlaRen.Belegung
 Imports System.Data.SqlClient
 Imports TORTERIO.TORTERIO_DataSource
 Imports TORTERIO.TORTERIO_User
@@ -195,7 +195,7 @@ Partial Public Class ucRaumZuw
                     AddParameter(Cmd, "@RaumNr", e.Row("RaumNr"))
                     AddParameter(Cmd, "@Version", m_Version)
                     Cmd.ExecuteNonQuery()
-                    Dim Fl As Double = DX.GetRoomTypFLIst(m_ds, CType(e.Row("ID", DataRowVersion.Current), Integer))
+                    Dim Fl As Double = M_Shared.GetRoomTypFLIst(m_ds, CType(e.Row("ID", DataRowVersion.Current), Integer))
                     ' Every row of the same room gets the new area. Events stay off so these
                     ' writes do not re-enter this handler.
                     m_EnableEvents = False
@@ -289,13 +289,13 @@ Handles dgRaum.DataError
                     If ht.RowIndex >= 0 OrElse (e.KeyState And 8) = 8 Then
                         'Rowindex größer -1 oder Maustaste mit Subsituate-Key gedrückt
                         Dim dr As DataRow = Nothing
-                        Dim bl As DX.FM_BelegRow = Nothing
+                        Dim bl As M_Shared.FM_BelegRow = Nothing
                         If ht.RowIndex >= 0 Then
                             dr = CType(CType(dgRaum.Rows(ht.RowIndex).DataBoundItem, System.Data.DataRowView).Row, System.Data.DataRow)
-                            bl = New DX.FM_BelegRow(dr)
+                            bl = New M_Shared.FM_BelegRow(dr)
                         End If
                         Dim dr1 As DataRow = CType(e.Data.GetData(GetType(DataRow)), System.Data.DataRow)
-                        Dim bl1 As New DX.FM_BelegRow(dr1)
+                        Dim bl1 As New M_Shared.FM_BelegRow(dr1)
                         ' Only the Ctrl branch can run with bl still Nothing. Every other branch
                         ' is reached only when the cursor is over a row.
                         If (e.KeyState And 8) = 8 Then
@@ -316,12 +316,12 @@ Handles dgRaum.DataError
                                 Msg = "Ein Arbeitsplatz auf 0-0 kann nicht wieder auf 0-0 geschoben oder erstellt werden!"
                             ElseIf (e.KeyState And 4) = 4 Then
                                 'Control key
-                                If DX.APCheckRoomNOTIsFull(m_ds, bl.RaumNr, CInt(m_Version)) Then
+                                If M_Shared.APCheckRoomNOTIsFull(m_ds, bl.RaumNr, CInt(m_Version)) Then
 
                                     ' The new desk number is the used desk count plus one.
                                     ' Example: 3 used desks give Desk 4.
                                     Msg = "Der geschobene Arbeitsplatz wird in den Raum: " & bl.RaumNr & " unter Desk: " & _
-                                        CStr(DX.APGetRoomUsedDeskCount(m_ds, bl.RaumNr, CInt(m_Version)) + 1) & " eingefügt."
+                                        CStr(M_Shared.APGetRoomUsedDeskCount(m_ds, bl.RaumNr, CInt(m_Version)) + 1) & " eingefügt."
                                 Else
                                     Msg = "Dieser Raum ist bereits völlig belegt!"
                                 End If
@@ -336,10 +336,10 @@ Handles dgRaum.DataError
                             Msg = "Ein Arbeitsplatz kann nicht auf 0-0 geschoben oder erstellt werden!"
                         ElseIf (e.KeyState And 4) = 4 Then
                             'Control key
-                            If DX.APCheckRoomNOTIsFull(m_ds, bl.RaumNr, CInt(m_Version)) Then
+                            If M_Shared.APCheckRoomNOTIsFull(m_ds, bl.RaumNr, CInt(m_Version)) Then
 
                                 Msg = "Der geschobene Arbeitsplatz wird in den Raum: " & bl.RaumNr & " unter Desk: " & _
-                                    CStr(DX.APGetRoomUsedDeskCount(m_ds, bl.RaumNr, CInt(m_Version)) + 1) & " eingefügt"
+                                    CStr(M_Shared.APGetRoomUsedDeskCount(m_ds, bl.RaumNr, CInt(m_Version)) + 1) & " eingefügt"
 
                                 Msg &= vbCrLf & "Die vorhergehende Zuweisung wird durch einen freien Arbeitsplatz ersetzt."
 
