@@ -34,27 +34,27 @@ Partial Public Class ucRaumZuw
       Dim dr As DataRow = CType(menu.Tag, DataRow)
 
       'Hilfsstruktur initialisieren
-      Dim hsp As New Belegung.M_Shared.FM_BelegRow(dr)
+      Dim belegRow As New Belegung.M_Shared.FM_BelegRow(dr)
 
       Try
          Select Case e.ClickedItem.Name
             Case "CLEAR_ALL"
                If MsgBox("Sind sie sicher das Sie alle Mitarbeiter löschen wollen?", MsgBoxStyle.YesNo Or MsgBoxStyle.Information, "Löschen...") = MsgBoxResult.Yes Then
-                  For asdf As Integer = 0 To m_DSHColCount
-                     If dr.Table.Columns.Contains("DSHI" & asdf) Then
-                        If dr.Item("DSHI" & asdf).ToString <> String.Empty Then
-                           Belegung.M_Shared.APMove2Room(m_ds, CInt(dr.Item("DSHI" & asdf)), 0, 0)
+                  For iColDSH As Integer = 0 To m_DSHColCount
+                     If dr.Table.Columns.Contains("DSHI" & iColDSH) Then
+                        If dr.Item("DSHI" & iColDSH).ToString <> String.Empty Then
+                           Belegung.M_Shared.APMove2Room(m_ds, CInt(dr.Item("DSHI" & iColDSH)), 0, 0)
                         End If
                      End If
                   Next
-                  Belegung.M_Shared.APDeleteHighLevel(m_ds, hsp)
+                  Belegung.M_Shared.APDeleteHighLevel(m_ds, belegRow)
                End If
             Case "CLEAR_ROOT"     'Mitarbeiter löschen     
                If MsgBox("Sind sie sicher das Sie diesen Mitarbeiter löschen wollen?", MsgBoxStyle.YesNo Or MsgBoxStyle.Information, "Löschen...") = MsgBoxResult.Yes Then
                   If Belegung.M_Shared.APCheckRoomIsDeskSharing(m_ds, dr.Item("RaumNR"), CInt(dr.Item("DESK")), m_Version) Then
-                     Belegung.M_Shared.APMove2Room(m_ds, hsp.RowId, 0, 0)
+                     Belegung.M_Shared.APMove2Room(m_ds, belegRow.RowId, 0, 0)
                   Else
-                     Belegung.M_Shared.APDeleteHighLevel(m_ds, hsp)
+                     Belegung.M_Shared.APDeleteHighLevel(m_ds, belegRow)
                   End If
                End If
             Case "ROOM_GBELEG"
@@ -63,7 +63,7 @@ Partial Public Class ucRaumZuw
                   Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(m_PlugInManager, dr.Item("RAUM_ID"), Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Grobbelegung)
                End If
             Case "CHANGEABT"
-               ChangeAbt(hsp.RaumNr)
+               ChangeAbt(belegRow.RaumNr)
          End Select
 
          If e.ClickedItem.Name Like "DSH*" Then     'Mitarbeiter löschen
@@ -106,17 +106,17 @@ Partial Public Class ucRaumZuw
                         End If
                         Command.CommandText = "UPDATE T_FM_BELEGPERS_RAUM Set RKV_ID=Null WHERE ROW_ID=" & iRowID
                         Command.ExecuteNonQuery()
-                        Command.CommandText = "UPDATE T_FM_BELEGPERS_RAUM Set RKV_ID='" & Replace(strRKV, "'", "''") & "' WHERE RAUMNR=" & hsp.RaumNr & " AND VERSION_ID=" & CInt(m_Version)
+                        Command.CommandText = "UPDATE T_FM_BELEGPERS_RAUM Set RKV_ID='" & Replace(strRKV, "'", "''") & "' WHERE RAUMNR=" & belegRow.RaumNr & " AND VERSION_ID=" & CInt(m_Version)
                         Command.ExecuteNonQuery()
                      End If
                   ElseIf iRowID = -1 Then
                      'EXISTIERT DIE RAUMZUWEISUNG IN DER DB???
-                     Command.CommandText = "SELECT RKV_ID FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR=" & hsp.RaumNr & " AND VERSION_ID=" & CInt(m_Version)
+                     Command.CommandText = "SELECT RKV_ID FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR=" & belegRow.RaumNr & " AND VERSION_ID=" & CInt(m_Version)
                      Dim strRKV2 As String = Command.ExecuteScalar() & ""
                      If strRKV2 <> String.Empty Then
                         Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(m_PlugInManager, strRKV2, Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Detailbelegung)
                      End If
-                     Command.CommandText = "UPDATE T_FM_BELEGPERS_RAUM Set RKV_ID='" & Replace(strRKV, "'", "''") & "' WHERE RAUMNR=" & hsp.RaumNr & " AND VERSION_ID=" & CInt(m_Version)
+                     Command.CommandText = "UPDATE T_FM_BELEGPERS_RAUM Set RKV_ID='" & Replace(strRKV, "'", "''") & "' WHERE RAUMNR=" & belegRow.RaumNr & " AND VERSION_ID=" & CInt(m_Version)
                      Command.ExecuteNonQuery()
                   End If
                End If
@@ -133,24 +133,24 @@ Partial Public Class ucRaumZuw
                      strAPNr = CInt(Microsoft.VisualBasic.Right(dt.Rows(0)!nummer, 3))
                   End If
                   '' überprüfen ob Raum schon angelegt ist
-                  Dim qry1 As String = "select * from t_fm_belegpers_ap where raumnummer='" & hsp.RaumNr & "' and tischnummer='" & strAPNr & "'"
+                  Dim qry1 As String = "select * from t_fm_belegpers_ap where raumnummer='" & belegRow.RaumNr & "' and tischnummer='" & strAPNr & "'"
                   If m_ds.RunQuery(qry1).Rows.Count = 0 Then
                      'den raum anlegen
                      Dim qry2 As String = "select * from qrr_raum where rkv_id = '" & Replace(strELZuRaumZuw, "'", "''") & "'"
                      Dim dt2 As DataTable = m_ds.RunQuery(qry2)
-                     Dim iments As New InsertUpateManager(m_ds, "t_fm_belegpers_ap")
-                     iments.AddDataParameter("tuersnr", dt2.Rows(0).Item("tuersnr"))
-                     iments.AddDataParameter("rkv_id", dt2.Rows(0).Item("rkv_id"))
-                     iments.AddDataParameter("ap_rkv_id", strRKV)
-                     iments.AddDataParameter("raumnummer", hsp.RaumNr)
-                     iments.AddDataParameter("tischnummer", strAPNr)
-                     iments.AddDataParameter("VersionID", hsp.VersionId)
-                     iments.PerformInsert()
+                     Dim apInsert As New InsertUpateManager(m_ds, "t_fm_belegpers_ap")
+                     apInsert.AddDataParameter("tuersnr", dt2.Rows(0).Item("tuersnr"))
+                     apInsert.AddDataParameter("rkv_id", dt2.Rows(0).Item("rkv_id"))
+                     apInsert.AddDataParameter("ap_rkv_id", strRKV)
+                     apInsert.AddDataParameter("raumnummer", belegRow.RaumNr)
+                     apInsert.AddDataParameter("tischnummer", strAPNr)
+                     apInsert.AddDataParameter("VersionID", belegRow.VersionId)
+                     apInsert.PerformInsert()
                   End If
-                  Dim qry3 As String = "select * from t_fm_belegpers where rkv_id=left('" & Replace(strELZuRaumZuw, "'", "''") & "',10) and raumnr='" & hsp.RaumNr & "' and version_id=" & hsp.VersionId & " and desk=" & hsp.Desk
+                  Dim qry3 As String = "select * from t_fm_belegpers where rkv_id=left('" & Replace(strELZuRaumZuw, "'", "''") & "',10) and raumnr='" & belegRow.RaumNr & "' and version_id=" & belegRow.VersionId & " and desk=" & belegRow.Desk
                   If m_ds.RunQuery(qry3).Rows.Count > 0 Then
                      ' hier muss der AP vorgesetzt werden 
-                     Dim qry4 As String = "update t_fm_belegpers set desk=" & strAPNr & " where rkv_id=left('" & Replace(strELZuRaumZuw, "'", "''") & "',10) and raumnr='" & hsp.RaumNr & "' and version_id=" & hsp.VersionId & " and desk=" & hsp.Desk
+                     Dim qry4 As String = "update t_fm_belegpers set desk=" & strAPNr & " where rkv_id=left('" & Replace(strELZuRaumZuw, "'", "''") & "',10) and raumnr='" & belegRow.RaumNr & "' and version_id=" & belegRow.VersionId & " and desk=" & belegRow.Desk
                      m_ds.ExcecuteNonQuery(qry4)
                   End If
                End If
@@ -160,13 +160,13 @@ Partial Public Class ucRaumZuw
                Dim GewerkID = CType(TORTERIO.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SelectedObjects(0), TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGBase).GewerkID
 
                If MsgBox("Wollen Sie diese Zuweisung wirklich löschen?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Raumzuweisung...") = MsgBoxResult.Yes Then
-                  Command.CommandText = "Select RKV_ID FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR=" & hsp.RaumNr & " And VERSION_ID=" & hsp.VersionId
+                  Command.CommandText = "Select RKV_ID FROM T_FM_BELEGPERS_RAUM WHERE RAUMNR=" & belegRow.RaumNr & " And VERSION_ID=" & belegRow.VersionId
                   Dim exRKVNew As String = Command.ExecuteScalar() & ""
 
                   If exRKVNew <> String.Empty Then
                      Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(m_PlugInManager, exRKVNew, Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Detailbelegung)
                   End If
-                  Command.CommandText = "UPDATE T_FM_BELEGPERS_RAUM Set RKV_ID=Null WHERE RAUMNR=" & hsp.RaumNr & " And VERSION_ID=" & hsp.VersionId
+                  Command.CommandText = "UPDATE T_FM_BELEGPERS_RAUM Set RKV_ID=Null WHERE RAUMNR=" & belegRow.RaumNr & " And VERSION_ID=" & belegRow.VersionId
                   Command.ExecuteNonQuery()
                End If
             Case "AP_DELETE"   'Arbeitsplatzzuweisung löschen...
@@ -175,25 +175,25 @@ Partial Public Class ucRaumZuw
                   If strRKV <> String.Empty Then
                      Belegungsmanagement.BELDataProvider.Instance.RemoveInfo(m_PlugInManager, strRKV, Belegungsmanagement.BELDataProvider.InfoPublisherEnum.Detailbelegung)
                   End If
-                  Dim qry As String = "delete from  T_FM_BELEGPERS_AP where ap_rkv_id='" & Replace(strRKV, "'", "''") & "' AND VERSIONID=" & hsp.VersionId
+                  Dim qry As String = "delete from  T_FM_BELEGPERS_AP where ap_rkv_id='" & Replace(strRKV, "'", "''") & "' AND VERSIONID=" & belegRow.VersionId
                   m_ds.ExcecuteNonQuery(qry)
-                  Belegung.M_Shared.APMakeFree(m_ds, hsp)
+                  Belegung.M_Shared.APMakeFree(m_ds, belegRow)
                End If
             Case "CLEAR_AP"   'Arbeitsplatz auflösen
                If MsgBox("Wollen Sie den Arbeitsplatz wirklich auflösen? Alle derzeitig erfassten Informationen werden gelöscht!", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "Auflösen...") = MsgBoxResult.Yes Then
-                  Belegung.M_Shared.APDeleteComplete(m_ds, hsp)
+                  Belegung.M_Shared.APDeleteComplete(m_ds, belegRow)
                End If
             Case "CLEAR_ROOM"   'Raum auflösen
                If MsgBox("Wollen Sie den Raum wirklich auflösen? Alle derzeitig erfassten Informationen werden gelöscht!", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "Auflösen...") = MsgBoxResult.Yes Then
-                  Belegung.M_Shared.RoomDeleteComplete(m_ds, hsp)
+                  Belegung.M_Shared.RoomDeleteComplete(m_ds, belegRow)
                End If
             Case "APPENDDESK"
                Dim UserID As Integer = -1
                If Not DRARALIOSecurityProvider.CurrentUser Is Nothing Then
                   UserID = DRARALIOSecurityProvider.CurrentUser.ID
                End If
-               If Belegung.M_Shared.APCheckRoomNOTIsFull(m_ds, hsp.RaumNr, hsp.VersionId) Then
-                  Belegung.M_Shared.APAppendEmptyDesks(m_ds, CInt(strRaumNr), hsp.AbtId, hsp.RKV_ID, hsp.VersionId, UserID)
+               If Belegung.M_Shared.APCheckRoomNOTIsFull(m_ds, belegRow.RaumNr, belegRow.VersionId) Then
+                  Belegung.M_Shared.APAppendEmptyDesks(m_ds, CInt(strRaumNr), belegRow.AbtId, belegRow.RKV_ID, belegRow.VersionId, UserID)
                Else
                   MsgBox("Die Kapazität von diesem Raum ist leider ausgeschöpft! Der zusätzliche Arbeitsplatz konnte nicht angelegt werden.", MsgBoxStyle.Exclamation, "Arbeitsplatz anlegen...")
                End If
@@ -241,13 +241,13 @@ Partial Public Class ucRaumZuw
    Private Sub SearchTextBoxEnter(ByVal sender As Object, ByVal e As KeyPressEventArgs)
 
       If e.KeyChar = vbCr Then
-         Dim strSender As ToolStripTextBox = CType(sender, ToolStripTextBox)
+         Dim txtSearch As ToolStripTextBox = CType(sender, ToolStripTextBox)
 
-         SearchInColumn(m_SearchCol, "*" & strSender.Text & "*")
+         SearchInColumn(m_SearchCol, "*" & txtSearch.Text & "*")
 
-         strSender.Owner.Hide()
-         strSender.Owner.Dispose()
-         strSender.Dispose()
+         txtSearch.Owner.Hide()
+         txtSearch.Owner.Dispose()
+         txtSearch.Dispose()
 
          e.Handled = True
       End If
