@@ -31,9 +31,9 @@ Partial Public Class ucRaumZuw
         ' ignored and every checked room moves.
         If htRoomNrs.Count = 0 Then
             'Keine selektierten Räume - Kontext ermitteln
-            Dim adf As New FChangeAbt(m_Abts, CInt(m_AbtId))
-            If adf.ShowDialog(Me) = DialogResult.OK Then
-                Dim newAbtName As String = APGetAbtName(m_ds, adf.SelectedAbt)
+            Dim frmAbt As New FChangeAbt(m_Abts, CInt(m_AbtId))
+            If frmAbt.ShowDialog(Me) = DialogResult.OK Then
+                Dim newAbtName As String = APGetAbtName(m_ds, frmAbt.SelectedAbt)
                 If newAbtName <> String.Empty Then
                     ' The chosen department is resolved to a name and then to an ID within the
                     ' current m_RKVId; an ID of 0 or less counts as not found and nothing is
@@ -56,14 +56,14 @@ Partial Public Class ucRaumZuw
             End If
         Else
             'Räume in Liste ändern
-            Dim newAbt As New FChangeAbt(m_Abts, CInt(m_AbtId))
-            If newAbt.ShowDialog(Me) = DialogResult.OK Then
-                Dim newAbtName As String = APGetAbtName(m_ds, newAbt.SelectedAbt)
+            Dim frmAbt As New FChangeAbt(m_Abts, CInt(m_AbtId))
+            If frmAbt.ShowDialog(Me) = DialogResult.OK Then
+                Dim newAbtName As String = APGetAbtName(m_ds, frmAbt.SelectedAbt)
                 If newAbtName <> String.Empty Then
-                    Dim newNabtID As Integer = APGetAbtIDByRKVIdAndName(m_ds, newAbtName, m_RKVId)
-                    If newNabtID > 0 Then
+                    Dim newAbtID As Integer = APGetAbtIDByRKVIdAndName(m_ds, newAbtName, m_RKVId)
+                    If newAbtID > 0 Then
                         For Each aktRoomNr In htRoomNrs.Keys
-                            APChangeAbt(m_ds, aktRoomNr, newNabtID, m_Version)
+                            APChangeAbt(m_ds, aktRoomNr, newAbtID, m_Version)
                         Next
                         FillRaumList()
                         RaiseEvent UpdateList(Me, New EventArgs)
@@ -88,9 +88,9 @@ Partial Public Class ucRaumZuw
             ' Lower GroupLevel values grant more: up to 600 may delete employees, up to 500 may
             ' append desks, up to 100 may dissolve workplaces and rooms.
             If Not m_SecPolicy Is Nothing AndAlso m_SecPolicy.GroupLevel <= 600 Then
-                Dim mitarbeitenMenue As ToolStripMenuItem = CType(tMnu.Items.Add("Mitarbeiter löschen..."), ToolStripMenuItem)
-                mitarbeitenMenue.Font = New Font(tMnu.Font, FontStyle.Bold)
-                mitarbeitenMenue.Name = "NOTHING_CLEAR"
+                Dim mitarbeiterMenue As ToolStripMenuItem = CType(tMnu.Items.Add("Mitarbeiter löschen..."), ToolStripMenuItem)
+                mitarbeiterMenue.Font = New Font(tMnu.Font, FontStyle.Bold)
+                mitarbeiterMenue.Name = "NOTHING_CLEAR"
                 tMnu.Items.Add("Alle Löschen", My.Resources.delete_16x).Name = "CLEAR_ALL"
                 tMnu.Items.Add(CStr(dr("IDENT")), My.Resources.delete_16x).Name = "CLEAR_ROOT"
                 ' CLEAR_ALL is added hidden and shown only when a desksharing entry exists.
@@ -203,15 +203,15 @@ Partial Public Class ucRaumZuw
 
 
             If Not IsDBNull(dr("RAUM_ID")) Then
-                Dim b As New ToolStripMenuItem
-                b.Text = "Gehe zu Raum (" & dr("tuersnr").ToString & ")"
-                b.Name = "GoToRoom"
-                tMnu.Items.Add(b)
+                Dim itemGoToRoom As New ToolStripMenuItem
+                itemGoToRoom.Text = "Gehe zu Raum (" & dr("tuersnr").ToString & ")"
+                itemGoToRoom.Name = "GoToRoom"
+                tMnu.Items.Add(itemGoToRoom)
             End If
 
             ' GVERSID comes from the session with -1 as default when it is absent.
             Dim gbGefunden = GBCheckZuw(m_ds, dr("RAUM_ID").ToString, CInt(TORTERIO.SessionService.Get("GVERSID", -1)))
-            Dim verstBestand = IsVersionBestand(CInt(TORTERIO.SessionService.Get("GVERSID", -1)), m_ds)
+            Dim versBestand = IsVersionBestand(CInt(TORTERIO.SessionService.Get("GVERSID", -1)), m_ds)
 
             If Not gbGefunden Then
                 tMnu.Items.Add("Grobbelegung löschen").Enabled = False
@@ -219,7 +219,7 @@ Partial Public Class ucRaumZuw
                 ' VB's And binds tighter than Or, so this reads: Bestand write right on a Bestand
                 ' version, or Plan write right on any other version. And and Or evaluate both
                 ' sides, so m_SecPolicyBest and m_SecPolicyPlan must both be set here.
-                If (m_SecPolicyBest.AllowWrite And verstBestand Or m_SecPolicyPlan.AllowWrite And Not verstBestand) Then
+                If (m_SecPolicyBest.AllowWrite And versBestand Or m_SecPolicyPlan.AllowWrite And Not versBestand) Then
                     tMnu.Items.Add("Grobbelegung löschen").Name = "ROOM_GBELEG"
                 End If
             End If
@@ -321,7 +321,7 @@ Partial Public Class ucRaumZuw
 
                     If chkRoomTip.Checked Then
 
-                        Dim turschil As String = dtr("TUERSNR").ToString
+                        Dim tuerschild As String = dtr("TUERSNR").ToString
                         Dim raumbuch As String = dtr("RAUMBUCHNUMMER").ToString
                         Dim raumnutz As String = dtr("NUTZUNG").ToString
                         Dim info As String = ""
@@ -347,7 +347,7 @@ Partial Public Class ucRaumZuw
 
                         ' Values are HTML-encoded so characters such as < or & in a door sign or
                         ' usage show as text.
-                        info = info.Replace("@tsnum", System.Net.WebUtility.HtmlEncode(turschil)).Replace("@rbnum", System.Net.WebUtility.HtmlEncode(raumbuch)).Replace("@rnutz", System.Net.WebUtility.HtmlEncode(raumnutz))
+                        info = info.Replace("@tsnum", System.Net.WebUtility.HtmlEncode(tuerschild)).Replace("@rbnum", System.Net.WebUtility.HtmlEncode(raumbuch)).Replace("@rnutz", System.Net.WebUtility.HtmlEncode(raumnutz))
 
                         ' Assigning only on change avoids reloading the document on every mouse
                         ' move over the same row.
