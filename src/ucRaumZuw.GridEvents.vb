@@ -291,7 +291,7 @@ Handles dgRaum.DataError
                         Dim dr As DataRow = Nothing
                         Dim bl As M_Shared.FM_BelegRow = Nothing
                         If ht.RowIndex >= 0 Then
-                            dr = CType(CType(dgRaum.Rows(ht.RowIndex).DataBoundItem, System.Data.DataRowView).Row, System.Data.DataRow)
+                            dr = CType(dgRaum.Rows(ht.RowIndex).DataBoundItem, System.Data.DataRowView).Row
                             bl = New M_Shared.FM_BelegRow(dr)
                         End If
                         Dim dr1 As DataRow = CType(e.Data.GetData(GetType(DataRow)), System.Data.DataRow)
@@ -380,11 +380,11 @@ Handles dgRaum.DataError
                 ' The data is fetched by the type's full name, the same format string checked in
                 ' DragEnter.
                 Dim dr As DataRow = CType(e.Data.GetData(GetType(DataRow).FullName), System.Data.DataRow)
-                Dim ipa As DataRow = CType(CType(dgRaum.Rows(ht.RowIndex).DataBoundItem, System.Data.DataRowView).Row, System.Data.DataRow)
+                Dim drTarget As DataRow = CType(dgRaum.Rows(ht.RowIndex).DataBoundItem, System.Data.DataRowView).Row
                 Dim Msg As String = ""
                 ' Dropping onto the same room and desk leaves the message empty.
-                If Not (dr("RAUMNR") = ipa("RAUMNR")) OrElse Not (dr("DESK") = ipa("DESK")) Then
-                    Msg = "Mitarbeiter " & dr("IDENT") & " tauscht mit " & ipa("IDENT")
+                If Not (dr("RAUMNR") = drTarget("RAUMNR")) OrElse Not (dr("DESK") = drTarget("DESK")) Then
+                    Msg = "Mitarbeiter " & dr("IDENT") & " tauscht mit " & drTarget("IDENT")
                 End If
                 Dim tipSize As SizeF
                 Dim grafic As Graphics = Me.dgRaum.CreateGraphics
