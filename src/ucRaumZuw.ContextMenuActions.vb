@@ -125,7 +125,7 @@ Partial Public Class ucRaumZuw
                Dim strRKV As String = CType(TORTERIO.XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.SelectedObjects(0), TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGBase).RKVId
                Dim strELZuRaumZuw = strRKV
                Dim strAPNr As String = ""
-               If GewerkID = 196 Then 'Arbeitsplatz 
+               If GewerkID = ObjectKeyProvider.GewerkIds.Arbeitsplatz Then 'Arbeitsplatz 
                   Dim qry As String = "select zu_raum_id,nummer from qrr_arbeitsplatz where rkv_id = '" & Replace(strRKV, "'", "''") & "'"
                   Dim dt As DataTable = m_ds.RunQuery(qry)
                   If dt.Rows.Count > 0 Then

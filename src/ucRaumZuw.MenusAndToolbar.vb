@@ -161,7 +161,7 @@ Partial Public Class ucRaumZuw
             If Not selObj Is Nothing Then
                 ' Only the two GewerkID values handled here produce assignment items; any other
                 ' selection adds none of them.
-                If selObj.GewerkID = 49 Then
+                If selObj.GewerkID = ObjectKeyProvider.GewerkIds.Raum Then
                     If objSel Then
 
                         ' The selected object's RKVId must start with m_RKVId. For example,
@@ -181,7 +181,7 @@ Partial Public Class ucRaumZuw
                     Else
                         tMnu.Items.Add("Raumzuweisung löschen (" & dr("ShortRKVID") & ")").Name = "ROOM_DELETE"
                     End If
-                ElseIf selObj.GewerkID = 196 Then
+                ElseIf selObj.GewerkID = ObjectKeyProvider.GewerkIds.Arbeitsplatz Then
                     If objSel Then
 
                         If selObj.RKVId.Substring(0, m_RKVId.Length) <> m_RKVId Then
