@@ -278,9 +278,4 @@ Partial Public Class ucRaumZuw
 
 #End Region
 
-#Region "Variablen 2"
-
-
-#End Region
-
 End Class
