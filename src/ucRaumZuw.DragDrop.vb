@@ -252,8 +252,7 @@ Partial Public Class ucRaumZuw
             ' uses m_SecPolicyPlan. Only a left press with write rights arms a drag.
             If (((m_SecPolicyBest.AllowWrite = True And Bestand = True) Or (m_SecPolicyPlan.AllowWrite = True And Bestand = False))) _
                        And e.Button = MouseButtons.Left Then
-                Dim Row As DataRow = CType(dgRaum.Rows(hti.RowIndex).DataBoundItem, DataRowView).Row()
-                m_doDragDrop = Row
+                m_doDragDrop = CType(dgRaum.Rows(hti.RowIndex).DataBoundItem, DataRowView).Row()
             End If
         End If
     End Sub

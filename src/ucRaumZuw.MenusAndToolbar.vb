@@ -309,9 +309,8 @@ Partial Public Class ucRaumZuw
 
                 ' HitTest gives a row index of -1 over headers or empty space, which hides the
                 ' info view.
-                Dim ht = dgRaum.HitTest(e.X, e.Y)
 
-                Dim rowIndex As Integer = ht.RowIndex
+                Dim rowIndex As Integer = dgRaum.HitTest(e.X, e.Y).RowIndex
 
                 If rowIndex >= 0 Then
 
@@ -484,7 +483,6 @@ Partial Public Class ucRaumZuw
                         'Update
 
                         Dim newName As String = row("name").ToString
-                        Dim sqlSaveCmd As String = strSQL
                         ' New values from the row, the WHERE from its values as loaded.
                         dbCmd.Parameters.Clear()
                         AddParameter(dbCmd, "@abt", row("ABT_ID"))
@@ -504,7 +502,7 @@ Partial Public Class ucRaumZuw
                         AddParameter(dbCmd, "@orgdvernr", row("DVERNR", DataRowVersion.Original))
                         AddParameter(dbCmd, "@liegobj", row("RKV_ID", DataRowVersion.Original))
 
-                        dbCmd.CommandText = sqlSaveCmd
+                        dbCmd.CommandText = strSQL
                         dbCmd.ExecuteNonQuery()
                     Case DataRowState.Unchanged
 
