@@ -115,13 +115,13 @@ Partial Public Class ucRaumZuw
                             Else
                                 ' With desk sharing the row itself moves; otherwise a copy goes to
                                 ' the target and the source desk is left free.
-                                Dim bSameRoom = APCheckRoomIsDeskSharing(m_ds, aDragAPRow.RaumNr, aDragAPRow.Desk, m_Version)
+                                Dim bSrcIsSharing = APCheckRoomIsDeskSharing(m_ds, aDragAPRow.RaumNr, aDragAPRow.Desk, m_Version)
                                 ' move to new room
                                 If (e.KeyState And 4) = 4 Then
                                     ' Prüfen ob der neue Raum noch freie Plätze hat.
                                     If APCheckRoomNOTIsFull(m_ds, aAPRow.RaumNr, m_Version) = True Then
                                         Dim iDes As Integer = APGetRoomUsedDeskCount(m_ds, aAPRow.RaumNr, m_Version) + 1
-                                        If bSameRoom = True Then
+                                        If bSrcIsSharing = True Then
                                             APMove2Room(m_ds, aDragAPRow.RowId, aAPRow.RaumNr, iDes)
                                         Else
                                             APCopy2Room(m_ds, aDragAPRow.RowId, aAPRow.RaumNr, iDes)
@@ -135,7 +135,7 @@ Partial Public Class ucRaumZuw
                                     If aAPRow.APFrei = True Then
                                         APDelete(m_ds, aAPRow)
                                     End If
-                                    If bSameRoom = True Then
+                                    If bSrcIsSharing = True Then
                                         APMove2Room(m_ds, aDragAPRow.RowId, aAPRow.RaumNr, aAPRow.Desk)
                                     Else
                                         APCopy2Room(m_ds, aDragAPRow.RowId, aAPRow.RaumNr, aAPRow.Desk)
@@ -148,7 +148,7 @@ Partial Public Class ucRaumZuw
                                     Else
                                         APDelete(m_ds, aAPRow)
                                     End If
-                                    If bSameRoom = True Then
+                                    If bSrcIsSharing = True Then
                                         APMove2Room(m_ds, aDragAPRow.RowId, aAPRow.RaumNr, aAPRow.Desk)
                                     Else
                                         APCopy2Room(m_ds, aDragAPRow.RowId, aAPRow.RaumNr, aAPRow.Desk)
