@@ -481,7 +481,7 @@ Public Class Beleg_AP_ScriptIconHandler
 
             ' Subtracts the viewport rotation before adding the stored ROTATION, so the stored
             ' angle is measured against the sheet rather than the rotated view.
-            tScriptIcon.Rotation = -Math.RadToDegree(xmlDoc.ViewPort.Item(1).Rotation)
+            tScriptIcon.Rotation = -Math.RadToDegree(DirectCast(xmlDoc.ViewPort.Item(1), ISHAcadViewport).Rotation)
 
           End If
 
@@ -819,7 +819,7 @@ Public Class Beleg_AP_ScriptIconHandler
           ' the palette item's scale times the icon's scale.
           If d.PaletteItemInstance Is Nothing Then
 
-            Dim palItem As ISHGGroupInstance = d.PaletteItem.Item
+            Dim palItem As ISHGGroupInstance = DirectCast(d.PaletteItem.Item, ISHGGroupInstance)
             d.PaletteItemInstance = New ISHGGroupInstance(Guid.NewGuid.ToString, palItem.BlockName, icon)
             paletteItemInstance = DirectCast(d.PaletteItemInstance, ISHGGroupInstance)
             paletteItemInstance.ScaleX = palItem.ScaleX * icon.ScaleX
