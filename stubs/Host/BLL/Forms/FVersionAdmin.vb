@@ -112,9 +112,27 @@ Namespace TORTERIO.BLL
             m_Table.Columns("BESTAND").DefaultValue = False
             m_Table.Columns("NAME").DefaultValue = "Neue Version"
 
-            ' Without the new-row line while binding (Mono's grid fails to size columns on it).
+            ' The grid is filled, not bound: bound to the table, Mono's grid cancels a new row's pending AddNew when its
+            ' first edit ends and then fails on the removed row. Each grid row keeps its table row in Tag; "Speichern"
+            ' writes the rows back. Without the new-row line while filling (Mono's grid fails to size columns on it).
             dgVersions.AllowUserToAddRows = False
-            dgVersions.DataSource = m_Table
+            dgVersions.Rows.Clear()
+            If dgVersions.Columns.Count = 0 Then
+                For Each col As DataColumn In m_Table.Columns
+                    Dim gridCol As DataGridViewColumn = New DataGridViewTextBoxColumn()
+                    If col.DataType Is GetType(Boolean) Then gridCol = New DataGridViewCheckBoxColumn()
+                    gridCol.Name = col.ColumnName
+                    gridCol.HeaderText = col.ColumnName
+                    gridCol.ValueType = col.DataType
+                    dgVersions.Columns.Add(gridCol)
+                Next
+            End If
+            For Each dr As DataRow In m_Table.Rows
+                Dim gridRow As New DataGridViewRow()
+                gridRow.CreateCells(dgVersions, dr.ItemArray)
+                gridRow.Tag = dr
+                dgVersions.Rows.Add(gridRow)
+            Next
             dgVersions.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)
             dgVersions.AllowUserToAddRows = AllowNew
             dgVersions.AllowUserToDeleteRows = AllowDelete
@@ -135,6 +153,18 @@ Namespace TORTERIO.BLL
         Private Sub cmdSave_Click(sender As Object, e As EventArgs) Handles cmdSave.Click
             Try
                 dgVersions.EndEdit()
+                ' A table row without its grid row was deleted; a grid row without a table row is a new version with
+                ' the defaults.
+                For Each dr As DataRow In m_Table.Select().Where(Function(r) Not dgVersions.Rows.Cast(Of DataGridViewRow)().Any(Function(g) g.Tag Is r))
+                    dr.Delete()
+                Next
+                For Each gridRow As DataGridViewRow In dgVersions.Rows
+                    If gridRow.IsNewRow Then Continue For
+                    If gridRow.Tag Is Nothing Then gridRow.Tag = m_Table.Rows.Add()
+                    For Each cell As DataGridViewCell In gridRow.Cells
+                        If cell.Value IsNot Nothing AndAlso Not cell.Value.Equals(gridRow.Tag(cell.ColumnIndex)) Then gridRow.Tag(cell.ColumnIndex) = cell.Value
+                    Next
+                Next
                 For Each dr As DataRow In m_Table.Rows
                     Select Case dr.RowState
                         Case DataRowState.Added
