@@ -25,7 +25,7 @@ Public Class FRoomType
         m_ds = ds
         Try
             m_dtRaumTyp = m_ds.RunQuery("SELECT ID, NAME, KOPF, KOPF_NEU, M2 FROM T_FM_RAUMTYP ORDER BY NAME")
-            dgRaumTyp.DataSource = m_dtRaumTyp
+            FillGridRows(dgRaumTyp, m_dtRaumTyp)
         Catch ex As Exception
             LogHandler.ShowError(GetType(FRoomType), "Fehler beim Laden der Raumtypen!" & vbNewLine & ex.Message, ex)
             cmdOK.Enabled = False

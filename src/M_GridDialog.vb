@@ -45,6 +45,27 @@ Friend Module M_GridDialog
     End Sub
 
     ''' <summary>
+    ''' Fills the grid with the table's rows instead of binding it: bound to a table, Mono's grid cancels a new row's
+    ''' pending AddNew when its first edit ends and then fails on the removed row. Each grid row keeps its table row in
+    ''' Tag, SaveGridRows writes the rows back; the columns take the types of their table columns.
+    ''' </summary>
+    Friend Sub FillGridRows(ByVal grid As DataGridView, ByVal dt As DataTable)
+        ' The new-row line is made again once the cells have their types.
+        Dim AllowAdd As Boolean = grid.AllowUserToAddRows
+        grid.AllowUserToAddRows = False
+        For Each col As DataGridViewColumn In grid.Columns
+            col.CellTemplate.ValueType = dt.Columns(col.DataPropertyName).DataType
+        Next
+        For Each dr As DataRow In dt.Rows
+            Dim gridRow As New DataGridViewRow()
+            gridRow.CreateCells(grid, grid.Columns.Cast(Of DataGridViewColumn)().Select(Function(col) dr(col.DataPropertyName)).ToArray())
+            gridRow.Tag = dr
+            grid.Rows.Add(gridRow)
+        Next
+        grid.AllowUserToAddRows = AllowAdd
+    End Sub
+
+    ''' <summary>
     ''' OK of a grid dialog: ends the edit, writes each row of the table through SaveRow, then accepts
     ''' the changes and closes the form with OK. An error is shown with ErrorText and leaves the dialog open.
     ''' </summary>
@@ -52,6 +73,20 @@ Friend Module M_GridDialog
                             ByVal SaveRow As Action(Of DataRow))
         grid.EndEdit()
         frm.BindingContext(dt).EndCurrentEdit()
+        If grid.DataSource Is Nothing Then
+            ' A filled grid (FillGridRows): a table row without its grid row was deleted, a grid row without a table row is new.
+            For Each dr As DataRow In dt.Select().Where(Function(r) Not grid.Rows.Cast(Of DataGridViewRow)().Any(Function(g) g.Tag Is r))
+                dr.Delete()
+            Next
+            For Each gridRow As DataGridViewRow In grid.Rows
+                If gridRow.IsNewRow Then Continue For
+                If gridRow.Tag Is Nothing Then gridRow.Tag = dt.Rows.Add()
+                For Each cell As DataGridViewCell In gridRow.Cells
+                    Dim column As String = grid.Columns(cell.ColumnIndex).DataPropertyName
+                    If cell.Value IsNot Nothing AndAlso Not cell.Value.Equals(gridRow.Tag(column)) Then gridRow.Tag(column) = cell.Value
+                Next
+            Next
+        End If
 
         Try
             For Each dr As DataRow In dt.Rows

@@ -433,9 +433,8 @@ Public Class RoomAssignmentTests
 
         OnDialog(Sub(f)
                      Dim dlg As FRoomType = CType(f, FRoomType)
-                     Dim table As DataTable = CType(dlg.dgRaumTyp.DataSource, DataTable)
-                     table.Select("NAME = 'Einzelbüro'")(0)("KOPF") = 2
-                     table.Rows.Add(Nothing, "Großraum", 10, Nothing, 100)
+                     dlg.dgRaumTyp.Rows.Cast(Of DataGridViewRow)().First(Function(r) "Einzelbüro".Equals(r.Cells(0).Value)).Cells(1).Value = 2
+                     dlg.dgRaumTyp.Rows.Add("Großraum", 10, Nothing, 100)
                      dlg.cmdOK.PerformClick()
                  End Sub)
         uc.tsbEditRoomTemplate.PerformClick()

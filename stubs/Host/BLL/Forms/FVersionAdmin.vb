@@ -123,7 +123,7 @@ Namespace TORTERIO.BLL
                     If col.DataType Is GetType(Boolean) Then gridCol = New DataGridViewCheckBoxColumn()
                     gridCol.Name = col.ColumnName
                     gridCol.HeaderText = col.ColumnName
-                    gridCol.ValueType = col.DataType
+                    gridCol.CellTemplate.ValueType = col.DataType
                     dgVersions.Columns.Add(gridCol)
                 Next
             End If
