@@ -115,6 +115,7 @@ Namespace TORTERIO.BLL
             ' The grid is filled, not bound: bound to the table, Mono's grid cancels a new row's pending AddNew when its
             ' first edit ends and then fails on the removed row. Each grid row keeps its table row in Tag; "Speichern"
             ' writes the rows back. Without the new-row line while filling (Mono's grid fails to size columns on it).
+            dgVersions.CurrentCell = Nothing
             dgVersions.AllowUserToAddRows = False
             dgVersions.Rows.Clear()
             If dgVersions.Columns.Count = 0 Then
